@@ -1,0 +1,158 @@
+Imports ZENLELIX.ZENLELIXCommon
+Imports ZENLELIX.LorvoLix.Common
+Imports ZENLELIX.LorvoLix.Gr2D
+Imports System.Drawing.Printing
+
+
+Namespace Gr2D
+
+<cClassID("cb3a9840-24c4-4012-8e5c-1e33191627ef")> _
+Partial Public Class cGraphicsPrinter
+    Inherits cGraphicViewerGDI
+
+
+#Region "private variables"
+
+
+    Private myReport As cReportOld
+    Private myPageSettings As PageSettings
+    Private myBorder As cRectangle2D
+    Private WithEvents myDoc As PrintDocument
+    Private myHeader As cTextBox
+    Private myFooter As cTextBox
+    
+    ''' <summary>
+    ''' Counts pages already printed, starting from 1. Zero means no page has started.
+    ''' </summary>
+    Private myCurrPageID As Integer = 0
+
+#End Region
+
+    Public Sub New()
+
+        myDoc = New PrintDocument
+    End Sub
+    
+    Public Sub New(ByVal inPrtDoc As PrintDocument)
+
+        myDoc = inPrtDoc
+    End Sub
+
+#Region "Properties"
+
+    Public Property PrintDoc() As PrintDocument
+        Get
+            PrintDoc = myDoc
+        End Get
+        Set(ByVal value As PrintDocument)
+            ' Because myDoc is WithEvents, assigning it moves the PrintPage handler to the new
+            ' document.
+            myDoc = value
+        End Set
+    End Property
+
+        Public Property Report() As cReportOld
+            Get
+                Return Me.myReport
+            End Get
+            Set(ByVal value As cReportOld)
+                myReport = value
+            End Set
+        End Property
+
+    Public Property Header() As cTextBox
+        Get
+            Return myHeader
+        End Get
+        Set(ByVal value As cTextBox)
+            myHeader = value
+        End Set
+    End Property
+    Public Property Footer() As cTextBox
+        Get
+            Return myFooter
+        End Get
+        Set(ByVal value As cTextBox)
+            myFooter = value
+        End Set
+    End Property
+
+
+#End Region
+
+    Public Function Print() As FunctionResponse
+
+        ' Each job restarts at page one, even if an earlier job stopped partway.
+        myCurrPageID = 0
+        ' PrintPage is raised once per page until HasMorePages is False.
+        myDoc.Print()
+        Return Nothing
+    End Function
+
+    Private Sub myDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles myDoc.PrintPage
+        Dim destGraphics As Graphics = e.Graphics
+        Dim aFont As New Font("Arial", 40)
+        Dim MyBrush As Brush = Brushes.Black
+        Dim myPen As New Pen(Color.Red)
+
+        myPageSettings = e.PageSettings
+
+        ' check if printing report?
+        If Me.myReport Is Nothing = False Then
+            'Yes, print a page
+            myCurrPageID += 1
+
+            'if at end of report, then set false 
+            If myCurrPageID > myReport.Pages.Count Then
+                myCurrPageID = 0 'reset in case we print again
+                ' An empty report ends here on the first call, and nothing is drawn.
+                e.HasMorePages = False
+                Exit Sub
+            End If
+
+            'set pageNo
+            myReport.Pages.Item(myCurrPageID - 1).HeaderText("PageNo") = myCurrPageID.ToString & " of " & myReport.Pages.Count.ToString
+
+            'set active model
+            myModel = Me.myReport.Pages.Item(myCurrPageID - 1)
+
+            'Set transforms and draw digram 
+            SetPaperTransforms()
+            myModel.Draw2D(destGraphics, Me)
+
+            ' With 3 pages, page 3 gives 3 < 3 = False, which ends the job and resets the counter.
+            e.HasMorePages = myCurrPageID < myReport.Pages.Count
+            If Not e.HasMorePages Then
+                myCurrPageID = 0 'reset in case we print again
+            End If
+            ' Report pages get no border, header or footer.
+            Exit Sub
+
+        End If
+
+
+        'Is there a model?
+        If myModel Is Nothing = True Then
+            ' HasMorePages is left False here, so the job ends.
+            Exit Sub
+        End If
+
+        'we are printing a drawing
+        SetPaperTransforms()
+        ' The border is drawn first so the model draws over it.
+        myBorder.Draw2D(destGraphics, Me)
+        myModel.Draw2D(destGraphics, Me)
+
+        ' Only a header that is Alive is drawn, and the same applies to the footer.
+        If myHeader.Alive = True Then
+            myHeader.Draw2D(destGraphics, Me)
+        End If
+
+        If myFooter.Alive Then
+            myFooter.Draw2D(destGraphics, Me)
+        End If
+
+    End Sub
+
+End Class
+End Namespace

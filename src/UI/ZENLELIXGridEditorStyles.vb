@@ -1,0 +1,39 @@
+Namespace UI
+    ''' <summary>
+    ''' Option for display of lists in GridViews
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public Enum ZENLELIXGridEditorStyles
+        ''' <summary>
+        ''' The Lists Tree Control is in Normal Mode
+        ''' </summary>
+        ''' <remarks></remarks>
+        Normal
+
+        ''' <summary>
+        ''' No sorting is allowed, no nodes
+        ''' </summary>
+        PropertyGridSimple
+
+        ''' <summary>
+        ''' No sorting is allowed, nodes
+        ''' </summary>
+        PropertyGridHiararichal
+
+        ''' <summary>
+        ''' Derives from a datagridview - display only
+        ''' </summary>
+        TableDisplay
+
+        ''' <summary>
+        ''' Derives from a datagridview but is editable
+        ''' </summary>
+        TableEditable
+
+        ''' <summary>
+        ''' A table editable grid with number or rows fixed
+        ''' </summary>
+        TableEditableFixedRows
+    End Enum
+
+End Namespace
