@@ -7,8 +7,8 @@ Partial Public Class frmGRSelectedList
 
     Private myEnts As sSelectableList
     ''' <summary>
-    ''' Stays Cancel unless an entry is picked, so closing through Cancel or the title bar reports
-    ''' Cancel.
+    ''' Set back to Cancel with each new EntityList and stays Cancel unless an entry is picked, so
+    ''' closing through Cancel or the title bar reports Cancel.
     ''' </summary>
     Private myResp As UserResponseTypes = UserResponseTypes.Cancel
 
@@ -33,6 +33,8 @@ Partial Public Class frmGRSelectedList
       ' Assigning refills the list with nothing selected.
       myEnts = Value
       UpdateEntityDisplay()
+      ' Each new list starts as Cancel, so an earlier pick does not answer this one.
+      myResp = UserResponseTypes.Cancel
     End Set
   End Property
 

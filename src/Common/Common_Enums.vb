@@ -71,6 +71,19 @@ Public Enum BoxAlignTypes
     BotLeft
     BotMid
     BotRight
+    Bottom = BotMid
+    MiddleBottom = BotMid
+    LeftBottom = BotLeft
+    RightBottom = BotRight
+    Center = MidMid
+    Middle = MidMid
+    MiddleMiddle = MidMid
+    LeftMiddle = MidLeft
+    RightMiddle = MidRight
+    Top = TopMid
+    MiddleTop = TopMid
+    LeftTop = TopLeft
+    RightTop = TopRight
 End Enum
 ''' <summary>
 ''' Specifies the cardinal points on the bounding box //rectangle
@@ -104,6 +117,8 @@ Public Enum CallOutTypes
     TwoDotCall
     MultiPoint
     LoopCall
+    ExtentsWithDots = ExtentWithDots
+    NPointTextPointer = MultiPoint
 End Enum
 Public Enum ClipReturnTypes
     None
@@ -111,6 +126,10 @@ Public Enum ClipReturnTypes
     Outside
     OnBoudary
     All
+    Boundary = OnBoudary
+    Both = All
+    Intersect
+    InsideInvert
 End Enum
 ''' <summary> The code check status types which is relating to a code check of a member or a load case etc... </summary>
 Public Enum CodeCheckStatusTypes
@@ -159,6 +178,22 @@ Public Enum CurveTypes
     CardinalClosed
     BSpline
     BSplineClosed
+    ArcSegment = Circular
+    Polyline = Multilinear
+    CubicBezierSegs = BezierCont
+End Enum
+''' <summary>
+''' Side of a grid plan the dimension lines are placed on
+''' </summary>
+''' <remarks></remarks>
+Public Enum DimLocation
+    ''' <summary>
+    ''' Bottom is 0, so an unassigned location is the bottom side.
+    ''' </summary>
+    Bottom
+    Top
+    Left
+    Right
 End Enum
 ''' <summary>
 ''' (Pls see Radius Dimension in AutoCAD)
@@ -214,13 +249,25 @@ End Enum
 ''' <summary>
 ''' Defines the axis about which the flip is defines
 ''' </summary>
-''' <remarks></remarks>
+''' <remarks>A flip about the X axis negates Y (GlobalX, X, Vertical, FlipYAtY0); about the Y axis it negates X
+''' (GlobalY, Y, Horizontal, FlipXAtX0). The local axes pass through the centre of the object's bounds
+''' (LocalX, midx, FlipYAtYC; LocalY, midy, FlipXAtXC).</remarks>
 Public Enum FlipAxisTypes
     None
     GlobalX
     GlobalY
     LocalX
     LocalY
+    X = GlobalX
+    Vertical = GlobalX
+    FlipYAtY0 = GlobalX
+    Y = GlobalY
+    Horizontal = GlobalY
+    FlipXAtX0 = GlobalY
+    midx = LocalX
+    FlipYAtYC = LocalX
+    midy = LocalY
+    FlipXAtXC = LocalY
 End Enum
 Public Enum FunctionResponse
     None
@@ -247,6 +294,11 @@ Public Enum GrEntityTypes
     sSymbol2D
     sTextTable
 End Enum
+Public Enum GraphicEntityTypes
+    None
+    LineDotCallout
+    SectionCut2D
+End Enum
 Public Enum GraphicObjectsDrawModes
     ''' <summary>
     ''' DefaultBehaviour is 0, so an unset draw mode holds it.
@@ -269,6 +321,7 @@ Public Enum GridLineDirections
     R
     T
     Gen
+    A
 End Enum
 Public Enum GridLineTypes
     ''' <summary>
@@ -286,6 +339,7 @@ Public Enum GridSystemTypes
     Cylindrical
     ObliqueXY
     General
+    Orthogonal = Ortho
 End Enum
 Public Enum HorAlignTypes
     None
@@ -295,6 +349,19 @@ Public Enum HorAlignTypes
     Right
     OutLeft
     OutRight
+    Center = Mid
+    HA_Center = Mid
+    HA_Left = Left
+    HA_Right = Right
+    Outside = OutLeft
+    After = OutRight
+    Middle
+    Aligned
+    Fit
+    Fill
+    Justify
+    Far
+    FarOut
 End Enum
 Public Interface IPointPattern ' Used to draw points having a pattern in their visual // Such as a member placement point(_]---[_)
     Property PointPattern As Gr2D.sPointPatternPolyline
@@ -315,6 +382,9 @@ Public Enum LineLineChecks
     Normal
     OutofSegment
     CanNotIntersect
+    NoIntersect
+    OnLine
+    Overlapped
 End Enum
 Public Enum LineOffsetChecks
     ''' <summary>
@@ -324,6 +394,10 @@ Public Enum LineOffsetChecks
     OnLevel
     FullyAbove
     FullyBelow
+    Both = Intersect
+    OnLine = OnLevel
+    AbvOnly = FullyAbove
+    BlwOnly = FullyBelow
 End Enum
 Public Enum LocalLanguages
     ''' <summary>
@@ -358,4 +432,291 @@ Public Enum MemberDetViewTypes
     RebarSchedule
     BOQ
 End Enum
+Public Enum NorthSymbolTypes
+    None
+    Arrow
+End Enum
+Public Enum ObjectCompareResults
+    ''' <summary>
+    ''' None is 0, so an unassigned compare result reads as no match.
+    ''' </summary>
+    None
+    PartailMatch
+    ExactMatch
+End Enum
+''' <summary>
+''' The device the graphics are drawn on
+''' </summary>
+''' <remarks></remarks>
+Public Enum OutputDevices
+    ''' <summary>
+    ''' GDIPlus is 0, so an unassigned output device is the screen.
+    ''' </summary>
+    GDIPlus
+    Printer
+End Enum
+''' <summary>
+''' Title block, header and footer layouts of drawing and report pages
+''' </summary>
+''' <remarks></remarks>
+Public Enum PageTitleBlockStyles
+    None
+    DrawingTitleRight
+    DrawingTitleRightFull
+    DrawingTitlebottom
+    ViewTitleBottom
+    ReportPageHeader
+    ReportNormalPageHeader
+    ReportNormalPageFooter
+    ReportCalcPageHeader
+    ReportCalcPageHeaderSimple
+    ReportCalcPageFooter
+End Enum
+''' <summary>
+''' Where a point lies relative to a line segment and the ray through it
+''' </summary>
+''' <remarks>Right, RightHand and RightOfRay are one side, Left and LeftOfRay the other.
+''' OnCollinear and OnRay both mean on the extension beyond the segment ends.</remarks>
+Public Enum PointLineChecks
+    OnLine
+    OnPt1
+    OnPt2
+    OnRay
+    OnCollinear = OnRay
+    RightOfRay
+    Right = RightOfRay
+    RightHand = RightOfRay
+    LeftOfRay
+    Left = LeftOfRay
+End Enum
+Public Enum ReportPageStyles
+    ''' <summary>
+    ''' ReportPage is 0, so an unassigned page style is a plain report page.
+    ''' </summary>
+    ReportPage
+    DesignReport
+    CalcReport
+End Enum
+''' <summary>
+''' Section cut mark symbols
+''' </summary>
+''' <remarks></remarks>
+Public Enum SectionMarkTypes
+    None
+    Simple
+    Simple180
+    CircTri
+    CircTriLine
+    NoMark
+End Enum
+''' <summary>
+''' Directions a sizing handle moves or sizes its object in
+''' </summary>
+''' <remarks>X and AlongX are one direction, and so are Y and AlongY.</remarks>
+Public Enum SizingDirectionTypes
+    None
+    All
+    AlongX
+    X = AlongX
+    AlongY
+    Y = AlongY
+    XY
+    Diagonal
+    Rotate
+    AlongArc
+End Enum
+Public Enum StatusLevelTypes
+    None
+    Warning
+End Enum
+Public Enum Symbol2DTypes
+    None
+    CutSecLine
+    NorthSymbol
+    CaptionText
+    CircleTriangleTextMark
+    LevelSymbol
+End Enum
+Public Enum UserResponseTypes
+    None
+    OK
+    Cancel
+End Enum
+''' <summary>
+''' Text box vertical alignment types, in step with HorAlignTypes (None is 0, FullAuto is 1)
+''' </summary>
+''' <remarks>Spellings of one alignment share a value: Auto and FullAuto; Top and VA_Top;
+''' Mid, Middle, Center and VA_Center; Bot, Bottom and VA_Bottom; Base and Baseline.</remarks>
+Public Enum VerAlignTypes
+    None
+    FullAuto
+    Auto = FullAuto
+    Top
+    VA_Top = Top
+    Mid
+    Middle = Mid
+    Center = Mid
+    VA_Center = Mid
+    Bot
+    Bottom = Bot
+    VA_Bottom = Bot
+    Ascend
+    Cap
+    Body
+    Base
+    Baseline = Base
+    Descend
+    InBot
+    OutBot
+    OutTop
+    Outside
+    Over
+    Under
+End Enum
+''' <summary>
+''' Kinds of items drawn in a 2D view
+''' </summary>
+''' <remarks></remarks>
+Public Enum ViewItemTypes
+    None
+    Ghost
+End Enum
+''' <summary>
+''' The plane a 3D model is projected on for a 2D view
+''' </summary>
+''' <remarks></remarks>
+Public Enum ViewPlanes
+    ''' <summary>
+    ''' ZVIEW is 0, so an unassigned view plane looks down Z.
+    ''' </summary>
+    ZVIEW
+    XY
+    YX
+    XZ
+    ZX
+    YZ
+End Enum
+''' <summary>
+''' Arrow head shapes at the ends of lines and dimension lines
+''' </summary>
+''' <remarks></remarks>
+Public Enum eArrowHeadTypes
+    None
+    Simple
+    Tick
+    Triangle
+End Enum
+''' <summary>
+''' Kinds of axis symbols
+''' </summary>
+''' <remarks></remarks>
+Public Enum eAxisTypes
+    Cords
+End Enum
+''' <summary>
+''' Basic unit of an item group in the detailing preferences
+''' </summary>
+''' <remarks></remarks>
+Public Enum eBasicUnitTypes
+    None
+End Enum
+''' <summary>
+''' Data types of values: how a value is validated, edited and formatted with its units
+''' </summary>
+''' <remarks>Every member has its own value. GenNumber is formatted without units.</remarks>
+Public Enum eDataTypes
+    None
+    [String]
+    [Integer]
+    [Boolean]
+    YesNo
+    GenString
+    GenNumber
+    IntNumber
+    CheckBoxTF
+    CheckBoxYN
+    NonDimensional
+    Length
+    Distance
+    Ordinate
+    Point
+    Section
+    RebarSpacing
+    Area
+    AreaInchLoad
+    AreaPerLength
+    AreaPerLengthLoad
+    AreaPerLenPerLen
+    SectionModulus
+    MomentOfInertia
+    Force
+    ForceInchLoad
+    ForcePerLength
+    ForcePerLengthLoad
+    ForceSubgradeRxn
+    ForceSubgradeRxnPerArea
+    InitStressInchLoad
+    Moment
+    MomentPerWidth
+    Acceleration
+    Seismic
+    LinearElasticMass
+    MassPerLength
+    UnitWeight
+    ComponentUPR
+    Time
+    TimeSmall
+    TimeScale
+    Rotation
+    AcceptableRatio
+End Enum
+''' <summary>
+''' Force units. The values are the database force unit codes: lb 1, kip 2, N 3, kN 4, kgf 5, tonf 6.
+''' </summary>
+''' <remarks>kg is kgf and t is tonf.</remarks>
+Public Enum eForceUnitType
+    None
+    lb
+    kip
+    N
+    kN
+    kgf
+    kg = kgf
+    tonf
+    t = tonf
+End Enum
+''' <summary>
+''' Translation categories of the texts passed to xApp.GT
+''' </summary>
+''' <remarks></remarks>
+Public Enum eGTCats
+    None
+End Enum
+''' <summary>
+''' Length units. The values are the database length unit codes: Inch 1, Foot 2, Millimeter 4,
+''' Centimeter 5, Meter 6.
+''' </summary>
+''' <remarks>Each unit has its short and long spellings with one value.</remarks>
+Public Enum eLengthUnitType
+    None
+    Inch
+    [in] = Inch
+    Foot
+    ft = Foot
+    Millimeter = 4
+    mm = Millimeter
+    Centimeter
+    Centimeters = Centimeter
+    cm = Centimeter
+    Meter
+    Meters = Meter
+    m = Meter
+End Enum
+End Namespace
+
+Namespace Enums
+  ''' <summary>Entity type codes returned as text by EntityType</summary>
+  Public Enum eWMFEntityTypes
+    GridSystems2D
+  End Enum
 End Namespace

@@ -93,7 +93,7 @@ Public Structure sSubParameterInTextSet
         myCount = 0
         myIncrement = 0
     End Sub
-    Public Function Initialize() As Boolean
+    Public Function Initialize() As Boolean Implements ZENLELIX.ZENLELIXCommon.IFileIO.Initialize
         Name = ""
         ReDim Items(0)
         Items(0).Initialize()

@@ -247,6 +247,8 @@ Public Class xApp
         ' NullReferenceException if called before this point, including IsEqual without a
         ' tolerance.
         App = New cApp()
+        ' The paper sizes per inch take the starting values held in the mTemp... fields.
+        ReSetPaperSizesPerInch()
 
         ' Set only after every step above has succeeded. An exception leaves IsInitialized False.
         mInitialized = True
@@ -1479,12 +1481,12 @@ Public Class xApp
         ' the comparison ignores case under Option Compare Text.
         If ViewOptions.Count() > 0 Then
             For I As Integer = 1 To ViewOptions.Count()
-                If ViewOptions(I).DispTag = inDispTag Then
+                If ViewOptions.Item(I).DispTag = inDispTag Then
                     Select Case inDevice
                         Case OutputDevices.GDIPlus
-                            Return ViewOptions(I).DrawProps
+                            Return ViewOptions.Item(I).DrawProps
                         Case OutputDevices.Printer
-                            Return ViewOptions(I).PrintProps
+                            Return ViewOptions.Item(I).PrintProps
                     End Select
                     ' Reached only for a device other than GDIPlus or Printer. It falls through to
                     ' the default black properties below.
@@ -1532,13 +1534,13 @@ Public Class xApp
 
         If sCount > 0 Then
             For I As Integer = 1 To sCount
-                Dim SVO As Gr2D.sViewOption = ViewOptions(I)
+                Dim SVO As Gr2D.sViewOption = ViewOptions.Item(I)
                 If SVO.DispTag = inDispTag Then
                     Select Case inDevice
                         Case OutputDevices.GDIPlus
-                            Return ViewOptions(I).TextDraw
+                            Return ViewOptions.Item(I).TextDraw
                         Case OutputDevices.Printer
-                            Return ViewOptions(I).TextPrint
+                            Return ViewOptions.Item(I).TextPrint
                     End Select
                     Exit For
                 End If
@@ -1577,9 +1579,9 @@ Public Class xApp
             For I As Integer = 1 To ViewOptions.Count()
                 ' Entries without arrows are skipped even when their tag matches, and the search
                 ' continues to later entries.
-                If ViewOptions(I).HasArrows Then
-                    If ViewOptions(I).DispTag = inDispTag Then
-                        Return ViewOptions(I).Arrow1
+                If ViewOptions.Item(I).HasArrows Then
+                    If ViewOptions.Item(I).DispTag = inDispTag Then
+                        Return ViewOptions.Item(I).Arrow1
                     End If
                 End If
             Next
@@ -1612,9 +1614,9 @@ Public Class xApp
 
         If ViewOptions.Count() > 0 Then
             For I As Integer = 1 To ViewOptions.Count()
-                If ViewOptions(I).HasArrows Then
-                    If ViewOptions(I).DispTag = inDispTag Then
-                        Return ViewOptions(I).Arrow2
+                If ViewOptions.Item(I).HasArrows Then
+                    If ViewOptions.Item(I).DispTag = inDispTag Then
+                        Return ViewOptions.Item(I).Arrow2
                     End If
                 End If
             Next
@@ -2706,7 +2708,7 @@ Public Class xApp
         ' Copies by writing inObj to a temporary XML file and reading it back into outObj, which
         ' must already exist. The file name is fixed, so each clone overwrites the last file, and
         ' two clones running at once would share it.
-        Dim fileName As String = App.TempPath() & "a.xml"
+        Dim fileName As String = App.TempPath & "a.xml"
 
         Dim outFile As cXMLFile = New cXMLFile(fileName, OpenMode.Output)
         inObj.WriteToXML(outFile, 0)
@@ -2733,7 +2735,7 @@ Public Class xApp
     ''' <remarks></remarks>
     Public Shared Function CloneObject(ByRef inObj As Gr2D.iGraphicEntity2D, ByRef outObj As Gr2D.iGraphicEntity2D) As FunctionResponse
 
-        Dim fileName As String = App.TempPath() & "a.xml"
+        Dim fileName As String = App.TempPath & "a.xml"
 
         Dim outFile As cXMLFile = New cXMLFile(fileName, OpenMode.Output)
         inObj.WriteToXML(outFile, 0)

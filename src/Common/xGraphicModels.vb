@@ -555,7 +555,7 @@ Namespace Common
         End Sub
 
         Public Function NewDesignOutPage() As cReportPageOld
-            Dim aRep As New cReportPageOld(8, 10.5, 1, 0.5, 0.5, 0.25, ReportPageStyles.DesignReport)
+            Dim aRep As New cReportPageOld(8, 10.5, New sMargins2D(1, 0.5, 0.5, 0.25), ReportPageStyles.DesignReport)
 
             Return aRep
 

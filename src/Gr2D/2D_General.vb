@@ -45,6 +45,18 @@ Namespace Gr2D
       CommonToUpdate()
     End Sub
 
+    ''' <summary>
+    ''' Links contained objects to this copy; the properties are held by value, so there is none to link.
+    ''' </summary>
+    Private Sub SetContainers()
+    End Sub
+
+    ''' <summary>
+    ''' Updates state derived from the copied values; none is derived here.
+    ''' </summary>
+    Private Sub CommonToUpdate()
+    End Sub
+
     Private m_InitializeModelDependentItems As Boolean
     Protected Overrides Sub InitializeMeFrom(inValue As ZENLELIX.ZENLELIXCommon.cModelBase)
       MyBase.InitializeMeFrom(inValue)

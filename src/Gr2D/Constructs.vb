@@ -616,6 +616,17 @@ Public Structure sTransformSequence
     Public Sub Clear()
         ReDim Steps(0)
     End Sub
+    ''' <summary>
+    ''' Appends a step of type inType ("Move", "Rotate", "Scale", "Mirror") in the coordinate system
+    ''' inCordSystem ("Global" or "Local") with the values inX, inY and inZ, at index Count() + 1.
+    ''' </summary>
+    Public Sub AddStep(ByVal inType As String, ByVal inCordSystem As String, ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double)
+        Dim n As Integer = Count() + 1
+        ReDim Preserve Steps(n)
+        Steps(n).TransType = inType
+        Steps(n).CordSystem = inCordSystem
+        Steps(n).Value = New sPoint3Din2D(inX, inY, inZ)
+    End Sub
     Public Sub Compress()
         If Not (Steps Is Nothing) Then
             Dim l As Integer = Steps.GetUpperBound(0)

@@ -42,6 +42,18 @@ Namespace Gr2D
             SetContainers()
             CommonToUpdate()
         End Sub
+
+        ''' <summary>
+        ''' Links contained objects to this copy; the draw and text properties are cloned in InitializeMeFrom and need no link back.
+        ''' </summary>
+        Private Sub SetContainers()
+        End Sub
+
+        ''' <summary>
+        ''' Updates state derived from the copied values; none is derived here.
+        ''' </summary>
+        Private Sub CommonToUpdate()
+        End Sub
         ''' <summary>
         ''' Both arrows stay at the enum's default value.
         ''' </summary>

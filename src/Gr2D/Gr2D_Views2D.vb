@@ -32,7 +32,7 @@ Namespace Gr2D
         Private myTempBaseViewID As String
         Private myShowOutline As Boolean
 
-        Private myGrEnts As cGraphicEntities
+        Private myGrEnts As New cGraphicEntities
 
         ''' <summary>
         ''' Dz is ignored. The offset is accumulated in myTransGlobal, which X0 and Y0 report, and
@@ -153,6 +153,8 @@ Namespace Gr2D
             myView.Outline = myView.Bounds.ToRectangle
 
             ProjectedBounds = myView.Bounds
+
+            Return myView.Bounds
 
         End Function
 
@@ -574,7 +576,7 @@ Namespace Gr2D
 
                 For i As Integer = 1 To myView.Tables.Count()
                     Dim s As String
-                    s = myView.Tables.Tables(i).Item(inCellIDName)
+                    s = myView.Tables.Tables(i).CellText(inCellIDName)
                     If Not s = "" Then Return s
                 Next
 
@@ -584,7 +586,7 @@ Namespace Gr2D
             Set(value As String)
                 ' The setter writes the cell in every table that has it, not only the first.
                 For i As Integer = 1 To myView.Tables.Count()
-                    myView.Tables.Tables(i).Item(inCellIDName) = value
+                    myView.Tables.Tables(i).CellText(inCellIDName) = value
                 Next
 
             End Set
@@ -623,7 +625,7 @@ Namespace Gr2D
                         If inRow <= myView.Tables.Tables(i).NRows And _
                             inCol <= myView.Tables.Tables(i).NCols Then
 
-                            Dim s As String = myView.Tables.Tables(i).Item(inRow, inCol)
+                            Dim s As String = myView.Tables.Tables(i).CellText(inRow, inCol)
 
                             ' An empty cell, a table ID that does not match, or an index out of
                             ' range all end with Nothing being returned.
@@ -642,7 +644,7 @@ Namespace Gr2D
                     If myView.Tables.Tables(i).IDName = inTabID Then
                         If inRow <= myView.Tables.Tables(i).NRows And _
                             inCol <= myView.Tables.Tables(i).NCols Then
-                            myView.Tables.Tables(i).Item(inRow, inCol) = value
+                            myView.Tables.Tables(i).CellText(inRow, inCol) = value
                         End If
                     End If
                 Next

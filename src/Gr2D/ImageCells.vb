@@ -128,6 +128,36 @@ Public Structure sCellView2D
         inFile.WriteNodeEnd("CellView", inTabs)
     End Sub
 
+    ''' <summary>
+    ''' Reads what WriteToXML writes, up to inEndTag or "/CellView".
+    ''' </summary>
+    Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
+        Dim aL() As String
+        Do Until inFile.EOF()
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Location"
+                    aL = inFile.AttributesPairString
+                    Row1 = cXMLFile.FindIntAttrFromPairList(aL, "Row1", 0)
+                    Row2 = cXMLFile.FindIntAttrFromPairList(aL, "Row2", 0)
+                    Col1 = cXMLFile.FindIntAttrFromPairList(aL, "Col1", 0)
+                    Col2 = cXMLFile.FindIntAttrFromPairList(aL, "Col2", 0)
+                Case "Margins"
+                    aL = inFile.AttributesPairString
+                    Margins = New sMargins2D(cXMLFile.FindDblAttrFromPairList(aL, "Top", 0), cXMLFile.FindDblAttrFromPairList(aL, "Left", 0), _
+                                             cXMLFile.FindDblAttrFromPairList(aL, "Bot", 0), cXMLFile.FindDblAttrFromPairList(aL, "Right", 0), _
+                                             cXMLFile.FindBoolAttrFromPairList(aL, "Absolute", True))
+                Case "ViewInCell"
+                    View2D.XMLTag = "ViewInCell"
+                    View2D.ReadFromXML(inFile, "/ViewInCell")
+                Case "ImageFile"
+                    ImageFile = inFile.ValString
+                Case inEndTag, "/CellView"
+                    Exit Do
+            End Select
+        Loop
+    End Sub
+
 End Structure
 
 ''' <summary>

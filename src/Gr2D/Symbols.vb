@@ -4,7 +4,7 @@ Imports ZENLELIX.LorvoLix.Common
 
 Namespace Gr2D
 <cClassIDAttribute("b558ce5c-1207-4609-b92b-4bb086d345be")>
-Public Class sOriginSymbol : Implements iGraphicEntity2D
+Public Class sOriginSymbol : Implements iGraphicEntity2D, IComparable
   Public Cap1 As String
   Public Cap2 As String
   Public RefLine As cLine2D
@@ -40,6 +40,24 @@ Public Class sOriginSymbol : Implements iGraphicEntity2D
     Cap2 = inCap2
   End Sub
 
+  ''' <summary>
+  ''' Draws the X arrow (length L1) along RefLine and the Y arrow (length L2) normal to it, both from
+  ''' RefLine.Pt1, with Cap1 and Cap2 at their tips.
+  ''' </summary>
+  Public Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
+    If Not Alive Or RefLine Is Nothing Then Exit Sub
+    Dim Ang As Double = RefLine.AngleRad
+    Dim P0 As sPoint2D = RefLine.Pt1
+    Dim PX As New sPoint2D(P0.X + L1 * Math.Cos(Ang), P0.Y + L1 * Math.Sin(Ang))
+    Dim PY As New sPoint2D(P0.X - L2 * Math.Sin(Ang), P0.Y + L2 * Math.Cos(Ang))
+    Dim aPen As Pen = DrawProps.GetPen()
+    Dim aBrush As Brush = DrawProps.GetBrush()
+    inViewer.DrawArrow(inPaper, aPen, aBrush, P0, PX, New sArrowHead(eArrowHeadTypes.Triangle, ArSize1, ArSize1))
+    inViewer.DrawArrow(inPaper, aPen, aBrush, P0, PY, New sArrowHead(eArrowHeadTypes.Triangle, ArSize2, ArSize2))
+    inViewer.DrawTextAtPoint(inPaper, Cap1, TextProps, PX)
+    inViewer.DrawTextAtPoint(inPaper, Cap2, TextProps, PY)
+    aPen.Dispose() : aBrush.Dispose()
+  End Sub
   Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
     RefLine.Rotate(inAngle)
   End Sub
@@ -196,6 +214,13 @@ Public Structure sPoint2D : Implements iGraphicEntity2D : Implements IComparable
     If N > 1 Then Y = inVars(2)
   End Sub
   ''' <summary>
+  ''' A live point at (inX, inY) carrying the value inW (0 when omitted).
+  ''' </summary>
+  Sub New(ByVal inX As Double, ByVal inY As Double, Optional ByVal inW As Double = 0)
+    X = inX : Y = inY : W = inW
+    Alive = True
+  End Sub
+  ''' <summary>
   ''' mArea and Params are not copied, so a duplicate's Area is derived from Dia again.
   ''' </summary>
   Public Function Duplicate() As sPoint2D
@@ -324,7 +349,7 @@ Public Structure sPoint2D : Implements iGraphicEntity2D : Implements IComparable
     inBound.MaxX = System.Math.Max(inBound.MaxX, CSng(X))
     inBound.MaxY = System.Math.Max(inBound.MaxY, CSng(Y))
   End Sub
-  Public Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI)
+  Public Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
     inViewer.DrawPoint(inPaper, Me)
   End Sub
   ''' <summary>

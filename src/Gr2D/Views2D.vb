@@ -441,9 +441,9 @@ Public Structure Vector2 'with floats now...could use double but more memory...s
 	''' </summary>
 	Public Sub Normalize()
 		Dim len As Double = Length()
-		If Length() > 0 Then
-			X = X / Length()
-			Y = Y / Length()
+		If len > 0 Then
+			X = X / len
+			Y = Y / len
 		End If
 	End Sub
 End Structure
@@ -502,9 +502,9 @@ Public Structure Vector2Double
 	''' </summary>
 	Public Sub Normalize()
 		Dim len As Double = Length()
-		If Length() > 0 Then
-			X = X / Length()
-			Y = Y / Length()
+		If len > 0 Then
+			X = X / len
+			Y = Y / len
 		End If
 	End Sub
 End Structure

@@ -8,7 +8,7 @@ Namespace Gr2D
     ''' </summary>
     <cClassIDAttribute("1ce59c9d-3fab-4315-9c6d-cbe757d5951d")> _
         Partial Public Class cCallOut2D
-        Implements iGraphicEntity2D
+        Implements iGraphicEntity2D, IComparable
 
 
     Public IDName As String
@@ -780,7 +780,7 @@ Namespace Gr2D
         ''' <summary>
         ''' Aligns from origin, where the x axis is horizontal, to the line.
         ''' </summary>
-        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
             ' Rotates, then moves. AlignFromLineToOrigin undoes this with the opposite steps in
             ' reverse order, so the two must stay mirrored.
             Call Rotate(-inLine.AngleDeg())
@@ -790,7 +790,7 @@ Namespace Gr2D
         ''' <summary>
         ''' Aligns to the origin using a point and eve angle.
         ''' </summary>
-        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
             Call Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
             Call Rotate(inRefLine.AngleDeg())
         End Sub
@@ -816,7 +816,7 @@ Namespace Gr2D
 
 #End Region
 #Region "Interact functions"
-        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
             ' Only the points and the caption are captured here. The stored points are shifted by
             ' (inDx, inDy), while the current ones stay put.
             Me.PtsPrev = Me.Points.Duplicate()
@@ -896,6 +896,65 @@ Namespace Gr2D
                 End If
             End With
             inFile.WriteNodeEnd(XMLTag, inTabs)
+        End Sub
+
+        ''' <summary>
+        ''' Reads what WriteToXML writes, up to inEndTag or the closing tag.
+        ''' </summary>
+        Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+            Dim aL() As String
+            Dim aTP As sTextProperties
+            If (XMLTag = "") Then XMLTag = "Callout"
+            If TextPt Is Nothing Then TextPt = New cTextBox
+            Points = New cPoints2D(0)
+            PtsPrev = New cPoints2D(0)
+            Do Until inFile.EOF()
+                inFile.ReadNextLine()
+                Select Case inFile.TagText
+                    Case "CoType"
+                        COType = CType([Enum].Parse(GetType(CallOutTypes), inFile.ValString), CallOutTypes)
+                    Case "Caption"
+                        TextPt.Text = inFile.ValString
+                    Case "IDName"
+                        IDName = inFile.ValString
+                    Case "PointsGlobal"
+                        PointsGlobal = inFile.ValBool
+                    Case "MembTag"
+                        MembTag = inFile.ValString
+                    Case "Tag"
+                        Tag = inFile.ValString
+                    Case "ArrowType"
+                        Arrow1.HeadType = CType([Enum].Parse(GetType(eArrowHeadTypes), inFile.ValString), eArrowHeadTypes)
+                    Case "MarkPoint", "TextOffset", "Point2D", "MarkPointPrev", "Point2DPrev"
+                        aL = inFile.AttributesPairString
+                        Dim aPt As New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+                        Select Case inFile.TagText
+                            Case "MarkPoint" : MarkPt = aPt
+                            Case "TextOffset" : TextOffset = aPt
+                            Case "Point2D" : Points.Add(aPt)
+                            Case "MarkPointPrev" : MarkPtPrev = aPt
+                            Case "Point2DPrev" : PtsPrev.Add(aPt)
+                        End Select
+                    Case "Edited"
+                        Edited = inFile.ValBool
+                    Case "CaptionPrev"
+                        TextPrev = inFile.ValString
+                    Case "DispTag"
+                        DispTag = inFile.ValString
+                    Case "DrawProperties"
+                        DrawProps.FromAttrPairList(inFile.AttributesPairString)
+                    Case "TextProperties"
+                        aTP = TextPt.TextProps
+                        aTP.FromAttrPairList(inFile.AttributesPairString)
+                        TextPt.TextProps = aTP
+                    Case "Arrow1"
+                        Arrow1.FromAttrPairList(inFile.AttributesPairString)
+                    Case "Arrow2"
+                        Arrow2.FromAttrPairList(inFile.AttributesPairString)
+                    Case inEndTag, "/" & XMLTag
+                        Exit Do
+                End Select
+            Loop
         End Sub
 
         ''' <summary>
@@ -1374,7 +1433,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property ArrowEnd() As sArrowHead
+        Public Property ArrowEnd() As sArrowHead Implements iGraphicEntity2D.ArrowEnd
             Get
                 Return Arrow2
             End Get
@@ -1383,7 +1442,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property ArrowStart() As sArrowHead
+        Public Property ArrowStart() As sArrowHead Implements iGraphicEntity2D.ArrowStart
             Get
                 Return Arrow1
             End Get

@@ -22,7 +22,7 @@ Namespace Gr2D
 ''' </remarks>
 <cClassIDAttribute("826c813c-cfcc-48b7-b9f5-bf3413cacded")> _
 Public Class cCurveSegment
-    Implements iGraphicEntity2D, IFileIO
+    Implements iGraphicEntity2D, IFileIO, IComparable
 
 #Region " Fields "
 
@@ -115,7 +115,7 @@ Public Class cCurveSegment
 
 #End Region
 
-    Public Function Initialize() As Boolean Implements iGraphicEntity.Initialize
+    Public Function Initialize() As Boolean Implements IFileIO.Initialize
 
         Return True
 
@@ -124,7 +124,7 @@ Public Class cCurveSegment
     Public Function Draw2D(inPaper As System.Drawing.Graphics,
                            inViewer As ZENLELIX.LorvoLix.Gr2D.cGraphicViewerGDI,
                            inDP As ZENLELIX.LorvoLix.Gr2D.sDrawProperties,
-                           inHidden As Boolean) As Boolean Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.Draw2D
+                           inHidden As Boolean) As Boolean
 
         Dim DPen As System.Drawing.Pen = inDP.GetPen(inHidden)
         Dim Line As cLine2D
@@ -781,7 +781,7 @@ Public Class cCurveSegment
 
     Public Function WriteToXML(ByRef inFile As cXMLFile,
                                inTabs As Integer,
-                               inTag As String) As Boolean Implements iGraphicEntity2D.WriteToXML
+                               inTag As String) As Boolean
 
         With inFile
 
@@ -822,8 +822,28 @@ Public Class cCurveSegment
 
     End Function
 
-    Public Sub ReadFromXML1(ByRef inFile As cXMLFile, inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
-
+    Public Sub ReadFromXML(ByRef inFile As cXMLFile, inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+        ' Reads what WriteToXML(inFile, inTabs, inTag) writes; a missing Tension or Offset stays 0.
+        Tension = 0 : Offset = 0
+        myPoints = New cPoints2D(0)
+        Do Until inFile.EOF()
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "CurveType"
+                    CurveType = CType([Enum].Parse(GetType(CurveTypes), inFile.ValString), CurveTypes)
+                Case "Tension"
+                    Tension = inFile.ValDouble
+                Case "Offset"
+                    Offset = inFile.ValDouble
+                Case "Point"
+                    Dim aList() As String = inFile.AttributesPairString
+                    myPoints.Add(New sPoint2D(cXMLFile.FindDblAttrFromPairList(aList, "X", 0), _
+                                              cXMLFile.FindDblAttrFromPairList(aList, "Y", 0), _
+                                              cXMLFile.FindDblAttrFromPairList(aList, "W", 0)))
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
     End Sub
 
     Public Function WriteToGraphicFile(inGRF As cGraphicFileWriter) As Common.FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile
@@ -832,7 +852,7 @@ Public Class cCurveSegment
     End Function
 
     Public Sub WriteToXML(ByRef inFile As Common.cXMLFile,
-                          inTabs As Integer) Implements iGraphicEntity.WriteToXML
+                          inTabs As Integer) Implements iGraphicEntity2D.WriteToXML
 
     End Sub
 
@@ -899,69 +919,69 @@ Public Class cCurveSegment
         End With
     End Sub
 
-    Public Property DrawProperties As Gr2D.sDrawProperties Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.DrawProperties
+    Public Property DrawProperties As Gr2D.sDrawProperties Implements iGraphicEntity2D.DrawProperties
         Get
         End Get
         Set(value As Gr2D.sDrawProperties)
         End Set
     End Property
 
-    Public Property TextProperties As Gr2D.sTextProperties Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.TextProperties
+    Public Property TextProperties As Gr2D.sTextProperties Implements iGraphicEntity2D.TextProperties
         Get
         End Get
         Set(value As Gr2D.sTextProperties)
         End Set
     End Property
 
-    Public Property ArrowEnd As Gr2D.sArrowHead Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.ArrowEnd
+    Public Property ArrowEnd As Gr2D.sArrowHead Implements iGraphicEntity2D.ArrowEnd
         Get
         End Get
         Set(value As Gr2D.sArrowHead)
         End Set
     End Property
 
-    Public Property ArrowStart As Gr2D.sArrowHead Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.ArrowStart
+    Public Property ArrowStart As Gr2D.sArrowHead Implements iGraphicEntity2D.ArrowStart
         Get
         End Get
         Set(value As Gr2D.sArrowHead)
         End Set
     End Property
 
-    Public Property IsAlive As Boolean Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.IsAlive
+    Public Property IsAlive As Boolean Implements iGraphicEntity2D.IsAlive
         Get
         End Get
         Set(value As Boolean)
         End Set
     End Property
 
-    Public Property Tag As String Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.Tag
+    Public Property Tag As String Implements iGraphicEntity2D.Tag
         Get
         End Get
         Set(value As String)
         End Set
     End Property
 
-    Public Property DisplayTag As String Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.DisplayTag
+    Public Property DisplayTag As String Implements iGraphicEntity2D.DisplayTag
         Get
         End Get
         Set(value As String)
         End Set
     End Property
 
-    Public Property Edited As Boolean Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity.Edited
+    Public Property Edited As Boolean Implements iGraphicEntity2D.Edited
         Get
         End Get
         Set(value As Boolean)
         End Set
     End Property
 
-    Public ReadOnly Property CanSkip As Boolean Implements iGraphicEntity2D.CanSkip
+    Public ReadOnly Property CanSkip As Boolean Implements IFileIO.CanSkip
         Get
             Return False
         End Get
     End Property
 
-    Public ReadOnly Property ClassID As String Implements iGraphicEntity.ClassID
+    Public ReadOnly Property ClassID As String Implements IFileIO.ClassID
         Get
             ' This returns the runtime type name, so a derived class reports its own name.
             ' WriteSelf writes the same string at the start of the stream.
@@ -989,7 +1009,7 @@ Public Class cCurveSegment
 
     End Sub
 
-    Public Function EntityType() As String Implements iGraphicEntity.EntityType
+    Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
 
         Return ""
 

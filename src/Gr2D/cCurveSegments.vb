@@ -5,17 +5,17 @@ Namespace Gr2D
   <ZENLELIX.ZENLELIXCommon.cClassIDAttribute("271c51b6-7f08-449c-a999-da68384ac6c9")> Public Class cCurveSegments
     Implements iGraphicEntities2D, ZENLELIX.ZENLELIXCommon.IFileIO
 
-    Public Function Initialize() As Boolean Implements iGraphicEntity2D.Initialize
+    Public Function Initialize() As Boolean Implements IFileIO.Initialize
       Return True
     End Function
     
-    Public ReadOnly Property CanSkip As Boolean Implements iGraphicEntity2D.CanSkip
+    Public ReadOnly Property CanSkip As Boolean Implements IFileIO.CanSkip
       Get
         Return False
       End Get
     End Property
     
-    Public ReadOnly Property ClassID() As String Implements iGraphicEntity2D.ClassID
+    Public ReadOnly Property ClassID() As String Implements IFileIO.ClassID
       Get
         Return Me.GetType.ToString
       End Get
@@ -78,7 +78,7 @@ Namespace Gr2D
       
     End Function
     
-    Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, ByVal inTabs As Integer)
+    Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntities2D.WriteToXML
       If XMLTag = "" Then XMLTag = "CurveSegments"
       Dim lCount As Integer = Count()
 
@@ -105,7 +105,7 @@ Namespace Gr2D
     ''' The Count tag sizes the array, and the end tag trims it to the number of segments actually
     ''' read.
     ''' </summary>
-    Public Sub ReadFromXML(ByRef inFile As Common.cXMLFile, ByVal inEndTag As String)
+    Public Sub ReadFromXML(ByRef inFile As Common.cXMLFile, ByVal inEndTag As String) Implements iGraphicEntities2D.ReadFromXML
       Dim lCount As Integer
       Dim i As Integer
       While inFile.EOF = False

@@ -541,6 +541,54 @@ Namespace Gr2D
 
     End Sub
 
+    ''' <summary>
+    ''' Reads what WriteToXML writes, up to inEndTag or the closing tag.
+    ''' </summary>
+    Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+      Dim aL() As String
+      If XMLTag = "" Then XMLTag = "DimLine"
+      Do Until inFile.EOF()
+        inFile.ReadNextLine()
+        Select Case inFile.TagText
+          Case "IDName"
+            IDName = inFile.ValString
+          Case "Caption"
+            Caption = inFile.ValString
+          Case "MembTag"
+            MembTag = inFile.ValString
+          Case "Tag"
+            Tag = inFile.ValString
+          Case "Pt1", "Pt2", "Pt3", "Pt1Prev", "Pt2Prev", "Pt3Prev"
+            aL = inFile.AttributesPairString
+            Dim aPt As New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+            Select Case inFile.TagText
+              Case "Pt1" : Pt1 = aPt
+              Case "Pt2" : Pt2 = aPt
+              Case "Pt3" : Pt3 = aPt
+              Case "Pt1Prev" : Pt1Prev = aPt
+              Case "Pt2Prev" : Pt2Prev = aPt
+              Case "Pt3Prev" : Pt3Prev = aPt
+            End Select
+          Case "DispTag"
+            DispTag = inFile.ValString
+          Case "DrawProperties"
+            DrawProps.FromAttrPairList(inFile.AttributesPairString)
+          Case "TextProperties"
+            TextProps.FromAttrPairList(inFile.AttributesPairString)
+          Case "Arrow1"
+            Arrow1.FromAttrPairList(inFile.AttributesPairString)
+          Case "Arrow2"
+            Arrow2.FromAttrPairList(inFile.AttributesPairString)
+          Case "Edited"
+            Edited = inFile.ValBool
+          Case "CapPrev"
+            CapPrev = inFile.ValString
+          Case inEndTag, "/" & XMLTag
+            Exit Do
+        End Select
+      Loop
+    End Sub
+
     Public Sub Clip(inBounds As sBounds2D, inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
 
     End Sub
@@ -719,7 +767,7 @@ Namespace Gr2D
       DrawProps = inVal.DrawProps
     End Sub
 
-    Public Function EntityType() As String
+    Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
 
       Return GrEntityTypes.sDimLine2D.ToString()
 
@@ -732,7 +780,7 @@ Namespace Gr2D
     ''' <summary>
     ''' Only the snapshot is shifted by dx, dy; the current points and caption stay as they are.
     ''' </summary>
-    Public Sub CopyCurrentToPrevious(inDx As Double, inDy As Double)
+    Public Sub CopyCurrentToPrevious(inDx As Double, inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
       Pt1Prev = Pt1
       Pt2Prev = Pt2
       Pt3Prev = Pt3

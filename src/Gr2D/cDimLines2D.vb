@@ -84,25 +84,25 @@ Namespace Gr2D
             Next I
         End Sub
 
-        Public Sub Clip(ByVal inBounds As ZENLELIX.LorvoLix.Gr2D.sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.Clip, ZENLELIX.LorvoLix.Gr2D.iGraphic2D.Clip
+        Public Sub Clip(ByVal inBounds As ZENLELIX.LorvoLix.Gr2D.sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.Clip
 
             'Clip the dimline to within the supplied extends.
 
         End Sub
 
-        Public Sub Clip(ByVal inPg As ZENLELIX.LorvoLix.Gr2D.cPolygon2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.Clip, ZENLELIX.LorvoLix.Gr2D.iGraphic2D.Clip
+        Public Sub Clip(ByVal inPg As ZENLELIX.LorvoLix.Gr2D.cPolygon2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.Clip
 
             'Clip DimensionLine to supplied polygon
 
 
         End Sub
 
-        Public Sub Clip(ByVal inRect As ZENLELIX.LorvoLix.Gr2D.cRectangle2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.Clip, ZENLELIX.LorvoLix.Gr2D.iGraphic2D.Clip
+        Public Sub Clip(ByVal inRect As ZENLELIX.LorvoLix.Gr2D.cRectangle2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.Clip
 
 
         End Sub
 
-        Public Sub FlipAboutAxis(ByVal inAxis As ZENLELIX.LorvoLix.Common.FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.FlipAboutAxis, ZENLELIX.LorvoLix.Gr2D.iGraphic2D.FlipAboutAxis
+        Public Sub FlipAboutAxis(ByVal inAxis As ZENLELIX.LorvoLix.Common.FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.FlipAboutAxis
 
             'flip each dimension of the collection about the axis
             For I As Integer = 1 To Count
@@ -110,7 +110,7 @@ Namespace Gr2D
             Next I
         End Sub
 
-        Public Sub FlipAboutLine(ByVal inLine As ZENLELIX.LorvoLix.Gr2D.cLine2D, ByVal inFlipAsGroup As Boolean) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.FlipAboutLine, ZENLELIX.LorvoLix.Gr2D.iGraphic2D.FlipAboutLine
+        Public Sub FlipAboutLine(ByVal inLine As ZENLELIX.LorvoLix.Gr2D.cLine2D, ByVal inFlipAsGroup As Boolean) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.FlipAboutLine
 
             'Flip the dimension line about the supplied line
 
@@ -121,13 +121,13 @@ Namespace Gr2D
             'Scale the dimension line to fit into a given extents
         End Sub
 
-        Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties)
+        Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
             'Set the draw properties
             DimLines(Index).DrawProps = inProps
 
         End Sub
 
-        Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
+        Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntities2D.WriteToXML
             If XMLTag = "" Then
                 ' The default matches the end tag that ReadFromXML always accepts.
                 XMLTag = "DimLines" 'set a default value if none is found
@@ -247,7 +247,7 @@ Namespace Gr2D
             DimLines(iCnt + 1) = inLin
         End Sub
 
-        Public Function Duplicate() As cDimLines2D Implements ZENLELIX.LorvoLix.Gr2D.iGraphic2D.Duplicate
+        Public Function Duplicate() As cDimLines2D
 
             Dim anHi As Integer
             Dim aExOb As New cDimLines2D(0)
@@ -270,7 +270,7 @@ Namespace Gr2D
 
         End Function
 
-        Public Function Count() As Integer
+        Public Function Count() As Integer Implements iGraphicEntities2D.Count
             If Not (DimLines Is Nothing) Then
                 Count = DimLines.GetUpperBound(0)
             Else
@@ -294,7 +294,7 @@ Namespace Gr2D
             RemoveDuplicates = FunctionResponse.OK
         End Function
 
-        Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties)
+        Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
             DimLines(Index).TextProps = inProps
 
         End Sub
@@ -316,13 +316,13 @@ Namespace Gr2D
             Me(index) = inVal
         End Sub
 
-        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements ZENLELIX.LorvoLix.Gr2D.iGraphic2D.CopyCurrentToPrevious
+        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntities2D.CopyCurrentToPrevious
 
 
         End Sub
 
 
-        Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As ZENLELIX.LorvoLix.Gr2D.sArrowHead, ByVal inAr2 As ZENLELIX.LorvoLix.Gr2D.sArrowHead)
+        Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As ZENLELIX.LorvoLix.Gr2D.sArrowHead, ByVal inAr2 As ZENLELIX.LorvoLix.Gr2D.sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
             Try
                 ' An invalid index or empty slot is ignored instead of raising.
                 DimLines(Index).Arrow1 = inAr1
@@ -333,7 +333,7 @@ Namespace Gr2D
 
         End Sub
 
-        Public Sub Clear()
+        Public Sub Clear() Implements iGraphicEntities2D.Clear
             ' Drops all lines and leaves only slot 0, so Count becomes 0.
             ReDim DimLines(0)
 

@@ -14,7 +14,7 @@ Namespace Gr2D
   ''' </summary>
   <ZENLELIXCommon.cClassID("bf69a01f-94f1-4a59-8489-1b8b52d2b791")>
   Public Class cEquationBox
-    Implements iGraphicEntity2D
+    Implements iGraphicEntity2D, IComparable, Common.iXMLDataFile
 
 #Region " xxxx EQUATION - Nested Classes and Enumeration for Implementation of Equation XXXX "
 #Region "EQUATION * Nested Types"
@@ -1541,6 +1541,56 @@ Namespace Gr2D
     End Class
 
     ''' <summary>
+    ''' The root sign around a row: a short tick, the V down to the bottom and up to the top-left of
+    ''' the row, then the bar over its width. Y grows downward, as in the row layout.
+    ''' </summary>
+    Partial Private Class cReportDrawEquationSquareRoot
+      ''' <summary>
+      ''' inLocation is the top-left of the row the sign encloses, inWidth and inHeight its size; the
+      ''' sign reaches a fifth of the height to the left of it.
+      ''' </summary>
+      Public Sub New(inLocation As Point2S, inWidth As Single, inHeight As Single)
+        MyBase.New(inLocation.X, inLocation.Y)
+        mLocation = inLocation
+        mWidth = inWidth
+        mHeight = inHeight
+        mSize = inHeight / 5
+        DrawProperties = New sDrawProperties(Color.Black, 1)
+        mPoints = New List(Of Point2S)
+        mPoints.Add(New Point2S(inLocation.X - mSize, inLocation.Y + 0.6 * inHeight))
+        mPoints.Add(New Point2S(inLocation.X - 0.5 * mSize, inLocation.Y + inHeight))
+        mPoints.Add(New Point2S(inLocation.X, inLocation.Y))
+        mPoints.Add(New Point2S(inLocation.X + inWidth, inLocation.Y))
+      End Sub
+
+      Public Overrides ReadOnly Property Width As Single
+        Get
+          Return mWidth
+        End Get
+      End Property
+
+      Public Overrides ReadOnly Property Height As Single
+        Get
+          Return mHeight
+        End Get
+      End Property
+
+      ''' <summary>
+      ''' Draws the points joined in order, scaled to the device as the row text is.
+      ''' </summary>
+      Private Sub DrawPolyline(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI, inDP As sDrawProperties, inPts() As Point2S)
+        If inPts.Length < 2 Then Exit Sub
+        Dim myPts(inPts.Length - 1) As PointF
+        For i As Integer = 0 To inPts.Length - 1
+          myPts(i) = New PointF(inViewer.ProjectedToDeviceW(inPts(i).X), inViewer.ProjectedToDeviceH(inPts(i).Y))
+        Next
+        Dim myPen As System.Drawing.Pen = inDP.GetPen()
+        inPaper.DrawLines(myPen, myPts)
+        myPen.Dispose()
+      End Sub
+    End Class
+
+    ''' <summary>
     ''' One symbol or word with an optional superscript and subscript, each given as plain text or
     ''' as a nested equation. When mTextItem is set, it is drawn in place of mText.
     ''' </summary>
@@ -1791,6 +1841,16 @@ Namespace Gr2D
       Private mWidth As Single, mHeight As Single, mAHeight As Single
       Private mTWidth As Single, mBWidth As Single
       Private LineProperty As sDrawProperties
+
+      ''' <summary>
+      ''' inTop over inBottom, placed at (inX, inY); the bar is drawn black.
+      ''' </summary>
+      Public Sub New(inTop As cReportDrawEquationBase, inBottom As cReportDrawEquationBase, inX As Double, inY As Double)
+        MyBase.New(inX, inY)
+        mTop = inTop
+        mBottom = inBottom
+        LineProperty = New sDrawProperties(Color.Black, 1)
+      End Sub
 
       Public Overrides ReadOnly Property Width As Single
         Get
@@ -2082,7 +2142,7 @@ Namespace Gr2D
     '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
     Public Property DrawProperties() As sDrawProperties _
-     Implements iEntity.DrawProperties
+     Implements iGraphicEntity2D.DrawProperties
       Get
         Return DrawProps
       End Get
@@ -2101,7 +2161,7 @@ Namespace Gr2D
       End Set
     End Property
 
-    Public Property DisplayTag() As String Implements iEntity.DisplayTag
+    Public Property DisplayTag() As String Implements iGraphicEntity2D.DisplayTag
       Get
         Return DispTag
       End Get
@@ -2110,7 +2170,7 @@ Namespace Gr2D
       End Set
     End Property
 
-    Public Property IsAlive() As Boolean Implements iEntity.IsAlive
+    Public Property IsAlive() As Boolean Implements iGraphicEntity2D.IsAlive
       Get
         Return Alive
       End Get
@@ -2227,7 +2287,7 @@ Namespace Gr2D
 
     Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics,
     ByVal inViewer As cGraphicViewerGDI) _
-    Implements iEntity.Draw2D
+    Implements iGraphicEntity2D.Draw2D
       With Me
 
         ' if NOT killed or blank 
@@ -2464,7 +2524,7 @@ Namespace Gr2D
     ''' not FitInRect is set.
     ''' </summary>
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) _
-     Implements iEntity.Move
+     Implements iGraphicEntity2D.Move
       Me.Rectangle.Move(inDx, inDy)
       Me.RefPoint.Move(inDx, inDy)
 
@@ -2489,7 +2549,7 @@ Namespace Gr2D
 
     End Sub
 
-    Public Function Duplicate() As cEquationBox Implements iEntity.Duplicate
+    Public Function Duplicate() As cEquationBox
       Dim outbox As New cEquationBox()
 
       With outbox
@@ -2517,7 +2577,7 @@ Namespace Gr2D
     End Function
 
 
-    Public Function GetBounds() As sBounds2D
+    Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
       Return Nothing
     End Function
 
@@ -2543,14 +2603,14 @@ Namespace Gr2D
       Return output
     End Function
 
-    Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iFileIO.ReadFromXML
+    Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements Common.iXMLDataFile.ReadFromXML, iGraphicEntity2D.ReadFromXML
 
     End Sub
 
     ''' <summary>
     ''' Only the angle changes, and the reference point stays where it is.
     ''' </summary>
-    Public Sub Rotate(ByVal inAngle As Double) Implements iEntity.Rotate, iGraphicEntity2D.Rotate
+    Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
       Me.Angle += inAngle
     End Sub
     Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
@@ -2566,7 +2626,7 @@ Namespace Gr2D
 
     Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D,
                                      ByVal inKeepAspect As Boolean) _
-     Implements iEntity.ScaleToFitInRectangle
+     Implements iGraphicEntity2D.ScaleToFitInRectangle
     End Sub
 
     ''' <summary>
@@ -2574,7 +2634,7 @@ Namespace Gr2D
     ''' stored centre, so it follows the last drawn position.
     ''' </summary>
     Public Function SelectAtPoint(ByVal inX As Double,
-   ByVal inY As Double) As Boolean
+   ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
       ' Create Polygon from present rectangle param
       Dim xmin As Double, ymin As Double, wid As Double, hei As Double
       With Me.DrawnRect
@@ -2596,11 +2656,11 @@ Namespace Gr2D
     End Function
 
     Public Function SelectInRectangle(ByVal inRect As cRectangle2D) _
-     As Boolean Implements iEntity.SelectInRectangle
+     As Boolean Implements iGraphicEntity2D.SelectInRectangle
       Return Me.RefPoint.SelectInRectangle(inRect)
     End Function
 
-    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iEntity.UpdateBounds
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
       ' Both coordinates must be non-zero for the box to add to the bounds.
       If Me.RefPoint.X <> 0 And Me.RefPoint.Y <> 0 Then
         Me.RefPoint.UpdateBounds(inBound)
@@ -2610,7 +2670,7 @@ Namespace Gr2D
     End Sub
 
     Public Sub WriteToXML(ByRef inFile As cXMLFile,
-                          ByVal inTabs As Integer) Implements iFileIO.WriteToXML
+                          ByVal inTabs As Integer) Implements Common.iXMLDataFile.WriteToXML, iGraphicEntity2D.WriteToXML
       ' Properties
       '   TextID String
       '   Label1 String
@@ -2672,11 +2732,11 @@ Namespace Gr2D
     End Sub
 
     Public Function ReadFromGraphicFile(inGRF As cGraphicFileReader) As FunctionResponse _
-    Implements iFileIO.ReadFromGraphicFile
+    Implements iGraphicEntity2D.ReadFromGraphicFile
       Return FunctionResponse.None
     End Function
     Public Function WriteToGraphicFile(inGRF As cGraphicFileWriter) As FunctionResponse _
-    Implements iFileIO.WriteToGraphicFile
+    Implements iGraphicEntity2D.WriteToGraphicFile
       Return FunctionResponse.None
     End Function
 
@@ -2687,7 +2747,7 @@ Namespace Gr2D
     ''' Rotates first and then moves. AlignFromLineToOrigin does the same steps in reverse order
     ''' with opposite signs, so one undoes the other.
     ''' </summary>
-    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iEntity.AlignFromOriginToLine
+    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
       ' Align via rotation
       Rotate(-inLine.AngleDeg)
       ' then move to point1
@@ -2695,7 +2755,7 @@ Namespace Gr2D
 
     End Sub
 
-    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iEntity.AlignFromLineToOrigin
+    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
       ' move to origin1
       Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
       ' then rotate
@@ -2707,17 +2767,17 @@ Namespace Gr2D
 #Region " iEntity Interface BoundingBox and Clip Methods (Empty) "
 
     Public Sub Clip(ByVal inBounds As sBounds2D,
-   ByVal inRetain As ClipReturnTypes) Implements iEntity.Clip
+   ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
       ' No clip for ShapeTo Shape
     End Sub
 
     Public Sub Clip(ByVal inPg As cPolygon2D,
-   ByVal inRetain As ClipReturnTypes) Implements iEntity.Clip
+   ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
       ' No clip for ShapeTo Shape
     End Sub
 
     Public Sub Clip(ByVal inRect As cRectangle2D,
-   ByVal inRetain As ClipReturnTypes) Implements iEntity.Clip
+   ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
       ' No clip for ShapeTo Shape
     End Sub
 
@@ -2725,16 +2785,16 @@ Namespace Gr2D
 #Region " iEntity Interface Public Functions (rare)"
 
     Public Function EntityType() _
-     As String Implements iEntity.EntityType
+     As String Implements iGraphicEntity2D.EntityType
       Return (GrEntityTypes.sTextBox.ToString)
     End Function
 
     Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes) _
-     Implements iEntity.FlipAboutAxis
+     Implements iGraphicEntity2D.FlipAboutAxis
     End Sub
 
     Public Sub FlipAboutLine(ByVal inLine As cLine2D) _
-     Implements iEntity.FlipAboutLine
+     Implements iGraphicEntity2D.FlipAboutLine
     End Sub
 
 #End Region

@@ -232,7 +232,7 @@ Public Class cGRShape2D
     Public Overloads Sub UpdateBounds(ByRef inBound As sBounds2D, Optional ByVal ReCompute As Boolean = True)
         Dim Cnt As Integer = myPgs.Count
         For i As Integer = 1 To Cnt
-            myPgs.Polygons.Item(i).UpdateBounds(inBound)
+            myPgs.Polygons(i).UpdateBounds(inBound)
         Next
         For j As Integer = 0 To myEnts.Count - 1
             myEnts.Item(j).UpdateBounds(inBound)

@@ -10,7 +10,7 @@ Namespace Gr2D
     ''' Grasshopper Callout Entity With Extents and no arrow making it suitable for extent arrows
     ''' </summary>
     <cClassIDAttribute("ff062a30-28bc-4985-8c52-6357ef9751db")> _
-    <TypeConverter(GetType(PropertyNameSorter))> _
+    <TypeConverter(GetType(cGrEntCOExtents.PropertyNameSorter))> _
     Public Class cGrEntCOExtents
 
         Inherits cGrEntCOTextPointer
@@ -113,7 +113,7 @@ Namespace Gr2D
         ''' </summary>
         ''' <param name="inPaper"></param>
         ''' <param name="inViewer"></param>
-        Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As LorvoLix.Common.cGraphicViewerGDI)
+        Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As LorvoLix.Gr2D.cGraphicViewerGDI)
             myCO.Draw2D(inPaper, inViewer)
             If Selected Then
                 ' The text box is shown for moving as well as editing. Editable is set on its own
@@ -203,7 +203,7 @@ Namespace Gr2D
     ''' Grasshopper Callout Entity With Extents and no arrow making it suitable for extent arrows
     ''' </summary>
     <cClassIDAttribute("cdb62d79-137c-46d4-a1ff-573e36a48064")> _
-    <TypeConverter(GetType(PropertyNameSorter))> _
+    <TypeConverter(GetType(cGrEntCOExtentWithDots.PropertyNameSorter))> _
     Public Class cGrEntCOExtentWithDots
 
         Inherits cGrEntCOTextPointer
@@ -339,7 +339,7 @@ Namespace Gr2D
         ''' </summary>
         ''' <param name="inPaper"></param>
         ''' <param name="inViewer"></param>
-        Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As LorvoLix.Common.cGraphicViewerGDI)
+        Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As LorvoLix.Gr2D.cGraphicViewerGDI)
             myCO.Draw2D(inPaper, inViewer)
             If Selected Then
                 ' Editable is set apart from Selected so movable but read-only text is still

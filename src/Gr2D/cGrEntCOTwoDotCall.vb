@@ -8,7 +8,7 @@ Namespace Gr2D
     ''' Grasshopper Callout Entity With Extents and no arrow making it suitable for extent arrows
     ''' </summary>
     <cClassIDAttribute("d16f57bb-7ab7-4d3d-b38c-b6f556f32fb1")> _
-    <TypeConverter(GetType(PropertyNameSorter))> _
+    <TypeConverter(GetType(cGrEntCOTwoDotCall.PropertyNameSorter))> _
     Public Class cGrEntCOTwoDotCall
         Inherits cGrEntCOTextPointer
 
@@ -151,7 +151,7 @@ Namespace Gr2D
         ''' </summary>
         ''' <param name="inPaper"></param>
         ''' <param name="inViewer"></param>
-        Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As LorvoLix.Common.cGraphicViewerGDI)
+        Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As LorvoLix.Gr2D.cGraphicViewerGDI)
             Dim xyz As New cLine2D(Me.myCO.Points(3), Me.myCO.Points(4))
             If myAutoDim Then
                 ' The label is the base-line length times myScaleFact, formatted by myDimType. A

@@ -862,7 +862,7 @@ Public Class cGrEntCurveBezier4
         Dim outval As New cPolygons2D(1)
         Dim lines As cPolyLines2D = GetPolylines()
         ' The flattened curve points form the polygon outline.
-        outval.Item(1) = New cPolygon2D(lines.Item(1).Points.Points)
+        outval(1) = New cPolygon2D(lines(1).Points.Points)
         Return outval
     End Function
 

@@ -212,7 +212,7 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
     '-----------------------------------------------------------------------------------------------------------------------
     '-----------------------------------------------------------------------------------------------------------------------
     '-----------------------------------------------------------------------------------------------------------------------
-    Public Overrides Function GetPolygons() As ZENLELIXCommon.cPolygons2d
+    Public Overrides Function GetPolygons() As cPolygons2D
         Dim myArc2D As New cCircle2D(myR, myX0, myY0)
         Dim myPoly As New cPolygon2D(myArc2D, 31)
         ' Returns the circle as the single entry of a one-based collection.

@@ -323,14 +323,14 @@ Namespace Gr2D
                         mySize.Height = CInt(ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPair, "H", 24))
                     Case "Location"
                         attrsPair = inFile.AttributesPairString()
-                        myLocation.X = CInt(ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPair, "X"))
-                        myLocation.Y = CInt(ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPair, "Y"))
+                        myLocation.X = CInt(ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPair, "X", 0))
+                        myLocation.Y = CInt(ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPair, "Y", 0))
                     Case "Rectangle"
                         attrsPairRects = inFile.AttributesPairString()
-                        myX0 = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "X1")
-                        myY0 = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "Y1")
-                        myW = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "W")
-                        myH = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "H")
+                        myX0 = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "X1", 0)
+                        myY0 = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "Y1", 0)
+                        myW = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "W", 0)
+                        myH = ZENLELIX.LorvoLix.Common.cXMLFile.FindDblAttrFromPairList(attrsPairRects, "H", 0)
                         ' The mesh is rebuilt as soon as the rectangle is read so it matches the
                         ' loaded bounds.
                         MyBase.GenerateMesh()

@@ -75,6 +75,19 @@ Namespace Gr2D
 
         End Sub
 
+        ''' <summary>
+        ''' A table entity on a new cTextTable of inRows by inCols cells filling (inX0, inY0, inW, inH);
+        ''' inBorder, inVGrid and inHGrid switch the border and grid lines, inAllCap shows the text in capitals.
+        ''' </summary>
+        Public Sub New(ByVal inX0 As Double, ByVal inY0 As Double, ByVal inW As Double, ByVal inH As Double,
+                       ByVal inRows As Integer, ByVal inCols As Integer,
+                       ByVal inBorder As Boolean, ByVal inVGrid As Boolean, ByVal inHGrid As Boolean,
+                       ByVal inBorderCode As String, ByVal inAllCap As Boolean)
+            Me.New(New cTextTable(inX0, inY0, inW, inH, inRows, inCols, inBorder, inVGrid, inHGrid, inBorderCode))
+            Me.myAllCap = inAllCap
+            Me.myTable.AllCap = inAllCap
+        End Sub
+
         Private Function InitializeState() As FunctionResponse
             myTable = New cTextTable
 
@@ -140,7 +153,7 @@ Namespace Gr2D
             Me.myTable.IDName = inVal
             MyBase.IDName = inVal
         End Sub
-        Public Sub DefineColumn(ByVal inID As Integer, ByVal inW As Double, ByVal inCap As String, ByVal inAlign As HorAlignTypes)
+        Public Sub DefineColumn(ByVal inID As Integer, ByVal inW As Double, ByVal inCap As String, Optional ByVal inAlign As HorAlignTypes = HorAlignTypes.Mid)
             Dim nCols As Integer = Me.myTable.Cols.GetUpperBound(0)
             With Me.myTable
                 ' An inID beyond the last column is ignored without error.
@@ -152,6 +165,24 @@ Namespace Gr2D
                 End If
             End With
 
+        End Sub
+        ''' <summary>
+        ''' Sets the height, vertical alignment and fill of row inID and the texts of its cells, from
+        ''' column 1 on. A row beyond the last row is ignored, and texts beyond the last column are dropped.
+        ''' </summary>
+        Public Sub DefineRow(ByVal inID As Integer, ByVal inH As Double, ByVal inAlign As VerAlignTypes, ByVal inFilled As Boolean, ByVal ParamArray inTexts() As String)
+            Dim nRows As Integer = Me.myTable.Rows.GetUpperBound(0)
+            Dim nCols As Integer = Me.myTable.Cols.GetUpperBound(0)
+            With Me.myTable
+                If inID <= nRows Then
+                    .Rows(inID).Height = inH
+                    .Rows(inID).Align = inAlign
+                    .Rows(inID).Filled = inFilled
+                    For iC As Integer = 0 To inTexts.GetUpperBound(0)
+                        If iC + 1 <= nCols Then .Cells(inID, iC + 1).Text = inTexts(iC)
+                    Next
+                End If
+            End With
         End Sub
         ''' <summary>
         ''' The row and column arguments are grid-line indexes into myRowY and myColX. To cover cell
@@ -433,12 +464,15 @@ Namespace Gr2D
         End Property
 
         ''' <summary>
-        ''' Read-only by position. The string overload reads and writes by cell IDName.
+        ''' The text of the cell at (inRow, inCol). The string overload reads and writes by cell IDName.
         ''' </summary>
-        Default Public ReadOnly Property CellText(ByVal inRow As Integer, ByVal inCol As Integer) As String
+        Default Public Property CellText(ByVal inRow As Integer, ByVal inCol As Integer) As String
             Get
                 Return Me.myTable.Cells(inRow, inCol).Text
             End Get
+            Set(ByVal Value As String)
+                Me.myTable.Cells(inRow, inCol).Text = Value
+            End Set
         End Property
         Default Public Property CellText(ByVal inIDName As String) As String
             Get

@@ -133,7 +133,7 @@ Namespace Gr2D
       ' Scale Field
       aTab = Me.Tables.AddNew(0.0, 0.0, aTW, 0.3, 1, 2, 0)
       With aTab
-        .Item(1, 1) = "Scale"
+        .CellText(1, 1) = "Scale"
         .BorderFormat = New sDrawProperties(Drawing.Color.Black, 1)
         .SetTransformsLocal(xT, aY, 0, aW, aH)
         .SetIDName("Scale")
@@ -296,8 +296,8 @@ Namespace Gr2D
         ' larger font.
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Client")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Consultant")
-        .Item(2, 1) = "Example Engineering Ltd."
-        .Item(4, 1) = "Example Engineering Ltd."
+        .CellText(2, 1) = "Example Engineering Ltd."
+        .CellText(4, 1) = "Example Engineering Ltd."
         .CellIDName(2, 1) = "Client"
         .CellIDName(4, 1) = "Consultant"
         .SetRowFormat(2, Drawing.Color.Black, Drawing.Color.White, 16.0)
@@ -328,8 +328,8 @@ Namespace Gr2D
         .BorderFormat = New sDrawProperties(Drawing.Color.Black, 2)
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Project")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Structure")
-        .Item(2, 1) = "ZENLELIX Detailer "
-        .Item(4, 1) = "Slab and Beams"
+        .CellText(2, 1) = "ZENLELIX Detailer "
+        .CellText(4, 1) = "Slab and Beams"
         .CellIDName(2, 1) = "Project"
         .CellIDName(4, 1) = "Structure"
         .SetRowFormat(2, Drawing.Color.Black, Drawing.Color.White, 16.0)
@@ -397,8 +397,8 @@ Namespace Gr2D
         .BorderFormat = New sDrawProperties(Drawing.Color.Black, 2)
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Client")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Consultant")
-        .Item(2, 1) = "Example Engineering Ltd."
-        .Item(4, 1) = "Example Engineering Ltd."
+        .CellText(2, 1) = "Example Engineering Ltd."
+        .CellText(4, 1) = "Example Engineering Ltd."
         .CellIDName(2, 1) = "Client"
         .CellIDName(4, 1) = "Consultant"
         .SetRowFormat(2, Drawing.Color.Black, Drawing.Color.White, 16.0)
@@ -414,8 +414,8 @@ Namespace Gr2D
         .BorderFormat = New sDrawProperties(Drawing.Color.Black, 2)
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Project")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Structure")
-        .Item(2, 1) = "ZENLELIX Detailer "
-        .Item(4, 1) = "Slab and Beams"
+        .CellText(2, 1) = "ZENLELIX Detailer "
+        .CellText(4, 1) = "Slab and Beams"
         .CellIDName(2, 1) = "Project"
         .CellIDName(4, 1) = "Structure"
         .SetRowFormat(2, Drawing.Color.Black, Drawing.Color.White, 16.0)
@@ -669,8 +669,8 @@ Namespace Gr2D
         .BorderFormat = New sDrawProperties(Drawing.Color.Black, 2)
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Project")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Title")
-        .Item(2, 1) = "Section Designer"
-        .Item(4, 1) = "Section Sect1"
+        .CellText(2, 1) = "Section Designer"
+        .CellText(4, 1) = "Section Sect1"
         .CellIDName(2, 1) = "Project"
         .CellIDName(4, 1) = "Title"
         ' The caption rows use a smaller font than the value rows below them.
@@ -757,8 +757,8 @@ Namespace Gr2D
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Client")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Consultant")
 
-        .Item(2, 1) = "Example Engineering Ltd."
-        .Item(4, 1) = "Example Engineering Ltd."
+        .CellText(2, 1) = "Example Engineering Ltd."
+        .CellText(4, 1) = "Example Engineering Ltd."
 
         .CellIDName(2, 1) = "Client"
         .CellIDName(4, 1) = "Consultant"
@@ -778,8 +778,8 @@ Namespace Gr2D
         .DefineRow(1, 0.5, VerAlignTypes.Mid, True, "Project")
         .DefineRow(3, 0.5, VerAlignTypes.Mid, True, "Title")
 
-        .Item(2, 1) = "ZENLELIX Detailer "
-        .Item(4, 1) = "Slab and Beams"
+        .CellText(2, 1) = "ZENLELIX Detailer "
+        .CellText(4, 1) = "Slab and Beams"
 
         .CellIDName(2, 1) = "Project"
         .CellIDName(4, 1) = "Title"
@@ -831,7 +831,7 @@ Namespace Gr2D
     Private Function GetCellText(ByVal inTabID As String, ByVal inRow As Integer, ByVal inCol As Integer) As String
       Dim aRW As cGrEntTable = Me.GetTableForID(inTabID)
       If Not aRW Is Nothing Then
-        Return aRW.Item(inRow, inCol)
+        Return aRW.CellText(inRow, inCol)
       Else
         Return ""
       End If
@@ -844,7 +844,7 @@ Namespace Gr2D
                                  ByVal inVal As String) As FunctionResponse
       Dim aRW As cGrEntTable = Me.GetTableForID(inTabID)
       If Not aRW Is Nothing Then
-        aRW.Item(inRow, inCol) = inVal
+        aRW.CellText(inRow, inCol) = inVal
         Return FunctionResponse.OK
       Else
         Return FunctionResponse.NotOK

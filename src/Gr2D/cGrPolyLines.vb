@@ -267,7 +267,7 @@ Public Class cGrEntPolygon
     Public Overrides Sub Offset(inOffset As Double, inPt As sPoint2D)
         ' The sign of inOffset is ignored. A point inside the polygon shrinks it by the offset
         ' size, and a point outside grows it.
-        If myPgs.Item(1).CheckPointInside(inPt) Then
+        If myPgs(1).CheckPointInside(inPt) Then
             myPgs.Polygons(1).Expand(-Math.Abs(inOffset))
         Else
             myPgs.Polygons(1).Expand(Math.Abs(inOffset))
@@ -303,12 +303,12 @@ Public Class cGrEntPolygon
 
         ' Count - 1 is the number of edges between consecutive points. The first edge within pick
         ' tolerance of inPt takes the new point, and later edges are not tested.
-        Dim numPts As Integer = myPgs.Item(1).Points.Count - 1
+        Dim numPts As Integer = myPgs(1).Points.Count - 1
         Dim At1 As cLine2D
         Dim myDist As Double
         Dim didInsert As Boolean = False
         For pI As Integer = 1 To numPts
-            At1 = New cLine2D(myPgs.Item(1).Points(pI), myPgs.Item(1).Points(pI + 1))
+            At1 = New cLine2D(myPgs(1).Points(pI), myPgs(1).Points(pI + 1))
             myDist = inPt.DistanceFromLine(At1)
             If myDist <= Common.xApp.App.Tol.MousePickModel Then
                 myPgs.Polygons(1).Points.InsertPoint(inPt, pI)
@@ -329,13 +329,13 @@ Public Class cGrEntPolygon
     Public Function RemovePoint(inPt As sPoint2D) As Boolean Implements Common.IPointPattern.RemovePoint
 
         Dim didRemove As Boolean = False
-        Dim numPts As Integer = myPgs.Item(1).Points.Count - 1
+        Dim numPts As Integer = myPgs(1).Points.Count - 1
         Dim myDist As Double
         ' With fewer than five stored points, nothing is removed. The last stored point is never
         ' tested, and only the first point within tolerance is removed.
         If numPts > 3 Then
             For pI As Integer = 1 To numPts
-                myDist = inPt.DistanceFromPoint(myPgs.Item(1).Points(pI))
+                myDist = inPt.DistanceFromPoint(myPgs(1).Points(pI))
                 If myDist <= Common.xApp.App.Tol.MousePickModel Then
                     myPgs.Polygons(1).Points.RemovePoint(pI)
                     didRemove = True
@@ -365,7 +365,7 @@ Public Class cGrEntPolygon
     End Sub
 
     Public Function GetPointsFromPointPattern() As cPoints2D Implements Common.IPointPattern.GetPointsFromPointPattern
-        Return myPointPattern.GeneratePoints(Me.myPgs.Item(1))
+        Return myPointPattern.GeneratePoints(Me.myPgs(1))
     End Function
 End Class
 ''' <summary>

@@ -139,7 +139,7 @@ Namespace Gr2D
       End If
 
       'Draw caption
-      If ShowCaption Then inViewer.DrawTextAlongLine(inPaper:=inPaper, inStr:=Caption, inDrawProps:=myTextProps, inLin:=inLin)
+      If ShowCaption Then inViewer.DrawTextAlongLine(inPaper:=inPaper, inText:=Caption, inTProps:=myTextProps, inLine:=inLin)
 
       ' Keep the reference point at the midpoint. For example, (0,0)-(4,2) gives (2,1).
       Dim x As cLine2D = myLin

@@ -37,14 +37,17 @@ Public Class cGraphicEntity
     ''' The argument goes to the base constructor as a cGraphicObject. None of this class's
     ''' collections are set here.
     ''' </summary>
+    Public Sub New()
+        MyBase.New()
+    End Sub
     Public Sub New(ByVal value As cGraphicEntity)
         MyBase.New(CType(value, cGraphicObject))
     End Sub
     ''' <summary>
-    ''' Creates empty line, polygon and polyline collections. myPoints is not created here and must
-    ''' be assigned before drawing, picking or transforming.
+    ''' Creates empty point, line, polygon and polyline collections.
     ''' </summary>
     Public Sub InitializeMesh()
+        myPoints = New cPoints2D(0)
         myLines = New cLines2D(0)
         myPgs = New cPolygons2D(0)
         myPLs = New cPolyLines2D(0)

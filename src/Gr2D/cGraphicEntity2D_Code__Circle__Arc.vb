@@ -14,7 +14,7 @@ Namespace Gr2D
 
 <cClassIDAttribute("cd4840ce-87ca-486c-8359-e5edeabb953d")>
 Partial Public Class cCircle2D
-    Implements iGraphicEntity2D
+    Implements iGraphicEntity2D, IComparable
 
     ''' <summary>
     ''' P0 is the centre and Rad the radius, as Draw2D and GetPoints use them.
@@ -32,7 +32,15 @@ Partial Public Class cCircle2D
         Me.New(True)
         Rad = inR
     End Sub
-    Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iSelectableEntity2D.Draw2D
+    ''' <summary>
+    ''' A circle of radius inR centred at (inX0, inY0).
+    ''' </summary>
+    Public Sub New(ByVal inR As Double, ByVal inX0 As Double, ByVal inY0 As Double)
+        Me.New(True)
+        Rad = inR
+        P0 = New sPoint2D(inX0, inY0)
+    End Sub
+    Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
         Dim myGDIPen As System.Drawing.Pen = DrawProps.GetPen
         Dim myGDIBrush As System.Drawing.Brush
         Dim DrawnRect As System.Drawing.RectangleF
@@ -112,7 +120,7 @@ Partial Public Class cCircle2D
         GetPoints = Pts
 
     End Function
-    Function CompareTo(ByVal obj As Object) As Integer Implements iGraphicEntity2D.CompareTo
+    Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
     End Function
 
     Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
@@ -234,7 +242,7 @@ End Class
 
 <cClassIDAttribute("1958d375-0cdf-4e95-b4fe-cb07505fa042")>
 Partial Public Class cCircularArc
-    Implements iGraphicEntity2D
+    Implements iGraphicEntity2D, IComparable
     Implements IFileIO
 
     ''' <summary>
@@ -281,11 +289,11 @@ Partial Public Class cCircularArc
 
     End Sub
 
-    Function Initialize() As Boolean
+    Function Initialize() As Boolean Implements IFileIO.Initialize
         Return True
     End Function
 
-    Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iSelectableEntity2D.Draw2D
+    Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
 
         Dim DrawnRect As Rectangle
         Dim Drawprops As sDrawProperties
@@ -1054,7 +1062,7 @@ Partial Public Class cCircularArc
     Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
         EntityType = ""
     End Function
-    Public Function CompareTo(obj As Object) As Integer Implements iGraphicEntity2D.CompareTo
+    Public Function CompareTo(obj As Object) As Integer Implements IComparable.CompareTo
 
     End Function
     ''' <summary>

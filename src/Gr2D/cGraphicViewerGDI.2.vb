@@ -86,10 +86,10 @@ Partial Public Class cGraphicViewerGDI
     End Property
     Public Property ComboBox2 As ComboBox
         Get
-            Return myComboBox1
+            Return myComboBox2
         End Get
         Set(value As ComboBox)
-            myComboBox1 = value
+            myComboBox2 = value
         End Set
     End Property
 
@@ -262,9 +262,9 @@ Partial Public Class cGraphicViewerGDI
             Me.GenerateSnapEntities()
 
             Select Case myDrawMode
-                Case GrViewerModes.Pan
+                Case GrViewerModes.Pan, GrViewerModes.MovePan
                     Me.SetPanCursor()
-                Case GrViewerModes.ZoomWindow
+                Case GrViewerModes.ZoomWindow, GrViewerModes.ZoomDiagonalBox
                     Me.SetZoomWindowCursor()
                 Case GrViewerModes.DrawPoint
                     Me.myPic.Cursor = Cursors.Cross
@@ -460,7 +460,9 @@ Partial Public Class cGraphicViewerGDI
             Return mySnapDist
         End Get
         Set(value As Double)
+            ' A distance set by the host is kept: the refresh no longer recomputes it.
             mySnapDist = value
+            myAutoSnapDist = False
         End Set
     End Property
 

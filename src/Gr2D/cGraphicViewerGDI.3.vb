@@ -87,7 +87,7 @@ Namespace Gr2D
 
                                     myModel.AllowMultiSelect = myAllowMultiSelect
                                     'Check to see if we are resizing
-                                    If (myKeyDown And myKeyEventArgs.Shift) Or myUseMultiSelctWithoutShift Then
+                                    If (myKeyDown AndAlso myKeyEventArgs.Shift) Or myUseMultiSelctWithoutShift Then
                                         myModel.SelectAtSizingHandles(XRaw, YRaw)
                                         ' This must be reset here, otherwise the next drag would
                                         ' not be treated as the start of a move.
@@ -225,12 +225,13 @@ Namespace Gr2D
                             End If
 
                             AddToMouseTrack(myCurrMouse.Down)
-                        Case GrViewerModes.DrawText
+                        Case GrViewerModes.DrawText, GrViewerModes.DrawObject
                             'the ene end mode here is set to ThreeClick
                             If Not myContDrawActive Then
                                 'This is the first point
                                 Select Case myObjDrawEnd
-                                    Case GrDrawEndModes.TwoClick, GrDrawEndModes.Free ' pt like single pt objects
+                                    Case GrDrawEndModes.TwoClick, GrDrawEndModes.Free, GrDrawEndModes.OneClick, _
+                                         GrDrawEndModes.TwoEndedByPoints, GrDrawEndModes.SingleClick_PreviewEnd ' pt like single pt objects
                                         'This is the first point
                                         ClearMouseTrack()
                                         ' Each text click adds the point twice. The second copy is
@@ -287,6 +288,7 @@ Namespace Gr2D
                         Case GrViewerModes.Selecting, GrViewerModes.ObjectEdit
                             'change to center mouse pan
                             SetPanCursor()
+                            myModeBeforeMiddlePan = myDrawMode
                             myDrawMode = GrViewerModes.MovePan
                     End Select
             End Select
@@ -405,7 +407,7 @@ ErrLabel:
                                 End If
                             Case GrViewerModes.ZoomIn, GrViewerModes.ZoomOut
 
-                            Case GrViewerModes.DrawText
+                            Case GrViewerModes.DrawText, GrViewerModes.DrawObject
                                 'draw end by mouse
                                 Select Case myObjDrawEnd
                                     Case GrDrawEndModes.TwoClick, GrDrawEndModes.Free
@@ -589,7 +591,7 @@ ErrLabel:
                             UpdateDrawControlForm() 'send msg
                         End If
 
-                    Case GrViewerModes.DrawText
+                    Case GrViewerModes.DrawText, GrViewerModes.DrawObject
                         'do nothing, the textbox is already updated and the trackbox has all but last pint which will come from being sent .2
                         ModifyMouseTrackForSnappedCords(myMouseTrack.Count, myCurrMouse.Move.X, myCurrMouse.Move.Y)
                         DrawObjectbyMouseNPoints(False)

@@ -186,6 +186,7 @@ Partial Public Class cGraphicViewerGDI
                         Else
                             RaiseEvent DrawCancelled(Me, DrawMode)
                         End If
+                        myContDrawActive = False
 
                     Case BasicDrawModes.DrawInactive
                         RaiseEvent DrawCancelled(Me, DrawMode)
@@ -195,7 +196,7 @@ Partial Public Class cGraphicViewerGDI
                         RefreshDisplay()
                         SetCursorType(GrCursorTypes.DefaultType)
 
-                    Case BasicDrawModes.DrawNPoints
+                    Case BasicDrawModes.DrawNPoints, BasicDrawModes.DrawObject
                         If Not (myMouseTrack.Points Is Nothing) Then
                             LastIndex = myMouseTrack.Points.GetUpperBound(0)
                             ' Drops the last, still-moving point when more than two points exist,
@@ -209,7 +210,7 @@ Partial Public Class cGraphicViewerGDI
 
                     Case Else
                         If myDrawMode = GrViewerModes.MovePan Then
-                            DrawMode = GrViewerModes.SelectGen
+                            DrawMode = GrViewerModes.ObjectEdit
                         Else
                         End If
                 End Select
@@ -244,13 +245,16 @@ Partial Public Class cGraphicViewerGDI
             GrViewerModes.DrawBox,
             GrViewerModes.DrawCircle,
             GrViewerModes.DrawCircleCenRad,
-            GrViewerModes.Snapshot
+            GrViewerModes.Snapshot,
+            GrViewerModes.DrawArbPoly, GrViewerModes.DrawArbPolyline, GrViewerModes.DrawRectangle,
+            GrViewerModes.DrawAngledRectangle, GrViewerModes.DrawCurve, GrViewerModes.DrawCircle2Point,
+            GrViewerModes.DrawCircle3Point, GrViewerModes.DrawDimLine3Point, GrViewerModes.Draw3PointArc
 
                 myContDrawActive = False
                 RaiseEvent DrawEnded(Me, myMouseTrack)
                 myMouseTrack.Clear()
 
-            Case GrViewerModes.Text
+            Case GrViewerModes.Text, GrViewerModes.DrawText, GrViewerModes.DrawObject
                 CheckAndTerminateObjectDrawByEnter()
 
             Case Else
@@ -484,7 +488,7 @@ Partial Public Class cGraphicViewerGDI
                 myTempBounds.MinX = -myProjectedBounds.Width / 2
                 myTempBounds.MaxX = myTempBounds.Width / 2
                 myTempBounds.MaxY = myProjectedBounds.MaxY
-                myTempBounds.MinX = myTempBounds.MaxY - myProjectedBounds.Height * 0.1
+                myTempBounds.MinY = myTempBounds.MaxY - myProjectedBounds.Height * 0.1
                 myOldBounds = myViewBounds
                 myViewBounds = myTempBounds
                 RefreshDisplay()
@@ -708,7 +712,7 @@ Partial Public Class cGraphicViewerGDI
     Private Sub ModifyMouseTrackForSnappedCords(ByVal Index As Integer, ByVal inX As Double, ByVal inY As Double)
         'Added 2/25/2019 version with no snap calculations for input valaues
         If Index > myMouseTrack.Count Then
-            AddToMouseTrack(inX, inY)
+            myMouseTrack.AddNew(inX, inY)
         Else
             myMouseTrack.Points(Index).X = inX
             myMouseTrack.Points(Index).Y = inY

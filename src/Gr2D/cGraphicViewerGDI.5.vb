@@ -100,16 +100,23 @@ Partial Public Class cGraphicViewerGDI
                inY2 = inY1 + Dy * (DistAlongLine / myDist)
             End If
             If myGetPointResp = FunctionResponse.OK Then
-               mySnapAlongAngleLine = New cLine2D(inX1, inY1, inX2, inY2, 0)
+               mySnapAlongAngleLine = New cLine2D(inX1, inY1, inX2, inY2)
                myDrawSnapAngle = True
                GetConstraintCords = FunctionResponse.OK
             End If
          Case GrDrawContraintTypes.Vertical
-            ' Holds Y, so the result runs along the X axis. Horizontal below holds X instead.
-            inY2 = inY1
+            ' Holds X, so the result runs along the Y axis. Horizontal below holds Y instead.
+            inX2 = inX1
             GetConstraintCords = FunctionResponse.OK
          Case GrDrawContraintTypes.Horizontal
-            inX2 = inX1
+            inY2 = inY1
+            GetConstraintCords = FunctionResponse.OK
+         Case GrDrawContraintTypes.X
+            ' The X typed in the constraint data (displayed units), Y from the mouse.
+            inX2 = myDrawConstData.X2 / myDimScale
+            GetConstraintCords = FunctionResponse.OK
+         Case GrDrawContraintTypes.Y
+            inY2 = myDrawConstData.Y2 / myDimScale
             GetConstraintCords = FunctionResponse.OK
          Case GrDrawContraintTypes.VH
             ' Compares signed deltas: Dx = 10, Dy = 2 holds Y, while Dx = -10, Dy = -2 holds X.
@@ -126,7 +133,7 @@ Partial Public Class cGraphicViewerGDI
                inY2 = inY1 + Math.Sign(Dy) * myDist * 0.707
                GetConstraintCords = FunctionResponse.OK
             End If
-         Case GrDrawContraintTypes.DeltaConstraints
+         Case GrDrawContraintTypes.DeltaConstraints, GrDrawContraintTypes.DxDy
             ' Constraint values are in displayed units. Dividing by myDimScale turns them into
             ' drawing units, the reverse of the "L=" labels that multiply by it. myDimScale must
             ' not be zero.
@@ -142,7 +149,7 @@ Partial Public Class cGraphicViewerGDI
                inY2 = inY1 + (Math.Sin(myAngleRad) * myDist)
                GetConstraintCords = FunctionResponse.OK
             End If
-         Case GrDrawContraintTypes.LengthDifferenceAndAngle
+         Case GrDrawContraintTypes.LengthDifferenceAndAngle, GrDrawContraintTypes.Length
             If myDist > App.Tol.MinLength Then
                ' The opposite split: direction comes from the mouse, and length is fixed to the
                ' constraint length.
@@ -150,7 +157,7 @@ Partial Public Class cGraphicViewerGDI
                inY2 = inY1 + ((Dy / myDist) * myDrawConstData.Length / myDimScale)
                GetConstraintCords = FunctionResponse.OK
             End If
-         Case GrDrawContraintTypes.LengthAndAbsAngle 'length and obj angle   -obsolete
+         Case GrDrawContraintTypes.LengthAndAbsAngle, GrDrawContraintTypes.LengthAndAngle 'length and obj angle   -obsolete
             myObjAng = DegToRad(myDrawConstData.Angle)
             ' Ignores the mouse entirely; both angle and length come from the constraint data.
             inX2 = inX1 + Math.Cos(myObjAng) * myDrawConstData.Length / myDimScale
@@ -177,12 +184,12 @@ Partial Public Class cGraphicViewerGDI
             ' Runs outside selection mode, or inside it while a model move is active. The first
             ' line within mySnapDist wins, not the nearest, so the order of mySnapLinList decides.
             For i = 1 To mySnapLinList.Count()
-               myDist = CheckPt.DistanceFromLine(mySnapLinList.Item(i))
+               myDist = CheckPt.DistanceFromLine(mySnapLinList(i))
                If myDist <= mySnapDist Then
                   ' Moves the point onto the line at the foot of its perpendicular.
-                  CheckPt = mySnapLinList.Item(i).GetNormalProjectionPoint(CheckPt)
+                  CheckPt = mySnapLinList(i).GetNormalProjectionPoint(CheckPt)
                   myDrawSnapLine = True
-                  mySnapLine = mySnapLinList.Item(i)
+                  mySnapLine = mySnapLinList(i)
                   mySnapLine.DrawProps.LineColor = System.Drawing.Color.Red
                   mySnapLine.DrawProps.LineWidth = 1
                   inX1 = CheckPt.X
@@ -222,15 +229,15 @@ Partial Public Class cGraphicViewerGDI
             Try
                CheckPt = New sPoint2D(inX1, inY1)
                For i = 1 To mySnapLinList.Count()
-                  myDist = CheckPt.DistanceFromLine(mySnapLinList.Item(i))   ''use reg dist - as in snap do the math
+                  myDist = CheckPt.DistanceFromLine(mySnapLinList(i))   ''use reg dist - as in snap do the math
                   If myDist <= mySnapDist Then
                      PrevPt = myMouseTrack.Item(myPrevPtCount) ''use prev pt
                      ' The trigger is the current point lying near the line, but the result is the
                      ' foot of the perpendicular from the previous track point, so the new segment
                      ' from that point meets the line at a right angle.
-                     CheckPt = mySnapLinList.Item(i).GetNormalProjectionPoint(PrevPt)
+                     CheckPt = mySnapLinList(i).GetNormalProjectionPoint(PrevPt)
                      myDrawSnapLine = True
-                     mySnapLine = mySnapLinList.Item(i)
+                     mySnapLine = mySnapLinList(i)
                      mySnapLine.DrawProps.LineColor = System.Drawing.Color.Red
                      mySnapLine.DrawProps.LineWidth = 1
                      inX1 = CheckPt.X
@@ -273,17 +280,17 @@ Partial Public Class cGraphicViewerGDI
                For i = 1 To mySnapLinList.Count()
                   WithCheckLine = New cLine2D(inX1, inY1, inX2, inY2)
                   AngRef = WithCheckLine.AngleDeg
-                  myIntRes = WithCheckLine.CheckIntersectionWithLine(mySnapLinList.Item(i))
+                  myIntRes = WithCheckLine.CheckIntersectionWithLine(mySnapLinList(i))
                   ' Only a segment that CheckIntersectionWithLine reports as parallel is adjusted,
                   ' and the first such line in the list wins.
                   If myIntRes = LineLineChecks.Parallel Then
-                     myAngle1 = mySnapLinList.Item(i).AngleDeg
-                     mySnapLine = mySnapLinList.Item(i)
+                     myAngle1 = mySnapLinList(i).AngleDeg
+                     mySnapLine = mySnapLinList(i)
                      UseOppSide = False
                      dx1 = inX2 - inX1
-                     dx2 = mySnapLinList.Item(i).Pt2.X - mySnapLinList.Item(i).Pt1.X
+                     dx2 = mySnapLinList(i).Pt2.X - mySnapLinList(i).Pt1.X
                      dy1 = inY2 - inY1
-                     dy2 = mySnapLinList.Item(i).Pt2.Y - mySnapLinList.Item(i).Pt1.Y
+                     dy2 = mySnapLinList(i).Pt2.Y - mySnapLinList(i).Pt1.Y
                      ' For a vertical reference line the X signs say nothing, so the Y signs
                      ' decide whether the segment runs with or against the line.
                      If IsEqual(dx2, 0) Then

@@ -11,7 +11,6 @@ Partial Public Class cGraphicViewerGDI
 
 #Region "Attributes"
 
-    Public Property TextBox As System.Windows.Forms.TextBox
 
 #End Region
 

@@ -14,7 +14,6 @@ Partial Public Class cGraphicViewerGDI
 
 #Region " Controls "
 
-    Public WithEvents TextBox As System.Windows.Forms.TextBox
 
 #End Region
 
@@ -488,7 +487,7 @@ Partial Public Class cGraphicViewerGDI
         Select Case inCursorType
             Case GrCursorTypes.DragObject
                 myPic.Cursor = Cursors.SizeAll
-            Case GrCursorTypes.Normal
+            Case GrCursorTypes.Normal, GrCursorTypes.DefaultType
                 myPic.Cursor = Cursors.Default
             Case GrCursorTypes.DrawObject
                 ' Under the ZENLELIX scheme an arrow is shown instead of a cross.
@@ -545,7 +544,7 @@ Partial Public Class cGraphicViewerGDI
                         myMouseTrack.Clear()
                         myContDrawActive = False
                     End If
-                Case GrDrawEndModes.SingleClick_PreviewEnd
+                Case GrDrawEndModes.SingleClick_PreviewEnd, GrDrawEndModes.TwoClick, GrDrawEndModes.Free
                     ModifyMouseTrack(2, e.X, e.Y)
                     DrawObjectbyMouse2Points()
                     ' In single-click mode the draw ends on click 1, otherwise on click 2. In both
@@ -563,6 +562,13 @@ Partial Public Class cGraphicViewerGDI
                             myContDrawActive = False
                         End If
                     End If
+                Case GrDrawEndModes.ThreeClick
+                    ' The click after the third point ends the draw with the points so far.
+                    ModifyMouseTrackForSnappedCords(myMouseTrack.Count, myCurrMouse.Move.X, myCurrMouse.Move.Y)
+                    DrawObjectbyMouseNPoints(False)
+                    RaiseEvent DrawEnded(Me, myMouseTrack)
+                    myMouseTrack.Clear()
+                    myContDrawActive = False
                 Case GrDrawEndModes.NPoints_PreviewEnd
                     ' Only the third click sets point 3 and ends the draw; earlier clicks do
                     ' nothing here.

@@ -20,6 +20,9 @@ Partial Public Class cGraphicViewerGDI
     Private Enum BasicDrawModes
         None
         [Selection]
+        [Select] = [Selection]
+        DrawInactive
+        DrawNPoints
         DrawLine
         DrawPoly
         DrawObject
@@ -88,13 +91,16 @@ Partial Public Class cGraphicViewerGDI
     Private Function GetBasicDrawMode() As BasicDrawModes
         Select Case myDrawMode
             Case GrViewerModes.DrawPolygon, GrViewerModes.DrawRectangle,
-                 GrViewerModes.DrawFixedPolygon, GrViewerModes.DrawPie, GrViewerModes.DrawRegularPolygon
+                 GrViewerModes.DrawFixedPolygon, GrViewerModes.DrawPie, GrViewerModes.DrawRegularPolygon,
+                 GrViewerModes.DrawArbPoly, GrViewerModes.DrawArbPolyline, GrViewerModes.DrawAngledRectangle,
+                 GrViewerModes.DrawCurve, GrViewerModes.DrawCircle2Point, GrViewerModes.DrawCircle3Point,
+                 GrViewerModes.DrawDimLine3Point, GrViewerModes.Draw3PointArc
                 Return BasicDrawModes.DrawPoly
             Case GrViewerModes.DrawLine, GrViewerModes.DrawLineList, GrViewerModes.DrawPolyLine
                 Return BasicDrawModes.DrawLine
             Case GrViewerModes.Pan, GrViewerModes.ZoomA, GrViewerModes.ZoomIn, GrViewerModes.ZoomWindow, GrViewerModes.ZoomOut
                 Return BasicDrawModes.ZoomPan
-            Case GrViewerModes.DrawObject
+            Case GrViewerModes.DrawObject, GrViewerModes.DrawText
                 Return BasicDrawModes.DrawObject
             Case Else
                 Return BasicDrawModes.Selection
@@ -112,7 +118,10 @@ Partial Public Class cGraphicViewerGDI
             Case GrViewerModes.DrawPie, GrViewerModes.DrawPolygon,
                 GrViewerModes.DrawPolyLine, GrViewerModes.DrawLine, GrViewerModes.DrawLineList,
                  GrViewerModes.DrawFixedPolygon, GrViewerModes.DrawRegularPolygon, GrViewerModes.DrawRectangle,
-                 GrViewerModes.DrawTextBox
+                 GrViewerModes.DrawTextBox,
+                 GrViewerModes.DrawArbPoly, GrViewerModes.DrawArbPolyline, GrViewerModes.DrawAngledRectangle,
+                 GrViewerModes.DrawCurve, GrViewerModes.DrawCircle2Point, GrViewerModes.DrawCircle3Point,
+                 GrViewerModes.DrawDimLine3Point, GrViewerModes.Draw3PointArc
                 Return True
             Case Else
                 Return False

@@ -48,7 +48,7 @@ Partial Public Class cGraphicViewerGDI
     Private myFocusTB As TextBox    'Store which textbox has the focus
     ''' <summary>
     ''' Unlike the textboxes, the comboboxes are not WithEvents, so no Handles clause can bind to
-    ''' them. Their events reach this class only through AddHandler.
+    ''' them. The viewer only keeps them for the host (ComboBox1, ComboBox2).
     ''' </summary>
     Private myComboBox1 As ComboBox 'combobox1 is used for temporary coordinate system
     Private myComboBox2 As ComboBox 'combobox2 is used for temporary angle system
@@ -60,7 +60,7 @@ Partial Public Class cGraphicViewerGDI
     Private myBrush As Brush
     Private myImage As Bitmap       'hold the unzoomed image so zoom part of old images does not keep getting bigger and smaller
     ''' <summary>
-    ''' Unset until assigned, so both stay Nothing when myDoubleBuffer is never turned on.
+    ''' Created by Initialize, screen sized, with myDoubleBuffer turned on.
     ''' </summary>
     Private myBM As Bitmap        'double buffering bitmap. Used if myDoubleBuffer is true in refresh view.
     Private myGrBM As Graphics    'double buffering graphic. Used if myDoubleBuffer is true in refresh view.
@@ -168,8 +168,7 @@ Partial Public Class cGraphicViewerGDI
 
     Private myDrawConstData As sDrawConstraintData  'To hold constraint values entered by user while drawing
     ''' <summary>
-    ''' Not created at declaration, so it remains Nothing until a list is assigned elsewhere. Unlike
-    ''' myClipObjects and myHoverList, it cannot be used straight after construction.
+    ''' Not created at declaration but by Initialize, so it can be used straight after construction.
     ''' </summary>
     Private myTempObjList As cGraphicObjects   'To hold temp objects while drawing line.w
 
@@ -187,8 +186,7 @@ Partial Public Class cGraphicViewerGDI
 
     Protected myCurrWin As sViewWindow
     ''' <summary>
-    ''' An unset array, which is Nothing rather than empty, so its Length cannot be read until it is
-    ''' assigned.
+    ''' One slot for each GrCursorTypes value, filled by Initialize through AddCursor.
     ''' </summary>
     Private myCursors() As Cursor
     Private myDefWin As sViewWindow
@@ -206,8 +204,7 @@ Partial Public Class cGraphicViewerGDI
     'real scale = gr to user unit * display scale
     Private myNDigits As Integer = 3   'default number of digits after decimal point for length values
     ''' <summary>
-    ''' Left at its default, this is Color.Empty (IsEmpty is True), which is a different value from
-    ''' Color.Black.
+    ''' Initialize sets White; DrawnImage clears its bitmap with it.
     ''' </summary>
     Private myBackColor As System.Drawing.Color
 
@@ -246,7 +243,7 @@ Partial Public Class cGraphicViewerGDI
     'for snap symbols
     Private mySnapSymbType As eSnapSymbols          'holds the snap symbols chosen in options
     ''' <summary>
-    ''' Defaults to 0 until a size is assigned.
+    ''' In device pixels; Initialize sets 10.
     ''' </summary>
     Private mySnapSymbSize As Double
 

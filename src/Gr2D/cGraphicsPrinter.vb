@@ -86,8 +86,22 @@ Partial Public Class cGraphicsPrinter
         myCurrPageID = 0
         ' PrintPage is raised once per page until HasMorePages is False.
         myDoc.Print()
-        Return Nothing
+        Return FunctionResponse.OK
     End Function
+
+    ''' <summary>
+    ''' The page's margin area stands in for the picture box of the viewer: the transforms fit the
+    ''' model's projected bounds into it, and the drawing is moved to the margin corner. The border
+    ''' is the rectangle of those bounds.
+    ''' </summary>
+    Private Sub SetPrinterPaper(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        If PicBox Is Nothing Then PicBox = New PictureBox
+        PicBox.Size = e.MarginBounds.Size
+        If ViewSettings IsNot Nothing Then myModel.GenerateProjectedView(ViewSettings)
+        ViewBounds = myModel.ProjectedBounds
+        myBorder = New cRectangle2D(ViewBounds.MinX, ViewBounds.MinY, ViewBounds.Width, ViewBounds.Height)
+        e.Graphics.TranslateTransform(e.MarginBounds.Left, e.MarginBounds.Top)
+    End Sub
 
     Private Sub myDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles myDoc.PrintPage
         Dim destGraphics As Graphics = e.Graphics
@@ -117,6 +131,7 @@ Partial Public Class cGraphicsPrinter
             myModel = Me.myReport.Pages.Item(myCurrPageID - 1)
 
             'Set transforms and draw digram 
+            SetPrinterPaper(e)
             SetPaperTransforms()
             myModel.Draw2D(destGraphics, Me)
 
@@ -138,17 +153,18 @@ Partial Public Class cGraphicsPrinter
         End If
 
         'we are printing a drawing
+        SetPrinterPaper(e)
         SetPaperTransforms()
         ' The border is drawn first so the model draws over it.
         myBorder.Draw2D(destGraphics, Me)
         myModel.Draw2D(destGraphics, Me)
 
         ' Only a header that is Alive is drawn, and the same applies to the footer.
-        If myHeader.Alive = True Then
+        If myHeader IsNot Nothing AndAlso myHeader.Alive = True Then
             myHeader.Draw2D(destGraphics, Me)
         End If
 
-        If myFooter.Alive Then
+        If myFooter IsNot Nothing AndAlso myFooter.Alive Then
             myFooter.Draw2D(destGraphics, Me)
         End If
 

@@ -7,7 +7,7 @@ Namespace Gr2D
 
   <cClassID("d76fe40f-fdf0-458b-9b00-8f7c797766d3")> _
   Public Class cGridLine2D
-    Implements iGraphicEntity2D, IFileIO
+    Implements iGraphicEntity2D, IFileIO, IComparable
 
 #Region " Member Vars:"
 
@@ -70,7 +70,7 @@ Namespace Gr2D
 #End Region ' Constructors:
 
 #Region " Functions:"
-    Public Function Initialize() As Boolean
+    Public Function Initialize() As Boolean Implements IFileIO.Initialize
       Return True
     End Function
     ''' <summary>
@@ -297,7 +297,7 @@ Namespace Gr2D
 
     End Sub
 
-    Public Function CompareTo(ByVal obj As Object) As Integer Implements iGraphicEntity2D.CompareTo
+    Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
       Return Nothing
     End Function
 
@@ -310,25 +310,25 @@ Namespace Gr2D
     End Sub
 
 
-    Public Property ArrowEnd() As ZENLELIX.LorvoLix.Common.sArrowHead Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ArrowEnd
+    Public Property ArrowEnd() As ZENLELIX.LorvoLix.Gr2D.sArrowHead Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ArrowEnd
       Get
         Return Nothing
       End Get
-      Set(ByVal Value As ZENLELIX.LorvoLix.Common.sArrowHead)
+      Set(ByVal Value As ZENLELIX.LorvoLix.Gr2D.sArrowHead)
 
       End Set
     End Property
 
-    Public Property ArrowStart() As ZENLELIX.LorvoLix.Common.sArrowHead Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ArrowStart
+    Public Property ArrowStart() As ZENLELIX.LorvoLix.Gr2D.sArrowHead Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ArrowStart
       Get
         Return Nothing
       End Get
-      Set(ByVal Value As ZENLELIX.LorvoLix.Common.sArrowHead)
+      Set(ByVal Value As ZENLELIX.LorvoLix.Gr2D.sArrowHead)
 
       End Set
     End Property
 
-    Public Function ReadFromGraphicFile(ByVal inGRF As ZENLELIX.LorvoLix.Common.cGraphicFileReader) As ZENLELIX.LorvoLix.Common.FunctionResponse Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ReadFromGraphicFile
+    Public Function ReadFromGraphicFile(ByVal inGRF As ZENLELIX.LorvoLix.Gr2D.cGraphicFileReader) As ZENLELIX.LorvoLix.Common.FunctionResponse Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ReadFromGraphicFile
 
     End Function
     Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile
@@ -386,6 +386,55 @@ Namespace Gr2D
 
       xfile = Nothing
 
+    End Sub
+
+    ''' <summary>
+    ''' Reads what WriteToXML writes, up to inEndTag or "/GridLine2D".
+    ''' </summary>
+    Public Sub ReadFromXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inEndTag As String) Implements ZENLELIX.LorvoLix.Gr2D.iGraphicEntity2D.ReadFromXML
+      Dim aL() As String
+      Do Until inFile.EOF()
+        inFile.ReadNextLine()
+        Select Case inFile.TagText
+          Case "IDName"
+            IDName = inFile.ValString
+          Case "Caption"
+            Caption = inFile.ValString
+          Case "Direction"
+            Direction = CType([Enum].Parse(GetType(GridLineDirections), inFile.ValString), GridLineDirections)
+          Case "Cord"
+            Cord = inFile.ValDouble
+          Case "BubbleSize"
+            BubbleSize = inFile.ValDouble
+          Case "BubbleLoc"
+            BubbleLoc = CType([Enum].Parse(GetType(GridBubleLocations), inFile.ValString), GridBubleLocations)
+          Case "GridType"
+            GridType = CType([Enum].Parse(GetType(GridLineTypes), inFile.ValString), GridLineTypes)
+          Case "StartPt"
+            aL = inFile.AttributesPairString
+            StartPt = New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+          Case "EndPt"
+            aL = inFile.AttributesPairString
+            EndPt = New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+          Case "CLine"
+            If CLine Is Nothing Then CLine = New cLine2D
+            CLine.XMLTag = "CLine" : CLine.ReadFromXML(inFile, "/CLine")
+          Case "CLLocal"
+            CLLocal.XMLTag = "CLLocal" : CLLocal.ReadFromXML(inFile, "/CLLocal")
+          Case "CLGlobal"
+            CLGlobal.XMLTag = "CLGlobal" : CLGlobal.ReadFromXML(inFile, "/CLGlobal")
+          Case "Snap"
+            Snap = inFile.ValBool
+          Case "Glue"
+            Glue = inFile.ValBool
+          Case "Selctable"
+            Selctable = inFile.ValBool
+          Case "Deletable"
+            Deletable = inFile.ValBool
+          Case inEndTag, "/GridLine2D"
+            Exit Do
+        End Select
+      Loop
     End Sub
 
 #End Region 'Geometric Functions:
@@ -540,13 +589,13 @@ Namespace Gr2D
       End Set
     End Property
 
-    Public ReadOnly Property CanSkip() As Boolean Implements iGraphicEntity2D.CanSkip
+    Public ReadOnly Property CanSkip() As Boolean Implements IFileIO.CanSkip
       Get
         Return False
       End Get
     End Property
 
-    Public ReadOnly Property ClassID() As String Implements iGraphicEntity2D.ClassID
+    Public ReadOnly Property ClassID() As String Implements IFileIO.ClassID
       Get
 
         Return Me.GetType.ToString

@@ -30,7 +30,7 @@ Namespace Gr2D
       Next
 
     End Sub
-    Public Function Initialize() As Boolean
+    Public Function Initialize() As Boolean Implements IFileIO.Initialize
       Return True
     End Function
 

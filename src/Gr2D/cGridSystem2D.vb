@@ -6,7 +6,7 @@ Namespace Gr2D
 
     <cClassIDAttribute("c3eb65fc-e0ac-47d0-88a7-4851c74497fb")> _
     Partial Public Class cGridSystem2D
-        Implements iGraphicEntity2D, IFileIO
+        Implements iGraphicEntity2D, IFileIO, IComparable
 
 #Region "Variables"
 
@@ -53,7 +53,7 @@ Namespace Gr2D
 #Region "Methods"
 
 
-        Public Function Initialize() As Boolean
+        Public Function Initialize() As Boolean Implements IFileIO.Initialize
             Initialize = True
 
 
@@ -62,7 +62,7 @@ Namespace Gr2D
 
 #Region "Drawing and Updating Methods"
 
-        Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI)
+        Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
             'setup
             Dim i1 As Integer
             Dim i2 As Integer
@@ -77,7 +77,7 @@ Namespace Gr2D
                     ' dimensions end up on top.
                     .myGLs.GridLines(i1).DrawProperties = myDrawProps
                     .myGLs.GridLines(i1).TextProperties = myTextProps
-                    .myGLs.Item(i1).Draw2D(inPaper, inViewer)
+                    .myGLs.GridLine(i1).Draw2D(inPaper, inViewer)
                 Next i1
                 For i1 = 1 To .myLins.Count
                     .myLins.Lines(i1).DrawProperties = myDrawProps
@@ -132,9 +132,9 @@ Namespace Gr2D
 
             cnt = 0
             For i1 = 1 To myGLs.Count
-                If myGLs.Item(i1).Direction = inDir Then
+                If myGLs.GridLine(i1).Direction = inDir Then
                     cnt += 1
-                    tGLs.Item(cnt) = myGLs.Item(i1)
+                    tGLs.GridLine(cnt) = myGLs.GridLine(i1)
                 End If
             Next
 
@@ -152,8 +152,8 @@ Namespace Gr2D
             rGL = New cGridLines2D
 
             For i1 = 1 To myGLs.Count
-                If inB.CheckLineIntersectsOrInside(myGLs.Item(i1).CLGlobal) = True Then
-                    rGL.Add(myGLs.Item(i1))
+                If inB.CheckLineIntersectsOrInside(myGLs.GridLine(i1).CLGlobal) = True Then
+                    rGL.Add(myGLs.GridLine(i1))
                 End If
             Next
 
@@ -183,13 +183,13 @@ Namespace Gr2D
             rGL = New cGridLines2D(numG * 2)
 
             For i1 = 1 To numG
-                If myGLs.Item(i1).GridType = GridLineTypes.Primary Then
+                If myGLs.GridLine(i1).GridType = GridLineTypes.Primary Then
                     If inLine.CheckIntersectionWithLine(myGLs(i1).CLGlobal, pts) = LineLineChecks.Intersect Then
                         ' Each crossing is measured from the start of inLine, so the result is a
                         ' one-dimensional set of X lines along that line.
                         tOP = inLine.Pt1.DistanceFromPoint(pts(1))
                         cnt += 1
-                        rGL(cnt) = New cGridLine2D(myGLs.Item(i1).Caption, GridLineDirections.X, tOP)
+                        rGL(cnt) = New cGridLine2D(myGLs.GridLine(i1).Caption, GridLineDirections.X, tOP)
                         rGL.GridLines(cnt).BubbleLoc = GridBubleLocations.AtEnd
                     End If
                 End If
@@ -243,9 +243,9 @@ Namespace Gr2D
             ' Coordinates come back in grid-line order, unsorted, starting at index 1.
             cnt = 0
             For i1 = 1 To myGLs.Count
-                If myGLs.Item(i1).Direction = inDir Then
+                If myGLs.GridLine(i1).Direction = inDir Then
                     cnt += 1
-                    tGLs(cnt) = myGLs.Item(i1).Cord
+                    tGLs(cnt) = myGLs.GridLine(i1).Cord
                 End If
             Next
 
@@ -331,16 +331,16 @@ Namespace Gr2D
             t2 = 0
 
             For i3 = 1 To myGLs.Count
-                Select Case myGLs.Item(i3).Direction
+                Select Case myGLs.GridLine(i3).Direction
                     Case GridLineDirections.X
-                        Select Case myGLs.Item(i3).BubbleLoc
+                        Select Case myGLs.GridLine(i3).BubbleLoc
                             Case GridBubleLocations.AtStart
                                 numLX += 1
                             Case GridBubleLocations.AtEnd
                                 t2 += 1
                         End Select
                     Case GridLineDirections.Y
-                        Select Case myGLs.Item(i3).BubbleLoc
+                        Select Case myGLs.GridLine(i3).BubbleLoc
                             Case GridBubleLocations.AtStart
                                 numLY += 1
                             Case GridBubleLocations.AtEnd
@@ -399,10 +399,10 @@ Namespace Gr2D
             tXCnt = 0
             tYCnt = 0
             For i3 = 1 To myGLs.Count
-                Select Case myGLs.Item(i3).Direction
+                Select Case myGLs.GridLine(i3).Direction
                     Case GridLineDirections.X
-                        X = myGLs.Item(i3).Cord
-                        Select Case myGLs.Item(i3).GridType
+                        X = myGLs.GridLine(i3).Cord
+                        Select Case myGLs.GridLine(i3).GridType
                             Case GridLineTypes.Primary
                                 tl1 = New cLine2D(X, y1, X, y2)
 
@@ -419,7 +419,7 @@ Namespace Gr2D
                                 myGLs.GridLines(i3).CLGlobal = tl1
 
                                 tXCnt += 1
-                                Xs(tXCnt) = myGLs.Item(i3).Cord
+                                Xs(tXCnt) = myGLs.GridLine(i3).Cord
 
 
                             ' Guide lines get no new geometry here.
@@ -427,8 +427,8 @@ Namespace Gr2D
 
                         End Select
                     Case GridLineDirections.Y
-                        Y = myGLs.Item(i3).Cord
-                        Select Case myGLs.Item(i3).GridType
+                        Y = myGLs.GridLine(i3).Cord
+                        Select Case myGLs.GridLine(i3).GridType
                             Case GridLineTypes.Primary
                                 tl1 = New cLine2D(x1, Y, x2, Y)
 
@@ -445,7 +445,7 @@ Namespace Gr2D
                                 myGLs.GridLines(i3).CLGlobal = tl1
 
                                 tYCnt += 1
-                                Ys(tYCnt) = myGLs.Item(i3).Cord
+                                Ys(tYCnt) = myGLs.GridLine(i3).Cord
 
 
 
@@ -495,7 +495,7 @@ Namespace Gr2D
                         End If
 
                         tdl.Move(TranX, TranY)
-                        myDLs.Item(numL) = tdl
+                        myDLs(numL) = tdl
                     End If
                 Next
 
@@ -519,7 +519,7 @@ Namespace Gr2D
                         End If
 
                         tdl.Move(TranX, TranY)
-                        myDLs.Item(numL) = tdl
+                        myDLs(numL) = tdl
                     End If
 
                 End If
@@ -544,7 +544,7 @@ Namespace Gr2D
                         End If
 
                         tdl.Move(TranX, TranY)
-                        myDLs.Item(numL) = tdl
+                        myDLs(numL) = tdl
                     End If
                 Next
 
@@ -566,7 +566,7 @@ Namespace Gr2D
                         End If
 
                         tdl.Move(TranX, TranY)
-                        myDLs.Item(numL) = tdl
+                        myDLs(numL) = tdl
                     End If
 
                 End If
@@ -581,7 +581,7 @@ Namespace Gr2D
             ' refreshed from the global line as the last step. Guide lines keep whatever global
             ' line they already had.
             For i3 = 1 To myGLs.Count
-                tl1 = myGLs.Item(i3).CLGlobal
+                tl1 = myGLs.GridLine(i3).CLGlobal
                 myGLs.GridLines(i3).CLine = tl1
 
             Next
@@ -647,12 +647,12 @@ Namespace Gr2D
             tXCnt = 0
 
             For i1 = 1 To numG
-                If myGLs.Item(i1).Direction = GridLineDirections.R Then
-                    tMinR = Math.Min(tMinR, myGLs.Item(i1).Cord)
-                    tMaxR = Math.Max(tMaxR, myGLs.Item(i1).Cord)
-                ElseIf myGLs.Item(i1).Direction = GridLineDirections.T Then
+                If myGLs.GridLine(i1).Direction = GridLineDirections.R Then
+                    tMinR = Math.Min(tMinR, myGLs.GridLine(i1).Cord)
+                    tMaxR = Math.Max(tMaxR, myGLs.GridLine(i1).Cord)
+                ElseIf myGLs.GridLine(i1).Direction = GridLineDirections.T Then
                     tXCnt += 1
-                    tXs(tXCnt) = myGLs.Item(i1).Cord
+                    tXs(tXCnt) = myGLs.GridLine(i1).Cord
                 End If
             Next
 
@@ -674,8 +674,8 @@ Namespace Gr2D
             For i2 = 1 To numG
                 ' Each T line is a segment along its angle, running from the smallest radius to
                 ' the largest.
-                If myGLs.Item(i2).Direction = GridLineDirections.T Then
-                    Lct = DegToRad(myGLs.Item(i2).Cord)
+                If myGLs.GridLine(i2).Direction = GridLineDirections.T Then
+                    Lct = DegToRad(myGLs.GridLine(i2).Cord)
 
                     myGLs.GridLines(i2).CLLocal.Pt1.X = tMinR * Math.Cos(Lct)
                     myGLs.GridLines(i2).CLLocal.Pt1.Y = tMinR * Math.Sin(Lct)
@@ -690,7 +690,7 @@ Namespace Gr2D
             ' Additional lines are rebuilt from scratch on every generation, which replaces any
             ' set through SetAddinalLines.
             For i1 = 1 To numG
-                If myGLs.Item(i1).Direction = GridLineDirections.R Then
+                If myGLs.GridLine(i1).Direction = GridLineDirections.R Then
                     ' An R line needs at least two angles. With the bubble at the start, the grid
                     ' line itself is the chord between the first two sorted angles, stretched at
                     ' its start by the left margin. Every later span becomes an additional line.
@@ -794,18 +794,18 @@ Namespace Gr2D
 
         End Function
 
-        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
             ' AlignFromLineToOrigin applies the inverse steps in reverse order.
             Me.Rotate(-inLine.AngleDeg)
             Me.Move(inLine.Pt1.X, inLine.Pt1.Y)
         End Sub
 
-        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
             Me.Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
             Me.Rotate(inRefLine.AngleDeg)
         End Sub
 
-        Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.Move
+        Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements Gr2D.iGraphicEntity2D.Move
             Dim i2 As Integer
             Dim i3 As Integer
             Dim i4 As Integer
@@ -824,7 +824,7 @@ Namespace Gr2D
             Next
         End Sub
 
-        Public Sub Clip(ByVal inBounds As ZENLELIX.LorvoLix.Common.sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.Clip
+        Public Sub Clip(ByVal inBounds As ZENLELIX.LorvoLix.Gr2D.sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements Gr2D.iGraphicEntity2D.Clip
 
         End Sub
 
@@ -836,28 +836,28 @@ Namespace Gr2D
 
         End Sub
 
-        Public Sub FlipAboutAxis(ByVal inAxis As ZENLELIX.LorvoLix.Common.FlipAxisTypes) Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.FlipAboutAxis
+        Public Sub FlipAboutAxis(ByVal inAxis As ZENLELIX.LorvoLix.Common.FlipAxisTypes) Implements Gr2D.iGraphicEntity2D.FlipAboutAxis
 
         End Sub
 
-        Public Sub FlipAboutLine(ByVal inLine As cLine2D)
+        Public Sub FlipAboutLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.FlipAboutLine
 
         End Sub
 
 
-        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
 
         End Sub
 
-        Public Sub Rotate(ByVal inAngle As Double) Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.Rotate
+        Public Sub Rotate(ByVal inAngle As Double) Implements Gr2D.iGraphicEntity2D.Rotate
 
         End Sub
 
-        Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double)
+        Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
 
         End Sub
 
-        Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.Scale
+        Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements Gr2D.iGraphicEntity2D.Scale
             Dim i2 As Integer
             Dim i3 As Integer
             Dim i4 As Integer
@@ -873,19 +873,19 @@ Namespace Gr2D
             Next
         End Sub
 
-        Public Sub ScaleToFitInRectangle(ByVal inRect As ZENLELIX.LorvoLix.Common.cRectangle2D, ByVal inKeepAspect As Boolean) Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.ScaleToFitInRectangle
+        Public Sub ScaleToFitInRectangle(ByVal inRect As ZENLELIX.LorvoLix.Gr2D.cRectangle2D, ByVal inKeepAspect As Boolean) Implements Gr2D.iGraphicEntity2D.ScaleToFitInRectangle
 
         End Sub
 
-        Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.SelectAtPoint
+        Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements Gr2D.iGraphicEntity2D.SelectAtPoint
 
         End Function
 
-        Public Function SelectInRectangle(ByVal inRect As ZENLELIX.LorvoLix.Common.cRectangle2D) As Boolean Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.SelectInRectangle
+        Public Function SelectInRectangle(ByVal inRect As ZENLELIX.LorvoLix.Gr2D.cRectangle2D) As Boolean Implements Gr2D.iGraphicEntity2D.SelectInRectangle
 
         End Function
 
-        Public Function WriteToGraphicFile(ByVal inGRF As ZENLELIX.LorvoLix.Common.cGraphicFileWriter) As ZENLELIX.LorvoLix.Common.FunctionResponse Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.WriteToGraphicFile
+        Public Function WriteToGraphicFile(ByVal inGRF As ZENLELIX.LorvoLix.Gr2D.cGraphicFileWriter) As ZENLELIX.LorvoLix.Common.FunctionResponse Implements Gr2D.iGraphicEntity2D.WriteToGraphicFile
             'setup
             Dim i1 As Integer
             Dim i2 As Integer
@@ -898,7 +898,7 @@ Namespace Gr2D
                 For i1 = 1 To .myGLs.Count
                     .myGLs.GridLines(i1).DrawProperties = myDrawProps
                     .myGLs.GridLines(i1).TextProperties = myTextProps
-                    .myGLs.Item(i1).WriteToGraphicFile(inGRF)
+                    .myGLs.GridLine(i1).WriteToGraphicFile(inGRF)
                 Next i1
                 For i1 = 1 To .myLins.Count
                     .myLins.Lines(i1).DrawProperties = myDrawProps
@@ -921,7 +921,7 @@ Namespace Gr2D
             End With
         End Function
 
-        Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
+        Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntity2D.WriteToXML
             ' An empty tag is replaced by the default and kept for later writes.
             If XMLTag = "" Then XMLTag = "GridSystem2D"
             With inFile
@@ -941,9 +941,49 @@ Namespace Gr2D
 
         End Sub
 
+        ''' <summary>
+        ''' Reads what WriteToXML writes, up to inEndTag or the closing tag.
+        ''' </summary>
+        Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+            Dim aL() As String
+            If XMLTag = "" Then XMLTag = "GridSystem2D"
+            Do Until inFile.EOF()
+                inFile.ReadNextLine()
+                Select Case inFile.TagText
+                    Case "AddDimMargin"
+                        AddDimMargin = inFile.ValBool
+                    Case "AddDimesions"
+                        AddDimesions = inFile.ValBool
+                    Case "ScaleFactor"
+                        myScaleFact = inFile.ValDouble
+                    Case "SysType"
+                        myType = CType([Enum].Parse(GetType(GridSystemTypes), inFile.ValString), GridSystemTypes)
+                    Case "Translation"
+                        aL = inFile.AttributesPairString
+                        myOrigin.Point = New sPoint3Din2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0), cXMLFile.FindDblAttrFromPairList(aL, "Z", 0))
+                    Case "Rotation"
+                        aL = inFile.AttributesPairString
+                        myOrigin.Rot = New sPoint3Din2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0), cXMLFile.FindDblAttrFromPairList(aL, "Z", 0))
+                    Case "Margins"
+                        aL = inFile.AttributesPairString
+                        myMargins = New sMargins2D(cXMLFile.FindDblAttrFromPairList(aL, "Top", 0), cXMLFile.FindDblAttrFromPairList(aL, "Left", 0), _
+                                                   cXMLFile.FindDblAttrFromPairList(aL, "Bot", 0), cXMLFile.FindDblAttrFromPairList(aL, "Right", 0), _
+                                                   cXMLFile.FindBoolAttrFromPairList(aL, "Absolute", True))
+                    Case "GridLines2D"
+                        myGLs.ReadFromXML(inFile, inFile.TagTextEnd)
+                    Case "DimLines"
+                        myDLs.ReadFromXML(inFile, inFile.TagTextEnd)
+                    Case "Lines2D"
+                        myLins.ReadFromXML(inFile, inFile.TagTextEnd)
+                    Case inEndTag, "/" & XMLTag
+                        Exit Do
+                End Select
+            Loop
+        End Sub
 
 
-        Private Function WriteDimensionToGrFile(ByVal inGRF As ZENLELIX.LorvoLix.Common.cGraphicFileWriter, ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As ZENLELIX.LorvoLix.Common.FunctionResponse
+
+        Private Function WriteDimensionToGrFile(ByVal inGRF As ZENLELIX.LorvoLix.Gr2D.cGraphicFileWriter, ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As ZENLELIX.LorvoLix.Common.FunctionResponse
             Dim dim1 As cLine2D
 
             dim1 = New cLine2D(inX1, inY1, inX2, inY2)
@@ -965,7 +1005,7 @@ Namespace Gr2D
             End If
         End Function
 
-        Public Function ReadFromGraphicFile(ByVal inGRF As ZENLELIX.LorvoLix.Common.cGraphicFileReader) As ZENLELIX.LorvoLix.Common.FunctionResponse Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.ReadFromGraphicFile
+        Public Function ReadFromGraphicFile(ByVal inGRF As ZENLELIX.LorvoLix.Gr2D.cGraphicFileReader) As ZENLELIX.LorvoLix.Common.FunctionResponse Implements Gr2D.iGraphicEntity2D.ReadFromGraphicFile
 
         End Function
 
@@ -1028,7 +1068,7 @@ Namespace Gr2D
 #Region "Properties"
 
         '-----------------------------Draw Props-----------------
-        Public Property DrawProperties() As sDrawProperties Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.DrawProperties
+        Public Property DrawProperties() As sDrawProperties Implements Gr2D.iGraphicEntity2D.DrawProperties
             Get
                 Return myDrawProps
             End Get
@@ -1047,7 +1087,7 @@ Namespace Gr2D
         End Property
 
 
-        Public Property DisplayTag() As String Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.DisplayTag
+        Public Property DisplayTag() As String Implements Gr2D.iGraphicEntity2D.DisplayTag
             Get
                 Return myDispTag
             End Get
@@ -1089,7 +1129,7 @@ Namespace Gr2D
 
 #Region "iGraphicEntity2D Procedures"
 
-        Public Property Tag() As String Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.Tag
+        Public Property Tag() As String Implements Gr2D.iGraphicEntity2D.Tag
             Get
                 Return ""
             End Get
@@ -1098,7 +1138,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property Edited() As Boolean Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.Edited
+        Public Property Edited() As Boolean Implements Gr2D.iGraphicEntity2D.Edited
             Get
 
             End Get
@@ -1107,7 +1147,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property ArrowEnd() As sArrowHead Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.ArrowEnd
+        Public Property ArrowEnd() As sArrowHead Implements Gr2D.iGraphicEntity2D.ArrowEnd
             Get
                 Return Nothing
             End Get
@@ -1116,7 +1156,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property ArrowStart() As sArrowHead Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.ArrowStart
+        Public Property ArrowStart() As sArrowHead Implements Gr2D.iGraphicEntity2D.ArrowStart
             Get
                 Return Nothing
             End Get
@@ -1125,7 +1165,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property IsAlive() As Boolean Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.IsAlive
+        Public Property IsAlive() As Boolean Implements Gr2D.iGraphicEntity2D.IsAlive
             Get
 
             End Get
@@ -1134,13 +1174,13 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public ReadOnly Property CanSkip() As Boolean Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.CanSkip
+        Public ReadOnly Property CanSkip() As Boolean Implements IFileIO.CanSkip
             Get
                 Return False
             End Get
         End Property
 
-        Public ReadOnly Property ClassID() As String Implements ZENLELIX.LorvoLix.Common.iGraphicEntity2D.ClassID
+        Public ReadOnly Property ClassID() As String Implements IFileIO.ClassID
             Get
                 ' This uses the runtime type name, not the identifier given in cClassIDAttribute.
                 Return Me.GetType.ToString
@@ -1213,16 +1253,16 @@ Namespace Gr2D
             For i1 = 1 To numLS
                 ' Coordinates at or beyond ±1,000,000 are ignored. A-direction lines add the
                 ' bounds of their own line instead of a coordinate.
-                If myGLs.Item(i1).Cord > -tmax And myGLs.Item(i1).Cord < tmax Then
-                    Select Case myGLs.Item(i1).Direction
+                If myGLs.GridLine(i1).Cord > -tmax And myGLs.GridLine(i1).Cord < tmax Then
+                    Select Case myGLs.GridLine(i1).Direction
                         Case GridLineDirections.X
-                            tB.MinX = Math.Min(tB.MinX, myGLs.Item(i1).Cord)
-                            tB.MaxX = Math.Max(tB.MaxX, myGLs.Item(i1).Cord)
+                            tB.MinX = Math.Min(tB.MinX, myGLs.GridLine(i1).Cord)
+                            tB.MaxX = Math.Max(tB.MaxX, myGLs.GridLine(i1).Cord)
                         Case GridLineDirections.Y
-                            tB.MinY = Math.Min(tB.MinY, myGLs.Item(i1).Cord)
-                            tB.MaxY = Math.Max(tB.MaxY, myGLs.Item(i1).Cord)
+                            tB.MinY = Math.Min(tB.MinY, myGLs.GridLine(i1).Cord)
+                            tB.MaxY = Math.Max(tB.MaxY, myGLs.GridLine(i1).Cord)
                         Case GridLineDirections.A
-                            myGLs.Item(i1).CLine.UpdateBounds(tB)
+                            myGLs.GridLine(i1).CLine.UpdateBounds(tB)
                     End Select
 
                 End If

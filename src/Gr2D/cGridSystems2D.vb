@@ -19,11 +19,11 @@ Public Class cGridSystems2D
     Next
   End Sub
 
-  Public Shadows Function Initialize() As Boolean Implements iGraphicEntities2D.Initialize
+  Public Shadows Function Initialize() As Boolean Implements ZENLELIXCommon.IFileIO.Initialize
     Return True
   End Function
 
-  Public ReadOnly Property CanSkip() As Boolean Implements iGraphicEntities2D.CanSkip
+  Public ReadOnly Property CanSkip() As Boolean Implements ZENLELIXCommon.IFileIO.CanSkip
     Get
       Return False
     End Get
@@ -38,75 +38,75 @@ Public Class cGridSystems2D
   ''' <summary>
   ''' Each item draws itself in array order, so later items are drawn over earlier ones.
   ''' </summary>
-  Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
+  Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntities2D.Draw2D
     For lp As Integer = 1 To Count()
       GridSys(lp).Draw2D(inPaper, inViewer)
     Next
   End Sub
 
-  Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
+  Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
     For lp As Integer = 1 To Count()
       GridSys(lp).Move(inDx, inDy)
     Next
   End Sub
 
-  Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
+  Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
     For lp As Integer = 1 To Count()
       GridSys(lp).UpdateBounds(inBound)
     Next
   End Sub
 
-  Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntity2D.AssignDispTag
+  Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
     For lp As Integer = 1 To Count()
       GridSys(lp).DisplayTag = inTag
     Next
   End Sub
 
-  Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
+  Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
     'do nothing
   End Sub
 
-  Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
+  Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
     'do nothing
   End Sub
 
-  Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
+  Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
     'do nothing
   End Sub
 
-  Public Sub FlipAboutAxis(ByVal inAxis As Common.FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntity2D.FlipAboutAxis
+  Public Sub FlipAboutAxis(ByVal inAxis As Common.FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
     'do nothing
   End Sub
 
-  Public Sub FlipAboutLine(ByVal inLine As cLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntity2D.FlipAboutLine
+  Public Sub FlipAboutLine(ByVal inLine As cLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
     'do nothing
   End Sub
 
-  Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
+  Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
     'do nothing
   End Sub
 
-  Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
+  Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
     'do nothing
   End Sub
 
-  Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
+  Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
     For lp As Integer = 1 To Count()
       GridSys(lp).Scale(inDx, inDy)
     Next
   End Sub
 
-  Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
+  Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
     'do nothing
   End Sub
 
-  Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As Common.FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile
+  Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As Common.FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile
     For lp As Integer = 1 To Count()
       GridSys(lp).WriteToGraphicFile(inGRF)
     Next
   End Function
 
-  Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, ByVal inTabs As Int32) Implements iGraphicEntity2D.WriteToXML
+  Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, ByVal inTabs As Int32) Implements iGraphicEntities2D.WriteToXML
     inFile.WriteNodeStart("GridSystems2D", inTabs)
 
     For lp As Integer = 1 To Count()
@@ -116,14 +116,14 @@ Public Class cGridSystems2D
     inFile.WriteNodeEnd("GridSystems2D", inTabs)
   End Sub
 
-  Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As Common.FunctionResponse Implements iGraphicEntity2D.ReadFromGraphicFile
+  Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As Common.FunctionResponse Implements iGraphicEntities2D.ReadFromGraphicFile
   End Function
 
   ''' <summary>
   ''' New grid systems are appended after any that are already held. Reading stops at EOF, at the
   ''' closing GridSystems2D tag or at inEndTag, whichever comes first.
   ''' </summary>
-  Public Sub ReadFromXML(ByRef inFile As Common.cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+  Public Sub ReadFromXML(ByRef inFile As Common.cXMLFile, ByVal inEndTag As String) Implements iGraphicEntities2D.ReadFromXML
     Dim li_Temp As Integer = Count()
 
     Do Until inFile.EOF
@@ -233,7 +233,7 @@ Public Class cGridSystems2D
   ''' An index outside 1 to Count gets a new empty grid system. That object is not stored in the
   ''' array.
   ''' </summary>
-  Public Function Item(ByVal Index As Int32) As iGraphicEntity2D
+  Public Function Item(ByVal Index As Int32) As iGraphicEntity2D Implements iGraphicEntities2D.Item
     If Index <= Count() And Index > 0 Then
       Return GridSys(Index)
     Else
@@ -241,11 +241,11 @@ Public Class cGridSystems2D
     End If
   End Function
 
-  Public Sub SetItemDrawProperties(ByVal Index As Int32, ByVal inProps As sDrawProperties)
+  Public Sub SetItemDrawProperties(ByVal Index As Int32, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
     GridSys(Index).DrawProperties = inProps
   End Sub
 
-  Public Sub SetItemTextProperties(ByVal Index As Int32, ByVal inProps As sTextProperties)
+  Public Sub SetItemTextProperties(ByVal Index As Int32, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
     GridSys(Index).TextProperties = inProps
   End Sub
 
@@ -268,7 +268,7 @@ Public Class cGridSystems2D
 
   End Sub
 
-  Public Overloads Sub Clear()
+  Public Overloads Sub Clear() Implements iGraphicEntities2D.Clear
     ' Leaves only the unused slot 0, so Count becomes 0.
     ReDim GridSys(0)
   End Sub

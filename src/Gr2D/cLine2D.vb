@@ -76,6 +76,15 @@ Namespace Gr2D
 
         End Sub
 
+        ''' <summary>
+        ''' A line from (inX1, inY1) to (inX2, inY2).
+        ''' </summary>
+        Public Sub New(ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double)
+            Me.New(True)
+            Pt1 = New sPoint2D(inX1, inY1)
+            Pt2 = New sPoint2D(inX2, inY2)
+        End Sub
+
 #End Region
 
 #Region " iGraphicEntity2D methods "
@@ -148,7 +157,7 @@ Namespace Gr2D
         ''' Get the bounds of the line (independent of tolerance).
         ''' </summary>
         ''' <returns></returns>
-        Public Function GetBounds() As sBounds2D
+        Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
             Dim _bounds As sBounds2D
             Return _bounds
         End Function
@@ -205,6 +214,24 @@ Namespace Gr2D
                 .Pt1 = inPt1
                 .Pt2.X = inPt1.X + v1.X
                 .Pt2.Y = inPt1.Y + v1.Y
+            End With
+            Return newE
+        End Function
+
+        ''' <summary>
+        ''' Make a copy of the 2D line moved normal to itself by inOffset: a positive offset moves it
+        ''' to the right of the direction Pt1 to Pt2, a negative one to the left.
+        ''' </summary>
+        ''' <param name="inOffset">The normal distance to the copy.</param>
+        Public Function GetOffsetLine(ByVal inOffset As Double) As cLine2D
+            Dim newE As cLine2D = Me.Duplicate
+            Dim L As Double = Length()
+            If L = 0 Then Return newE
+            Dim nx As Double = (Pt2.Y - Pt1.Y) / L * inOffset
+            Dim ny As Double = -(Pt2.X - Pt1.X) / L * inOffset
+            With newE
+                .Pt1.X = Pt1.X + nx : .Pt1.Y = Pt1.Y + ny
+                .Pt2.X = Pt2.X + nx : .Pt2.Y = Pt2.Y + ny
             End With
             Return newE
         End Function
@@ -462,7 +489,7 @@ Namespace Gr2D
             End If
         End Sub
 
-        Public Overloads Sub FlipAboutAxis(ByVal inAxis As ZENLELIX.LorvoLix.Common.FlipAxisTypes)
+        Public Overloads Sub FlipAboutAxis(ByVal inAxis As ZENLELIX.LorvoLix.Common.FlipAxisTypes) Implements iGraphicEntity2D.FlipAboutAxis
 
             Select Case inAxis
                 Case FlipAxisTypes.y, FlipAxisTypes.x
@@ -483,7 +510,7 @@ Namespace Gr2D
 
         End Sub
 
-        Public Sub FlipAboutLine(ByVal inLine As cLine2D)
+        Public Sub FlipAboutLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.FlipAboutLine
             Me.Pt1.FlipAboutLine(inLine)
             Me.Pt2.FlipAboutLine(inLine)
         End Sub
@@ -492,7 +519,7 @@ Namespace Gr2D
 
 #Region " iTransformable2D "
 
-        Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double)
+        Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iGraphicEntity2D.Rotate
             With Me
                 .Pt1.Rotate(inCx, inCy)
                 .Pt2.Rotate(inCx, inCy)
@@ -501,7 +528,7 @@ Namespace Gr2D
             End With
         End Sub
 
-        Public Sub Rotate(ByVal inAngle As Double)
+        Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
             With Me
                 .Pt1.Rotate(inAngle)
                 .Pt2.Rotate(inAngle)
@@ -509,7 +536,7 @@ Namespace Gr2D
             End With
         End Sub
 
-        Public Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
             With Me
                 .Pt1.Move(inDx, inDy)
                 .Pt2.Move(inDx, inDy)
@@ -517,7 +544,7 @@ Namespace Gr2D
             End With
         End Sub
 
-        Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
             With Me
                 .Pt1.Scale(inDx, inDy)
                 .Pt2.Scale(inDx, inDy)
@@ -525,29 +552,29 @@ Namespace Gr2D
             End With
         End Sub
 
-        Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean)
+        Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
         End Sub
 
-        Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean
+        Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
         End Function
 #End Region
 
 #Region " iMoldable2D "
 
-        Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes)
+        Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
         End Sub
 
-        Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes)
+        Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
         End Sub
 
-        Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes)
+        Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ZENLELIX.LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
         End Sub
 
 #End Region
 
 #Region " iInteractive2D "
 
-        Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+        Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
             Dim lenTest As Double
             lenTest = mVectors.PointDistFromLineSegment2D(New sPoint2D With {.X = inX, .Y = inY}, Pt1, Pt2)
             If lenTest <= ZENLELIX.LorvoLix.Common.xApp.App.Tol.MousePickModel Then
@@ -563,7 +590,7 @@ Namespace Gr2D
 
 #Region " iInteractive "
 
-        Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+        Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
             Me.Pt1.UpdateBounds(inBound)
             Me.Pt2.UpdateBounds(inBound)
         End Sub
@@ -588,7 +615,7 @@ Namespace Gr2D
         ''' </summary>
         ''' <param name="inFile">A reference to the cXMLFile object</param>
         ''' <param name="inTabs">An integer specifying the indentation of the node in the file.</param>
-        Public Sub WriteToXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inTabs As Integer) Implements iEntity.WriteToXML
+        Public Sub WriteToXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntity2D.WriteToXML
             Dim fl As cXMLFile
 
             ' An empty XMLTag is set to "Line2D" on the object itself, so later writes reuse it.
@@ -626,7 +653,7 @@ Namespace Gr2D
             End With
         End Sub
 
-        Public Function WriteToXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean Implements iEntity.WriteToXML
+        Public Function WriteToXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
             With inFile
                 ' This is the compact form. The whole line is one element under inTag with the
                 ' attributes X1, Y1, X2 and Y2.
@@ -638,6 +665,42 @@ Namespace Gr2D
             End With
 
         End Function
+
+        ''' <summary>
+        ''' Reads what WriteToXML(inFile, inTabs) writes, up to inEndTag or the closing tag.
+        ''' </summary>
+        Public Sub ReadFromXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+            Dim aL() As String
+            If XMLTag = "" Then XMLTag = "Line2D"
+            Do Until inFile.EOF()
+                inFile.ReadNextLine()
+                Select Case inFile.TagText
+                    Case "IDName"
+                        IDName = inFile.ValString
+                    Case "Pt1"
+                        aL = inFile.AttributesPairString
+                        Pt1 = New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+                    Case "Pt2"
+                        aL = inFile.AttributesPairString
+                        Pt2 = New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+                    Case "Hidden"
+                        Hidden = inFile.ValBool
+                    Case "HasCurve"
+                        HasCurve = inFile.ValBool
+                    Case "CurveSegment"
+                        CurveSegment = New cCurveSegment
+                        CurveSegment.ReadFromXML(inFile, "/CurveSegment")
+                    Case "DispTag"
+                        DispTag = inFile.ValString
+                    Case "DrawProperties"
+                        DrawProps.FromAttrPairList(inFile.AttributesPairString)
+                    Case "Tag"
+                        Tag = inFile.ValString
+                    Case inEndTag, "/" & XMLTag
+                        Exit Do
+                End Select
+            Loop
+        End Sub
 
 #End Region
 
@@ -651,7 +714,7 @@ Namespace Gr2D
         ''' <returns>True or false</returns>
         ''' <remarks>A spent entity will no longer respond to methods and will only participate
         ''' </remarks>
-        Public Property IsAlive() As Boolean Implements iEntity.IsAlive
+        Public Property IsAlive() As Boolean Implements iGraphicEntity2D.IsAlive
             Get
                 Return Alive
             End Get
@@ -668,7 +731,7 @@ Namespace Gr2D
                 Tag = value
             End Set
         End Property
-        Public Property Edited() As Boolean Implements iInteractive2D.Edited
+        Public Property Edited() As Boolean Implements iGraphicEntity2D.Edited
             Get
                 Return Nothing
             End Get
@@ -677,7 +740,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property TextProperties() As sTextProperties Implements iInteractive2D.TextProperties
+        Public Property TextProperties() As sTextProperties Implements iGraphicEntity2D.TextProperties
             Get
                 Return Nothing
             End Get
@@ -758,7 +821,7 @@ Namespace Gr2D
             End Set
         End Property
 
-        Public Property DrawProperties() As sDrawProperties Implements iInteractive2D.DrawProperties
+        Public Property DrawProperties() As sDrawProperties Implements iGraphicEntity2D.DrawProperties
             Get
                 Return DrawProps
             End Get
@@ -794,13 +857,13 @@ Namespace Gr2D
 
 #Region " other "
 
-        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
             ' This is the inverse of AlignFromLineToOrigin. It rotates first, then moves, and
             ' swapping the order would rotate about the wrong point.
             Me.Rotate(-inLine.AngleDeg)
             Me.Move(inLine.Pt1.X, inLine.Pt1.Y)
         End Sub
-        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
             ' This maps into inRefLine's local frame, with Pt1 at the origin and the line along
             ' +x, the same frame CheckPointStatus uses. It moves first, then rotates.
             Me.Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
@@ -845,10 +908,10 @@ Namespace Gr2D
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function EntityType() As String
+        Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
             Return ZENLELIX.LorvoLix.Common.GrEntityTypes.sLine2D.ToString
         End Function
-        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
 
         End Sub
 

@@ -168,7 +168,7 @@ Namespace Gr2D
                 End Try
             End If
         End Sub
-        Public Sub AssignDispTag(ByVal inTag As String)
+        Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
         End Sub
 
         ''' <summary>
@@ -241,7 +241,7 @@ Namespace Gr2D
         ''' Keeps the first of each matching group and marks later ones dead. Returns OK if any were
         ''' dropped, otherwise None.
         ''' </summary>
-        Public Function RemoveDuplicates() As FunctionResponse
+        Public Function RemoveDuplicates() As FunctionResponse Implements iGraphicEntities2D.RemoveDuplicates
             Dim nCnt As Integer = Count()
             Dim nNumDups As Integer = 0
 
@@ -283,7 +283,7 @@ Namespace Gr2D
         ''' Keeps live calls in their original order. An empty or all-dead collection ends with only
         ''' slot 0, so Count() is 0.
         ''' </summary>
-        Public Sub Purge() Implements iGraphicEntities2D.Purge
+        Public Sub Purge()
             Dim nC As Integer
             Dim nL As Integer
             Dim aIts(0) As cLineDotCall
@@ -306,15 +306,15 @@ Namespace Gr2D
             End If
             Items = aIts
         End Sub
-        Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties)
+        Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
             ' Unlike Element, there is no range check here, so Index must be 1 to Count(). Only
             ' the callout's draw properties are set (see cLineDotCall.DrawProperties).
             Items(Index).DrawProperties = inProps
         End Sub
-        Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties)
+        Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
             Items(Index).TextProperties = inProps
         End Sub
-        Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+        Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
             For nL As Integer = 1 To Count()
                 Items(nL).UpdateBounds(inBound)
             Next nL
@@ -352,7 +352,7 @@ Namespace Gr2D
     ''' </summary>
     <cClassID("904d50be-33b4-4f77-8623-0ebe3dd436e6")> _
     Public Class cLineDotCall
-        Implements iGraphicEntity2D
+        Implements iGraphicEntity2D, IComparable
 
         'member variables
         Public CallOut As New cCallOut2D
@@ -545,12 +545,12 @@ Namespace Gr2D
             CallOut.UpdateBounds(inBound)
             DimLines.UpdateBounds(inBound)
         End Sub
-        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+        Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
             ' AlignFromLineToOrigin performs the opposite steps in reverse order.
             Rotate(-inLine.AngleDeg)
             Move(inLine.Pt1.X, inLine.Pt1.Y)
         End Sub
-        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+        Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
             Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
             Rotate(inRefLine.AngleDeg)
         End Sub
@@ -624,7 +624,7 @@ Namespace Gr2D
             xApp.CloneObject(Me, nNew)
             Return nNew
         End Function
-        Public Function CompareTo(ByVal obj As Object) As Integer Implements iObjectComparer.CompareTo
+        Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
             Dim nRes As ObjectCompareResults = ObjectCompareResults.None
             Try
                 ' An obj that is Nothing or not a cLineDotCall raises an exception inside the Try

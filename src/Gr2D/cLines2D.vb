@@ -42,7 +42,7 @@ Public Class cLines2D : Implements iGraphicEntities2D
     ''' Bounds become a rectangle and then a polygon, so all clipping runs through the polygon
     ''' overload.
     ''' </summary>
-    Public Sub Clip(inBounds As sBounds2D, inRetain As ClipReturnTypes)
+    Public Sub Clip(inBounds As sBounds2D, inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
         Dim iRect As cRectangle2D
         iRect = inBounds.ToRectangle()
         Clip(iRect, inRetain)
@@ -1331,7 +1331,7 @@ Public Class cLines2D : Implements iGraphicEntities2D
         Next
     End Sub
 
-    Public Function RemoveDuplicates() As FunctionResponse
+    Public Function RemoveDuplicates() As FunctionResponse Implements iGraphicEntities2D.RemoveDuplicates
 
         RemoveDuplicate()
         Return FunctionResponse.OK
@@ -1413,7 +1413,7 @@ Public Class cLines2D : Implements iGraphicEntities2D
         Loop Until changed = 0
     End Function
 
-    Public Sub SetDrawProps(inVal As sDrawProperties) Implements iGraphicEntities2D.SetDrawProps
+    Public Sub SetDrawProps(inVal As sDrawProperties)
         For i As Integer = 1 To Count()
             Lines(i).DrawProps = inVal
         Next

@@ -49,7 +49,7 @@ Namespace Gr2D
 #End Region
 #Region "FUNCTIONS"
 
-        Public Function Initialize() As Boolean
+        Public Function Initialize() As Boolean Implements IFileIO.Initialize
             Return True
         End Function
 
@@ -57,7 +57,7 @@ Namespace Gr2D
         ''' Each point's IDName is overwritten with its position. Str puts a leading space before
         ''' positive numbers, for example " 3".
         ''' </summary>
-        Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
+        Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntities2D.Draw2D
             For i As Integer = 1 To Count()
                 Me.Points(i).IDName = Str(i)
                 Points(i).Draw2D(inPaper, inViewer)
@@ -77,7 +77,7 @@ Namespace Gr2D
         ''' A zero angle returns early. Otherwise the cosine and sine are computed once and shared
         ''' by all points.
         ''' </summary>
-        Public Sub Rotate(ByVal inRz As Double)
+        Public Sub Rotate(ByVal inRz As Double) Implements iGraphicEntities2D.Rotate
             If inRz = 0.0# Then Exit Sub
             Dim cx As Double = Math.Cos(inRz / xApp.PI180)
             Dim cy As Double = Math.Sin(inRz / xApp.PI180)
@@ -89,17 +89,17 @@ Namespace Gr2D
         ''' inCx and inCy are taken as the cosine and sine of the angle, as the other overload
         ''' passes them.
         ''' </summary>
-        Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double)
+        Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iGraphicEntities2D.Rotate
             For i As Integer = 1 To Count()
                 Points(i).Rotate(inCx, inCy)
             Next
         End Sub
-        Public Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
             For i As Integer = 1 To Count()
                 Points(i).Move(inDx, inDy)
             Next
         End Sub
-        Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
             For i As Integer = 1 To Count()
                 Points(i).Scale(inDx, inDy)
             Next
@@ -114,7 +114,7 @@ Namespace Gr2D
                 Points(i).MirrorAboutY()
             Next
         End Sub
-        Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntity2D.FlipAboutAxis
+        Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
             Select Case inAxis
                 Case FlipAxisTypes.GlobalY, FlipAxisTypes.GlobalX
                     For i As Integer = 1 To Count()
@@ -133,7 +133,7 @@ Namespace Gr2D
                     Me.Move(b.MidX, b.MidY)
             End Select
         End Sub
-        Public Sub FlipAboutLine(ByVal inLine As cLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntity2D.FlipAboutLine
+        Public Sub FlipAboutLine(ByVal inLine As cLine2D, ByVal inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
             ' Each step before the flip is undone after it in reverse order, so only the flip
             ' remains in the result.
             If inFlipAsGroup Then
@@ -151,11 +151,11 @@ Namespace Gr2D
                 Next
             End If
         End Sub
-        Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse
+        Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntities2D.ReadFromGraphicFile
             Dim resp As FunctionResponse
             Return resp
         End Function
-        Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile
+        Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile
             Dim resp As FunctionResponse
             For i As Integer = 1 To Count()
                 Me.Points(i).IDName = Str(i)
@@ -163,7 +163,7 @@ Namespace Gr2D
             Next
             Return resp
         End Function
-        Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntity2D.WriteXMLSelf
+        Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntities2D.WriteToXML
             ' An empty tag is replaced by the default and kept on the instance. Later writes and
             ' WriteSelf then use it too.
             If Me.XMLTag = "" Then Me.XMLTag = "Points2D"
@@ -179,14 +179,33 @@ Namespace Gr2D
             x.WriteNodeEnd(Me.XMLTag, inTabs)
             x = Nothing
         End Sub
-        Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+
+        ''' <summary>
+        ''' Reads what WriteToXML writes: every node other than Count is a point, read by the point itself.
+        ''' </summary>
+        Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGraphicEntities2D.ReadFromXML
+            If Me.XMLTag = "" Then Me.XMLTag = "Points2D"
+            Me.Clear()
+            Do Until inFile.EOF()
+                inFile.ReadNextLine()
+                Dim lTag As String = inFile.TagText
+                If lTag = inEndTag Or lTag = "/" & Me.XMLTag Then Exit Do
+                If lTag <> "" And lTag <> "Count" And Not lTag.StartsWith("/") Then
+                    Dim aPt As New sPoint2D(0, 0)
+                    aPt.XMLTag = lTag
+                    aPt.ReadFromXML(inFile, inFile.TagTextEnd)
+                    Me.Add(aPt)
+                End If
+            Loop
         End Sub
-        Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+        Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
         End Sub
-        Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+        Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
+        End Sub
+        Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
         End Sub
 
-        Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
+        Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
         End Sub
 #Region "IO"
         ''' <summary>
@@ -274,7 +293,7 @@ Namespace Gr2D
             End Get
         End Property
 
-        Public ReadOnly Property CanSkip() As Boolean Implements iGraphicEntity2D.CanSkip
+        Public ReadOnly Property CanSkip() As Boolean Implements IFileIO.CanSkip
             Get
                 Return False
             End Get
@@ -305,7 +324,7 @@ Namespace Gr2D
         End Sub
         Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
         End Sub
-        Public Sub AssignDispTag(ByVal inTag As String)
+        Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
             For i As Integer = 1 To Count()
                 Points(i).DisplayTag = inTag
             Next
@@ -336,7 +355,7 @@ Namespace Gr2D
         Public Sub SetItem(ByVal Index As Integer, ByVal inVal As iGraphicEntity2D) Implements iGraphicEntities2D.SetItem
             Me(Index) = CType(inVal, sPoint2D)
         End Sub
-        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+        Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.CopyCurrentToPrevious
         End Sub
         Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
         End Sub
@@ -374,7 +393,7 @@ Namespace Gr2D
                 Points(i).X = x + dxdy * y
             Next
         End Sub
-        Public Sub Clear()
+        Public Sub Clear() Implements iGraphicEntities2D.Clear
             ReDim Points(0)
         End Sub
         ''' <summary>
@@ -433,7 +452,7 @@ Namespace Gr2D
         ''' Points is 1-based and slot 0 is never a real point, so the count is the upper bound. A
         ''' new set holds one unused slot and counts 0.
         ''' </summary>
-        Public Function Count() As Integer
+        Public Function Count() As Integer Implements iGraphicEntities2D.Count
             If Me.Points IsNot Nothing Then Return Me.Points.GetUpperBound(0) Else Return 0
         End Function
         Public Function CheckPointOnPoints(ByVal inPoint As sPoint2D) As Boolean
@@ -461,7 +480,7 @@ Namespace Gr2D
         ''' <summary>
         ''' The bounds passed in are only widened, so the caller sets their starting state.
         ''' </summary>
-        Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+        Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
             If Points IsNot Nothing Then
                 For i As Integer = 1 To Points.GetUpperBound(0)
                     Points(i).UpdateBounds(inBound)

@@ -8,6 +8,7 @@ Namespace Gr2D
 Partial Public Class cPolyLine2D
     Implements iGraphicEntity2D
     Implements IComparable
+    Implements ZENLELIXCommon.IStreamReadWrite
 
 
     Public IDName As String
@@ -214,7 +215,7 @@ Partial Public Class cPolyLine2D
     End Sub
 
 
-    Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ClipReturnTypes)
+    Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
     End Sub
 
     Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
@@ -238,10 +239,10 @@ Partial Public Class cPolyLine2D
     Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
         Points.Scale(inDx, inDy)
     End Sub
-    Public Sub MirrorAboutX() Implements iGraphicEntity2D.MirrorAboutX
+    Public Sub MirrorAboutX()
         Points.MirrorAboutX()
     End Sub
-    Public Sub MirrorAboutY() Implements iGraphicEntity2D.MirrorAboutY
+    Public Sub MirrorAboutY()
         Points.MirrorAboutY()
     End Sub
     ''' <summary>
@@ -410,7 +411,7 @@ Partial Public Class cPolyLine2D
     ''' DrawProps is written only when DispTag is empty. As a side effect, an empty XMLTag on this
     ''' object is set to "Polyline2D".
     ''' </summary>
-    Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
+    Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntity2D.WriteToXML
         Dim mN, mI As Integer
 
         If XMLTag = "" Then XMLTag = "Polyline2D"
@@ -1580,8 +1581,8 @@ Partial Public Class cPolyLine2D
             For mJ = mI + 1 To mN - 1
                 ' SharpDX Vector2 holds Single values, so directions are compared with IsEqual at
                 ' single precision.
-                mV1 = SharpDX.Vector2.Subtract(Points(mJ).ToVector2, Points(mI).ToVector2)
-                mV2 = SharpDX.Vector2.Subtract(Points(mJ + 1).ToVector2, Points(mI).ToVector2)
+                mV1 = SharpDX.Vector2.Subtract(New SharpDX.Vector2(CSng(Points(mJ).X), CSng(Points(mJ).Y)), New SharpDX.Vector2(CSng(Points(mI).X), CSng(Points(mI).Y)))
+                mV2 = SharpDX.Vector2.Subtract(New SharpDX.Vector2(CSng(Points(mJ + 1).X), CSng(Points(mJ + 1).Y)), New SharpDX.Vector2(CSng(Points(mI).X), CSng(Points(mI).Y)))
                 mV1.Normalize()
                 mV2.Normalize()
                 If xApp.IsEqual(mV1.X, mV2.X) AndAlso xApp.IsEqual(mV1.Y, mV2.Y) Then

@@ -100,14 +100,14 @@ Public Class cPolyLines2D
       PLines(I).Scale(inDx, inDy)
     Next
   End Sub
-  Public Sub MirrorAboutX() Implements iGraphicEntities2D.MirrorAboutX
+  Public Sub MirrorAboutX()
     Dim Lim As Integer
     Lim = Me.Count
     For I As Integer = 1 To Lim
       PLines(I).MirrorAboutX()
     Next
   End Sub
-  Public Sub MirrorAboutY() Implements iGraphicEntities2D.MirrorAboutY
+  Public Sub MirrorAboutY()
     Dim Lim As Integer
     Lim = Me.Count
     For I As Integer = 1 To Lim
@@ -120,7 +120,7 @@ Public Class cPolyLines2D
   ''' Example: with BotWidth 10, TopWidth 6, Height 4 and TopOffset 2, the corner (10,4) goes to X 6
   ''' after the first pass and to X 8 after the second.
   ''' </summary>
-  Public Sub FitInTrapezoid(inTrep As cTrapezoid2D) Implements iGraphicEntities2D.FitInTrapezoid
+  Public Sub FitInTrapezoid(inTrep As cTrapezoid2D)
     Dim AR As New sBounds2D(0.0)
     Dim W1 As Double, W2 As Double, dW1 As Double
     Dim JLm As Integer, KLm As Integer

@@ -279,7 +279,7 @@ Namespace Gr2D
     End Function
     '
     '
-    Public Sub Rotate(ByVal inAngle As Double)
+    Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
 
       ' A zero angle leaves the points untouched.
       If Not inAngle = 0 Then
@@ -290,7 +290,7 @@ Namespace Gr2D
       End If
     End Sub
     '
-    Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double)
+    Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
 
       ' These two values reach the same overload that Rotate(inAngle) gives its cosine and sine,
       ' so callers pass a cosine and sine pair here, as ClipLine does.
@@ -299,7 +299,7 @@ Namespace Gr2D
     End Sub
     '
     '
-    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
 
       ' Scaling is about the origin, so a shape away from the origin also moves.
       Points.Scale(inDx, inDy)
@@ -317,7 +317,7 @@ Namespace Gr2D
     '''Called By: Various
     ''''Assumptions: None
     ''''
-    Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean)
+    Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
       '
       Dim B As New sBounds2D(0.0)
       Dim dX As Double
@@ -360,7 +360,7 @@ Namespace Gr2D
     '-----SELECTION METHODS  ICOMMANDABLE ###################################
     '###
     '--Mouse Look
-    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
       '
       If CheckPointInside(New sPoint2D(inX, inY)) Then
         ' A hit sets Selected, but a miss never clears it; on a miss the result is False.
@@ -369,11 +369,11 @@ Namespace Gr2D
       End If
     End Function
     '
-    Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean
+    Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
 
     End Function
     '
-    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
 
       ' Points and CurveSegments move together, because Draw2D draws from CurveSegments whenever
       ' HasCurves is True.
@@ -382,15 +382,15 @@ Namespace Gr2D
 
     End Sub
     '
-    Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes)
+    Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
 
     End Sub
     '
-    Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ClipReturnTypes)
+    Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
 
     End Sub
     '
-    Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ClipReturnTypes)
+    Public Sub Clip(ByVal inRect As cRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
 
     End Sub
     '
@@ -440,10 +440,10 @@ Namespace Gr2D
         Lins.Lines(I).DrawProps = inDrawProps
         Lins.Item(I).Draw2D(inPaper, inViewer)
         If (inArrow1.HeadType <> eArrowHeadTypes.None) Then
-          inArrow1.Draw2D(inPaper, inViewer, Lins.Item(I).Pt1, True, 90.0 + Angle, inDrawProps.LineColor, Pen, Brush)
+          inArrow1.Draw2D(inPaper, inViewer, Lins.Lines(I).Pt1, True, 90.0 + Angle, inDrawProps.LineColor, Pen, Brush)
         End If
         If (inArrow2.HeadType <> eArrowHeadTypes.None) Then
-          inArrow1.Draw2D(inPaper, inViewer, Lins.Item(I).Pt1, True, 90.0 + Angle, inDrawProps.LineColor, Pen, Brush)
+          inArrow1.Draw2D(inPaper, inViewer, Lins.Lines(I).Pt1, True, 90.0 + Angle, inDrawProps.LineColor, Pen, Brush)
         End If
       Next
 
@@ -453,7 +453,7 @@ Namespace Gr2D
     ' Draws polygon ussing the 2D
     '
     Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics _
-                      , ByVal inViewer As cGraphicViewerGDI)
+                      , ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
 
       Dim StripPath As System.Drawing.Drawing2D.GraphicsPath
       Dim pts As cPoints2D
@@ -769,19 +769,19 @@ Namespace Gr2D
     '
 #Region "PUBLIC FileIO Methods" '_________________________________________________
     '
-    Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes)
+    Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes) Implements iGraphicEntity2D.FlipAboutAxis
 
       Points.FlipAboutAxis(inAxis, True)
 
     End Sub
     '
-    Public Sub FlipAboutLine(ByVal inLine As cLine2D)
+    Public Sub FlipAboutLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.FlipAboutLine
 
       Points.FlipAboutLine(inLine, True)
 
     End Sub
     '
-    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
       '
       'INTENT:........Rotate and move points to align points on the reference line
       '               such that 1 pt on the reference lineis at 0,0pt and 2 pt
@@ -797,7 +797,7 @@ Namespace Gr2D
     End Sub
     '
     '
-    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
       '
       'INTENT:        Rotate and move points from the given reference doordinates to
       '               the reference line
@@ -1708,7 +1708,7 @@ Namespace Gr2D
       Me.UpdateBounds1(inBound)
     End Sub
 
-    Public Function GetBounds() As sBounds2D
+    Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
       '
       Dim B As New sBounds2D(0.0)
       '
@@ -1765,7 +1765,7 @@ Namespace Gr2D
     End Property
 
     ''---Sub Copy Current to Prev - 2
-    Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
 
       'Nothing to Copy
     End Sub

@@ -32,22 +32,22 @@ Namespace Gr2D
         ''' <summary>
         ''' Polygons with Alive False are not drawn.
         ''' </summary>
-        Public Sub Draw2D(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI)
+        Public Sub Draw2D(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI) Implements iGraphicEntities2D.Draw2D
             For i As Integer = 1 To Count()
                 If Polygons(i).Alive Then
                     Polygons(i).Draw2D(inPaper, inViewer)
                 End If
             Next
         End Sub
-        Public Sub ScaleToFitInRectangle(inRect As cRectangle2D, inKeepAspect As Boolean)
+        Public Sub ScaleToFitInRectangle(inRect As cRectangle2D, inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
             Exit Sub
         End Sub
-        Public Sub FlipAboutAxis(inAxis As LorvoLix.Common.FlipAxisTypes, inFlipAsGroup As Boolean)
+        Public Sub FlipAboutAxis(inAxis As LorvoLix.Common.FlipAxisTypes, inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutAxis
             For i As Integer = 1 To Count()
                 Polygons(i).FlipAboutAxis(inAxis)
             Next
         End Sub
-        Public Sub FlipAboutLine(inLine As cLine2D, inFlipAsGroup As Boolean)
+        Public Sub FlipAboutLine(inLine As cLine2D, inFlipAsGroup As Boolean) Implements iGraphicEntities2D.FlipAboutLine
             For i As Integer = 1 To Count()
                 Polygons(i).FlipAboutLine(inLine)
             Next
@@ -55,7 +55,7 @@ Namespace Gr2D
         ''' <summary>
         ''' inCx and inCy are a cosine and sine pair, as the angle overload builds them.
         ''' </summary>
-        Public Sub Rotate(inCx As Double, inCy As Double)
+        Public Sub Rotate(inCx As Double, inCy As Double) Implements iGraphicEntities2D.Rotate
             For i As Integer = 1 To Count()
                 Polygons(i).Rotate(inCx, inCy)
             Next
@@ -63,19 +63,19 @@ Namespace Gr2D
         ''' <summary>
         ''' Passes the cosine and sine of inAngle / PI180 as the pair the other overload takes.
         ''' </summary>
-        Public Sub Rotate(inAngle As Double)
+        Public Sub Rotate(inAngle As Double) Implements iGraphicEntities2D.Rotate
             Dim cx As Double = Math.Cos(inAngle / PI180)
             Dim cy As Double = Math.Sin(inAngle / PI180)
             For i As Integer = 1 To Count()
                 Polygons(i).Rotate(cx, cy)
             Next
         End Sub
-        Public Sub Move(inDx As Double, inDy As Double)
+        Public Sub Move(inDx As Double, inDy As Double) Implements iGraphicEntities2D.Move
             For i As Integer = 1 To Count()
                 Polygons(i).Move(inDx, inDy)
             Next
         End Sub
-        Public Sub Scale(inDx As Double, inDy As Double)
+        Public Sub Scale(inDx As Double, inDy As Double) Implements iGraphicEntities2D.Scale
             For i As Integer = 1 To Count()
                 Polygons(i).Scale(inDx, inDy)
             Next
@@ -85,7 +85,7 @@ Namespace Gr2D
         ''' Count is written as the full array size, dead polygons included, but only alive polygons
         ''' are written as nodes. ReadFromXML trims the surplus at the end tag.
         ''' </summary>
-        Public Sub WriteToXML(ByRef inFile As cXMLFile, inTabs As Integer)
+        Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, inTabs As Integer) Implements iGraphicEntities2D.WriteToXML
             ' An empty XMLTag is set to "Polygons2D" permanently, not just for this write.
             If XMLTag = "" Then XMLTag = "Polygons2D"
             Dim N As Integer = Count()
@@ -103,7 +103,7 @@ Namespace Gr2D
         ''' nodes, because its ReDim drops anything read so far. More nodes than Count grow the
         ''' array 10 slots at a time, and fewer shrink it at the end tag.
         ''' </summary>
-        Public Sub ReadFromXML(ByRef inFile As cXMLFile, inEndTag As String)
+        Public Sub ReadFromXML(ByRef inFile As Common.cXMLFile, inEndTag As String) Implements iGraphicEntities2D.ReadFromXML
             Dim i As Integer, N As Integer
             Dim aTag As String
             Do While Not inFile.EOF()
@@ -157,7 +157,7 @@ Namespace Gr2D
             End Get
         End Property
 #Region "Edit Functions"
-        Public Sub Clip(ByVal inBounds As sBounds2D, inRetain As LorvoLix.Common.ClipReturnTypes)
+        Public Sub Clip(ByVal inBounds As sBounds2D, inRetain As LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
             Dim aRect As cRectangle2D = inBounds.ToRectangle()
             Me.Clip(aRect, inRetain)
         End Sub
@@ -165,7 +165,7 @@ Namespace Gr2D
         ''' None and Both leave the collection unchanged. Outside and InsideInvert replace each
         ''' polygon by the pieces its clip returns and carry over its DispTag.
         ''' </summary>
-        Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As LorvoLix.Common.ClipReturnTypes)
+        Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
             Dim t As New cPolygons2D
             Dim bnd As New cPolygons2D
             Dim N As Integer = Count()
@@ -190,7 +190,7 @@ Namespace Gr2D
                 Case LorvoLix.Common.ClipReturnTypes.Both
             End Select
         End Sub
-        Public Sub Clip(inRect As cRectangle2D, inRetain As LorvoLix.Common.ClipReturnTypes)
+        Public Sub Clip(inRect As cRectangle2D, inRetain As LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
             Dim bnd As New cPolygon2D(inRect)
             Me.Clip(bnd, inRetain)
         End Sub
@@ -681,7 +681,7 @@ Namespace Gr2D
                 outG(1) = Polygons(1).Duplicate
                 For i As Integer = 2 To N
                     Dim qt As Integer = outG.Count
-                    xApp.UpdateStatus("Merging Polygon " & i & " of " & N & " with " & qt, LorvoLix.Common.StatusLevelTypes.Warning)
+                    Common.xApp.UpdateStatus("Merging Polygon " & i & " of " & N & " with " & qt, LorvoLix.Common.StatusLevelTypes.Warning)
                     If Not Polygons(i).IsHole Then
                         outG.Add(Polygons(i).Duplicate)
                         If Not outG.Merge() Then
@@ -691,7 +691,7 @@ Namespace Gr2D
                 Next
 
                 For i As Integer = 2 To N
-                    xApp.UpdateStatus("Merging Opening " & i & " of " & N, LorvoLix.Common.StatusLevelTypes.Warning)
+                    Common.xApp.UpdateStatus("Merging Opening " & i & " of " & N, LorvoLix.Common.StatusLevelTypes.Warning)
                     If Polygons(i).IsHole Then
                         outG.Add(Polygons(i).Duplicate)
                         If Not outG.Merge Then
@@ -1239,7 +1239,7 @@ Namespace Gr2D
         ''' <summary>
         ''' All Alive flags end up True, so earlier marks are lost even when nothing is removed.
         ''' </summary>
-        Public Function RemoveInvalid() As Common.FunctionResponse Implements iGraphicEntities2D.RemoveInvalid
+        Public Function RemoveInvalid() As Common.FunctionResponse
             Dim aOut As New LorvoLix.Common.FunctionResponse
             Dim i As Integer
             Dim j As Integer = 0
@@ -1263,7 +1263,7 @@ Namespace Gr2D
 
         End Sub
 
-        Public Sub AssignDispTag(inTag As String)
+        Public Sub AssignDispTag(inTag As String) Implements iGraphicEntities2D.AssignDispTag
             Dim N As Integer = Count()
             For i As Integer = 1 To N
                 Polygons(i).DisplayTag = inTag
@@ -1281,7 +1281,7 @@ Namespace Gr2D
         ''' <summary>
         ''' Signed areas are summed without Abs, so polygons of opposite winding cancel.
         ''' </summary>
-        Public Function ComputeArea() As Double Implements iGraphicEntities2D.ComputeArea
+        Public Function ComputeArea() As Double
             Dim N As Integer = Count()
             Dim a As Double = 0.0
             For i As Integer = 1 To N
@@ -1290,7 +1290,7 @@ Namespace Gr2D
             Return a
         End Function
 
-        Public Sub Clear()
+        Public Sub Clear() Implements iGraphicEntities2D.Clear
             ReDim Polygons(0)
         End Sub
         ''' <summary>
@@ -1369,7 +1369,7 @@ Namespace Gr2D
                 Polygons(i).DrawProps = inProps
             Next
         End Sub
-        Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+        Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
             For i As Integer = 1 To Count()
                 Polygons(i).UpdateBounds(inBound)
             Next
@@ -1437,13 +1437,13 @@ Namespace Gr2D
             N = Count()
             For i As Integer = 1 To N
                 temp = Polygons(i).Points.GetUniqueOrdinates(App.Tol.PointMerge, "Y", True)
-                outAll = xApp.AddArrays(outAll, temp)
+                outAll = Common.xApp.AddArrays(outAll, temp)
             Next
 
             N = outAll.GetUpperBound(0)
             If N > 1 Then
                 Array.Sort(outAll, 1, N)
-                outAll = xApp.RemoveDuplicatesFromArray(outAll, True)
+                outAll = Common.xApp.RemoveDuplicatesFromArray(outAll, True)
             End If
 
             Return outAll

@@ -177,6 +177,26 @@ Namespace Gr2D
       CommonToUpdate()
     End Sub
 
+    ''' <summary>
+    ''' Solid, outlined lines of the given colour and width.
+    ''' </summary>
+    Public Sub New(inLineColor As Color, inLineWidth As Double)
+      Me.New(True)
+      m_Prop = New sDrawProperties(inLineColor, inLineWidth)
+    End Sub
+
+    ''' <summary>
+    ''' Links contained objects to this copy; the properties are held by value, so there is none to link.
+    ''' </summary>
+    Private Sub SetContainers()
+    End Sub
+
+    ''' <summary>
+    ''' Updates state derived from the copied values; none is derived here.
+    ''' </summary>
+    Private Sub CommonToUpdate()
+    End Sub
+
 
 #End Region
 

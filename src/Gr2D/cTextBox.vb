@@ -6,7 +6,7 @@ Imports System.Text
 Namespace Gr2D
 <cClassID("fbe22053-8f51-496c-bb93-aecf91d753ce")> _
 Partial Public Class cTextBox
-    Implements iGraphicEntity2D
+    Implements iGraphicEntity2D, IComparable
 
     Private mText As String
     Private mTextLine As New List(Of cTextLineParts)
@@ -287,7 +287,7 @@ Partial Public Class cTextBox
     ''' Draws the text either fitted into Rectangle (FitInRect) or as a rotated label at RefPoint.
     ''' In the rotated case it records DrawnRect for selection.
     ''' </summary>
-    Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI)
+    Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
         'Purpose: Draw the entity using the provided graphic object
 
         If Not (Me.Text = "" Or Not Me.Alive) Then
@@ -704,12 +704,12 @@ Partial Public Class cTextBox
     ''' Rotating before moving turns the label about the origin and then places it on the line
     ''' start. AlignFromLineToOrigin undoes this in the reverse order.
     ''' </summary>
-    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
         Me.Rotate(-inLine.AngleDeg)
         Me.Move(inLine.Pt1.X, inLine.Pt1.Y)
     End Sub
 
-    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
 
         Me.Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
         Me.Rotate(inRefLine.AngleDeg)
@@ -841,6 +841,47 @@ Partial Public Class cTextBox
         End With
     End Sub
 
+    ''' <summary>
+    ''' Reads what WriteToXML writes, up to inEndTag or the closing tag.
+    ''' </summary>
+    Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+        Dim aL() As String
+        If Me.XMLTag = "" Then Me.XMLTag = "TextBox"
+        Do Until inFile.EOF()
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Caption"
+                    Me.Text = inFile.ValString
+                Case "FitInRect"
+                    Me.FitInRect = inFile.ValBool
+                Case "Rectangle"
+                    aL = inFile.AttributesPairString
+                    Me.Rectangle = New cRectangle2D(cXMLFile.FindDblAttrFromPairList(aL, "X1", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y1", 0), _
+                                                    cXMLFile.FindDblAttrFromPairList(aL, "W", 0), cXMLFile.FindDblAttrFromPairList(aL, "H", 0))
+                Case "RefPoint"
+                    aL = inFile.AttributesPairString
+                    Me.RefPoint = New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+                Case "RefPointPrev"
+                    aL = inFile.AttributesPairString
+                    Me.RefPtPrev = New sPoint2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0))
+                Case "DispTag"
+                    Me.DispTag = inFile.ValString
+                Case "TextProperties"
+                    Me.TextProps.FromAttrPairList(inFile.AttributesPairString)
+                Case "Angle"
+                    Me.Angle = inFile.ValDouble
+                Case "OutlineStyle"
+                    Me.Outline = CType([Enum].Parse(GetType(BasicShapeTypes), inFile.ValString), BasicShapeTypes)
+                Case "Edited"
+                    Me.Edited = inFile.ValBool
+                Case "CaptionPrev"
+                    Me.TextPrev = inFile.ValString
+                Case inEndTag, "/" & Me.XMLTag
+                    Exit Do
+            End Select
+        Loop
+    End Sub
+
     Public Property Text() As String
         Get
             Return Me.mText
@@ -868,6 +909,26 @@ Partial Public Class cTextBox
                 Me.mTextLine.Clear()
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Sets the rectangle width to inWidth and breaks the text into lines at that width. The number
+    ''' of lines is kept, and the rectangle height becomes that many text lines (mScale pixels per unit).
+    ''' </summary>
+    Private Sub ComputeNumberOfLinesBasedOnWidth(ByVal inWidth As Double)
+        If Me.Rectangle Is Nothing Then Me.Rectangle = New cRectangle2D(0, 0, 0, 0)
+        Me.Rectangle.Width = inWidth
+        If Me.mText = "" Then
+            Me.myNLines = 0
+            Exit Sub
+        End If
+        Dim iBI As New Bitmap(100, 100)
+        Dim iPaper As Graphics = Graphics.FromImage(iBI)
+        Me.BreakIntoLines(iPaper, Nothing)
+        Me.myNLines = Me.mTextLine.Count
+        Dim iFont As Font = Me.TextProperties.GetFont()
+        Me.Rectangle.Height = Me.myNLines * iFont.GetHeight(iPaper) / mScale
+        iFont.Dispose() : iPaper.Dispose() : iBI.Dispose()
     End Sub
     Private Sub ReplaceGreekCharacters(ByVal inStart As Integer)
         ' The span from "&" to the next ";" must be at most 11 characters, including both ends.

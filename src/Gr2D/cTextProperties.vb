@@ -171,6 +171,26 @@ Namespace Gr2D
       CommonToUpdate()
     End Sub
 
+    ''' <summary>
+    ''' Text of the given colour, font and size.
+    ''' </summary>
+    Public Sub New(inColor As Color, inFontName As String, inSize As Double)
+      Me.New(True)
+      m_Prop = New sTextProperties(inColor, inFontName, inSize)
+    End Sub
+
+    ''' <summary>
+    ''' Links contained objects to this copy; the properties are held by value, so there is none to link.
+    ''' </summary>
+    Private Sub SetContainers()
+    End Sub
+
+    ''' <summary>
+    ''' Updates state derived from the copied values; none is derived here.
+    ''' </summary>
+    Private Sub CommonToUpdate()
+    End Sub
+
 
 #End Region
 

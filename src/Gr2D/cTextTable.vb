@@ -14,7 +14,7 @@ Namespace Gr2D
     ''' Row(0) and Col(o) may be used for data summaries and totals. Rows are numbered 0...NRows and Cols from 0..Ncols<br/> 
     ''' Calculation of Total spaces may be done with or without grid lines</remarks>
     <cClassID("c90e8540-9770-42c0-b0af-58590b9f8bba")> Partial Public Class cTextTable
-        Implements iGraphicEntity2D
+        Implements iGraphicEntity2D, IComparable
         ''' <summary>Name of table for ID management</summary>
         Public IDName As String
         ''' <summary>Caption for the table</summary>
@@ -302,7 +302,7 @@ Namespace Gr2D
                 Dim CenterX As Double = (myColX(inCol) + myColX(inCol + 1)) / 2
                 Dim CenterY As Double = (myRowY(inRow) + myRowY(inRow + 1)) / 2
                 Dim CellTextLoc As sPoint2D = New sPoint2D(CenterX, CenterY)
-                Dim CellTextBox As cTextBox = New cTextBox(Cells(inRow, inCol).Text, CellTextLoc)
+                Dim CellTextBox As cTextBox = New cTextBox(Cells(inRow, inCol).Text, CellTextLoc, 0)
                 CellTextBox.TextProps = Cells(inRow, inCol).TextFmt
                 CellTextBox.FitInRect = True
 
@@ -317,10 +317,13 @@ Namespace Gr2D
         ''' <param name="inRow">ID of row (from 1..NRows)</param>
         ''' <param name="inCol">ID of the column (from 1..Ncols)</param>
         ''' <remarks>This is the most common way of accessing values in the table.</remarks>
-        Default Public ReadOnly Property CellText(inRow As Integer, inCol As Integer) As String
+        Default Public Property CellText(inRow As Integer, inCol As Integer) As String
             Get
                 Return Cells(inRow, inCol).Text
             End Get
+            Set(value As String)
+                Cells(inRow, inCol).Text = value
+            End Set
         End Property
 
         ''' <summary>Sets the visibility or invisibility (not drawn) of the Grids and the border</summary>
@@ -1303,7 +1306,7 @@ Namespace Gr2D
         ''' <param name="inViewer">Viewer object to draw the 2D table</param>
         Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
             Dim LR, LC As Integer
-            Dim R1 As Common.cRectangle2D
+            Dim R1 As Gr2D.cRectangle2D
             Dim LX1, LX2, LY1, LY2 As Double
             Dim lDraw As sDrawProperties
             ' Painting order matters: row fills, column fills, border rectangles, grid lines, cell
@@ -1329,8 +1332,8 @@ Namespace Gr2D
                     ' Y grows upwards, so adding a quarter of the first row's height places the
                     ' caption above the top edge. Rows(1).Height is used here without the row
                     ' scaling factor.
-                    Dim LL As New Common.sPoint2D((LX1 + LX2) / 2, myRowY(1) + Rows(1).Height * 0.25)
-                    Dim LText As New cTextBox(Caption, LL)
+                    Dim LL As New Gr2D.sPoint2D((LX1 + LX2) / 2, myRowY(1) + Rows(1).Height * 0.25)
+                    Dim LText As New cTextBox(Caption, LL, 0)
                     LText.TextProperties = New sTextProperties(System.Drawing.Color.Black, "Arial", 15, 0, VerAlignTypes.Top, HorAlignTypes.Mid, True, False, 20)
                     LText.TextProps.AllCaps = AllCap
                     LText.Draw2D(inPaper, inViewer)
@@ -1354,7 +1357,7 @@ Namespace Gr2D
                     If Cols(LC).Filled = True And Cols(LC).Visible = True Then
                         LX1 = myColX(LC)
                         LX2 = myColX(LC + 1)
-                        lDraw = New Common.sDrawProperties(Me.Cols(LC).FillColor, 1, Me.Cols(LC).FillColor, False, True)
+                        lDraw = New Gr2D.sDrawProperties(Me.Cols(LC).FillColor, 1, Me.Cols(LC).FillColor, False, True)
                         lDraw.Transparancy = Me.Cols(LC).Transparancy
                         inViewer.DrawRectangle(inPaper, lDraw, LX1, LY1, LX2, LY2)
                     End If
@@ -1935,7 +1938,7 @@ Namespace Gr2D
         End Sub
 
         ''' <summary>Rotate the table with the rotation center as (0,0)</summary>
-        Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double)
+        Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
         End Sub
 
         ''' <summary>Scales the table about the origin in x, y</summary>
@@ -1996,7 +1999,7 @@ Namespace Gr2D
         ''' <param name="obj">The object being compared to this instance.</param>
         ''' <returns>Returns a value that indicates their relative order</returns>
         ''' <remarks></remarks>
-        Public Function CompareTo(ByVal obj As Object) As Integer Implements iGraphicEntity2D.CompareTo
+        Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
             Return Nothing
         End Function
 
@@ -2014,14 +2017,14 @@ Namespace Gr2D
         ''' <summary>Update a 2D bound with max and min X and Y co-ordinates from the table co-ordinates</summary>
         ''' <param name="inBound">Table co-ordinates are updated in the bounds object</param>
         ''' <remarks></remarks>
-        Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+        Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
             ' Once coordinates exist they are regenerated from the current state. Before that,
             ' only Border is used. Either way the bounds only ever grow.
             If Not myColX Is Nothing AndAlso Not myRowY Is Nothing Then
                 GenerateRowColCords()
-                Dim lXD As New Common.sBounds1D(0)
+                Dim lXD As New Gr2D.sBounds1D(0)
                 lXD.UpdateFromValue(myColX)
-                Dim lYD As New Common.sBounds1D(0)
+                Dim lYD As New Gr2D.sBounds1D(0)
                 lYD.UpdateFromValue(myRowY)
                 inBound.MinX = Math.Min(lXD.Min, inBound.MinX)
                 inBound.MinY = Math.Min(lYD.Min, inBound.MinY)
@@ -2039,7 +2042,7 @@ Namespace Gr2D
         ''' <param name="inFile">The cXMLfile that stores the XML file</param>
         ''' <param name="inTabs">Tabulation/Indent levels in the written XML file</param>
         ''' <remarks> Writes a TextTable node with the table values, the border, the formats, the columns, the rows, the cells with text and the cell views</remarks>
-        Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, ByVal inTabs As Integer)
+        Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, ByVal inTabs As Integer) Implements iGraphicEntity2D.WriteToXML
             ' inTabs is lowered by one and each level below adds one back, so the TextTable node
             ' sits at the caller's level and its children one level deeper.
             inTabs -= 1
@@ -2118,6 +2121,133 @@ Namespace Gr2D
                 LV.WriteToXML(inFile, inTabs + 2)
             Next LC
             inFile.WriteNodeEnd("TextTable", inTabs + 1)
+        End Sub
+
+        ''' <summary>
+        ''' Reads what WriteToXML writes: sizes, formats and transforms, then the columns, rows and
+        ''' cell texts, up to inEndTag or "/TextTable".
+        ''' </summary>
+        Public Sub ReadFromXML(ByRef inFile As Common.cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
+            Dim aL() As String
+            Dim NC As Integer = 0, NR As Integer = 0
+            Dim CurrNode As String = ""
+            Dim CellText As String = "", CellEqn As String = "", CellID As String = "", CellImage As String = ""
+            Dim CellR As Integer = 0, CellC As Integer = 0, CellNR As Integer = 1, CellNC As Integer = 1
+            Dim CellFmt As New sTextProperties
+            Dim HasFmt As Boolean = False
+            Do Until inFile.EOF()
+                inFile.ReadNextLine()
+                Select Case inFile.TagText
+                    Case "IDName"
+                        If CurrNode = "CellText" Then CellID = inFile.ValString Else IDName = inFile.ValString
+                    Case "Caption"
+                        Caption = inFile.ValString
+                    Case "NCols", "NRows"
+                        If inFile.TagText = "NCols" Then NC = inFile.ValInteger Else NR = inFile.ValInteger
+                        ReDim Cols(NC) : ReDim Rows(NR) : ReDim Cells(NR, NC)
+                        For i As Integer = 0 To NC : Cols(i) = New cTableCol : Next
+                        For i As Integer = 0 To NR : Rows(i) = New cTableRow : Next
+                    Case "HeaderLines"
+                        NumbHeaderRows = inFile.ValInteger
+                    Case "UseStyle"
+                        UseStyle = inFile.ValBool
+                    Case "BorderCode"
+                        BorderCode = inFile.ValString
+                    Case "ScaleFontToFit"
+                        ScaleFontToFit = inFile.ValBool
+                    Case "MembTag"
+                        MembTag = inFile.ValString
+                    Case "Border"
+                        aL = inFile.AttributesPairString
+                        Border = New cRectangle2D(cXMLFile.FindDblAttrFromPairList(aL, "X1", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y1", 0), _
+                                                  cXMLFile.FindDblAttrFromPairList(aL, "Width", 0), cXMLFile.FindDblAttrFromPairList(aL, "Height", 0))
+                    Case "BorderFormat"
+                        BorderFmt.FromAttrPairList(inFile.AttributesPairString)
+                    Case "VGridFormat"
+                        VGridFmt.FromAttrPairList(inFile.AttributesPairString)
+                    Case "HGridFormat"
+                        HGridFmt.FromAttrPairList(inFile.AttributesPairString)
+                    Case "TransGlobal"
+                        TransGlobal.ReadFromXML(inFile, "/TransGlobal")
+                        TransGlobal.XMLTag = "TransGlobal"
+                    Case "TransLocal"
+                        TransLocal.ReadFromXML(inFile, "/TransLocal")
+                        TransLocal.XMLTag = "TransLocal"
+                    Case "TableColumn", "TableRow"
+                        CurrNode = inFile.TagText
+                    Case "CellText"
+                        CurrNode = "CellText"
+                        CellText = "" : CellEqn = "" : CellID = "" : CellImage = ""
+                        CellR = 0 : CellC = 0 : CellNR = 1 : CellNC = 1 : HasFmt = False
+                    Case "Text"
+                        CellText = inFile.ValString
+                    Case "EqnText"
+                        CellEqn = inFile.ValString
+                    Case "ImageFile"
+                        CellImage = inFile.ValString
+                    Case "Attributes"
+                        aL = inFile.AttributesPairString
+                        Select Case CurrNode
+                            Case "TableColumn"
+                                Dim LC As Integer = cXMLFile.FindIntAttrFromPairList(aL, "ColID", 0)
+                                If LC > 0 And LC <= NC Then
+                                    Cols(LC).ColID = LC
+                                    Cols(LC).Width = cXMLFile.FindDblAttrFromPairList(aL, "Width", 0)
+                                    Cols(LC).Align = CType([Enum].Parse(GetType(HorAlignTypes), cXMLFile.FindStrAttrFromPairList(aL, "Align", Cols(LC).Align.ToString)), HorAlignTypes)
+                                    Cols(LC).Filled = cXMLFile.FindBoolAttrFromPairList(aL, "Filled", False)
+                                    Cols(LC).NoLine = cXMLFile.FindBoolAttrFromPairList(aL, "NoLine", False)
+                                End If
+                            Case "TableRow"
+                                Dim LR As Integer = cXMLFile.FindIntAttrFromPairList(aL, "RowID", 0)
+                                If LR > 0 And LR <= NR Then
+                                    Rows(LR).RowID = LR
+                                    Rows(LR).Height = cXMLFile.FindDblAttrFromPairList(aL, "Height", 0)
+                                    Rows(LR).Align = CType([Enum].Parse(GetType(VerAlignTypes), cXMLFile.FindStrAttrFromPairList(aL, "Align", Rows(LR).Align.ToString)), VerAlignTypes)
+                                    Rows(LR).Filled = cXMLFile.FindBoolAttrFromPairList(aL, "Filled", False)
+                                    Rows(LR).NoLine = cXMLFile.FindBoolAttrFromPairList(aL, "NoLine", False)
+                                End If
+                            Case "CellText"
+                                CellR = cXMLFile.FindIntAttrFromPairList(aL, "RowID", 0)
+                                CellC = cXMLFile.FindIntAttrFromPairList(aL, "ColID", 0)
+                                CellNR = cXMLFile.FindIntAttrFromPairList(aL, "NRows", 1)
+                                CellNC = cXMLFile.FindIntAttrFromPairList(aL, "NCols", 1)
+                        End Select
+                    Case "Format"
+                        aL = inFile.AttributesPairString
+                        HasFmt = True
+                        CellFmt.Color = cXMLFile.FindRGBAttrFromPairList(aL, "Color", Color.Black)
+                        CellFmt.Bold = cXMLFile.FindBoolAttrFromPairList(aL, "Bold", False)
+                        CellFmt.Italic = cXMLFile.FindBoolAttrFromPairList(aL, "Italic", False)
+                        CellFmt.Size = cXMLFile.FindDblAttrFromPairList(aL, "Size", 10)
+                        CellFmt.Underline = cXMLFile.FindBoolAttrFromPairList(aL, "Underline", False)
+                    Case "/CellText"
+                        If CellR > 0 And CellR <= NR And CellC > 0 And CellC <= NC Then
+                            With Cells(CellR, CellC)
+                                .Text = CellText
+                                .EquationScript = CellEqn
+                                .IDName = CellID
+                                .ImageFile = CellImage
+                                .NRows = CellNR
+                                .NCols = CellNC
+                                If HasFmt Then
+                                    Dim aF As sTextProperties = .TextFmt
+                                    aF.Color = CellFmt.Color : aF.Bold = CellFmt.Bold : aF.Italic = CellFmt.Italic
+                                    aF.Size = CellFmt.Size : aF.Underline = CellFmt.Underline
+                                    .TextFmt = aF
+                                End If
+                            End With
+                        End If
+                        CurrNode = ""
+                    Case "/TableColumn", "/TableRow"
+                        CurrNode = ""
+                    Case "CellView"
+                        Dim aCV As New sCellView2D
+                        aCV.ReadFromXML(inFile, "/CellView")
+                        CellViews.Add(aCV)
+                    Case inEndTag, "/TextTable"
+                        Exit Do
+                End Select
+            Loop
         End Sub
 
 
@@ -2322,7 +2452,7 @@ Namespace Gr2D
         End Function
 
         ''' <summary>Clip all the points on this shape IF they are outside the bounds specified </summary>
-        Public Sub Clip(ByVal inBounds As Common.sBounds2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
+        Public Sub Clip(ByVal inBounds As Gr2D.sBounds2D, ByVal inRetain As Common.ClipReturnTypes) Implements iGraphicEntity2D.Clip
         End Sub
 
         ''' <summary>Clip all the points on this shape IF they are outside the polygon specified, return the inside of the polygon</summary>

@@ -101,6 +101,52 @@ Public Structure sArrowHead
           "Leader", (ShowLeader.ToString))
   End Function
 
+  ''' <summary>
+  ''' Draws the head with its tip at inPt, pointing along inAngle (degrees). With inModelAngle the
+  ''' angle is measured in model coordinates (counter-clockwise, y up); otherwise it is already a
+  ''' device angle (clockwise, y down). The head is GetBasicArrowSize device units long times
+  ''' ScaleX and half as wide times ScaleY; inPen and inBrush (or inColor when they are Nothing)
+  ''' draw it.
+  ''' </summary>
+  Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI, ByVal inPt As sPoint2D, _
+                    ByVal inModelAngle As Boolean, ByVal inAngle As Double, ByVal inColor As System.Drawing.Color, _
+                    ByVal inPen As System.Drawing.Pen, ByVal inBrush As System.Drawing.Brush)
+    If HeadType = eArrowHeadTypes.None Then Exit Sub
+    Dim aSize As Double = xApp.GetBasicArrowSize()
+    Dim aLen As Double = aSize * ScaleX
+    Dim aHalfW As Double = 0.25 * aSize * ScaleY
+    Dim aAng As Double = inAngle * Math.PI / 180.0
+    If inModelAngle Then aAng = -aAng
+    Dim dx As Double = Math.Cos(aAng), dy As Double = Math.Sin(aAng)
+    Dim tip As System.Drawing.PointF = inViewer.ProjectedToDevice(inPt)
+    Dim aPen As System.Drawing.Pen = inPen
+    If aPen Is Nothing Then aPen = New System.Drawing.Pen(inColor)
+    Select Case HeadType
+      Case eArrowHeadTypes.Tick
+        ' A slash through the point at 45 degrees to the line.
+        Dim tx As Double = (dx - dy) * 0.5 * aLen / Math.Sqrt(2.0), ty As Double = (dy + dx) * 0.5 * aLen / Math.Sqrt(2.0)
+        inPaper.DrawLine(aPen, CSng(tip.X - tx), CSng(tip.Y - ty), CSng(tip.X + tx), CSng(tip.Y + ty))
+      Case Else
+        Dim bx As Double = tip.X - aLen * dx, by As Double = tip.Y - aLen * dy
+        Dim pts() As System.Drawing.PointF = {tip, _
+          New System.Drawing.PointF(CSng(bx - aHalfW * dy), CSng(by + aHalfW * dx)), _
+          New System.Drawing.PointF(CSng(bx + aHalfW * dy), CSng(by - aHalfW * dx))}
+        If HeadType = eArrowHeadTypes.Simple Then
+          inPaper.DrawLine(aPen, pts(0), pts(1))
+          inPaper.DrawLine(aPen, pts(0), pts(2))
+        Else
+          If Filled Then
+            Dim aBrush As System.Drawing.Brush = inBrush
+            If aBrush Is Nothing Then aBrush = New System.Drawing.SolidBrush(inColor)
+            inPaper.FillPolygon(aBrush, pts)
+            If inBrush Is Nothing Then aBrush.Dispose()
+          End If
+          inPaper.DrawPolygon(aPen, pts)
+        End If
+    End Select
+    If inPen Is Nothing Then aPen.Dispose()
+  End Sub
+
 End Structure
 
 

@@ -9,7 +9,7 @@ Namespace Gr2D
     ''' </summary>
     <cClassIDAttribute("1f76ae31-cd40-42a3-936b-640f33da9897")> _
     Public Class sSectionCut2D
-        Implements iGraphicEntity2D
+        Implements iGraphicEntity2D, IComparable, ZENLELIX.LorvoLix.Common.iXMLDataFile
 
         Public IDName As String
         Public BaseViewID As String
@@ -502,7 +502,7 @@ Namespace Gr2D
             '******************************************
         End Function
 
-        Public Sub WriteToXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inTabs As Integer) Implements ZENLELIX.LorvoLix.Common.iXMLDataFile.WriteToXML
+        Public Sub WriteToXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inTabs As Integer) Implements ZENLELIX.LorvoLix.Common.iXMLDataFile.WriteToXML, iGraphicEntity2D.WriteToXML
             '********************************************************************************************
             If XMLTag = "" Then XMLTag = "SectionCut2D"
             With inFile
@@ -532,7 +532,7 @@ Namespace Gr2D
             '********************************************************************************************
         End Sub
 
-        Public Sub ReadFromXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inEndTag As String) Implements ZENLELIX.LorvoLix.Common.iXMLDataFile.ReadFromXML
+        Public Sub ReadFromXML(ByRef inFile As ZENLELIX.LorvoLix.Common.cXMLFile, ByVal inEndTag As String) Implements ZENLELIX.LorvoLix.Common.iXMLDataFile.ReadFromXML, iGraphicEntity2D.ReadFromXML
             '********************************************************************************************
             With inFile
                 ' Reading ends at the closing tag or at end of file. Alive is set only when the

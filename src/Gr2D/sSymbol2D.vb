@@ -10,7 +10,7 @@ Namespace Gr2D
     '''<summary>Represents all symbols used in drawing such as NorthArrow,LevelSymbol,CutSectionSymbol............</summary>
     <cClassID("8f6e5e7d-551e-4215-ba81-923617fed5cd")> Partial Public Class sSymbol2D
 
-        Implements iGraphicEntity2D
+        Implements iGraphicEntity2D, IComparable
         Public IDName As String
         ''' <summary>a caption for the symbol or a note for it's meaning</summary>
         Public Caption As String
@@ -159,6 +159,47 @@ Namespace Gr2D
                 TxtBrush.Dispose()
                 inPaper.ResetTransform()
             End With
+        End Function
+
+
+        ''' <summary>
+        ''' North mark at the start point of CLine, turned by the line angle: a circle twice the arrow
+        ''' size across, a filled triangle pointing along the turned y axis (north), and Caption (or
+        ''' "N") beyond its tip.
+        ''' </summary>
+        Private Function DrawNorthSymbol(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+            Dim Angle As Double = CLine.AngleDeg
+            Angle = Int(Angle)
+            Angle = -Angle
+            If Not DrawProps.Visible Then Exit Function
+            Dim CLine1 As cLine2D = inViewer.DeviceLineFromLine2D(CLine)
+
+            Dim BaseOffset As Double = xApp.GetBasicArrowSize
+            Dim TxtBrush As Brush = New SolidBrush(DrawProps.LineColor)
+            Dim Pen As Pen = DrawProps.GetPen
+            Dim fMatrix As New Drawing2D.Matrix
+            fMatrix.Translate(CLine1.Pt1.X, CLine1.Pt1.Y)
+            fMatrix.Rotate(Angle)
+            inPaper.Transform = fMatrix
+            Dim Di As Single = CSng(BaseOffset * 2)
+            Dim Rad As Single = CSng(0.5 * Di)
+            inPaper.DrawEllipse(Pen, -Rad, -Rad, Di, Di)
+            ' Device y grows downward, so north is -y.
+            Dim Tri() As PointF = {New PointF(0, -1.5F * Rad), New PointF(-0.5F * Rad, 0.75F * Rad), New PointF(0.5F * Rad, 0.75F * Rad)}
+            inPaper.FillPolygon(TxtBrush, Tri)
+            inPaper.DrawPolygon(Pen, Tri)
+            Dim Cap As String = Caption
+            If Cap = "" Then Cap = "N"
+            Dim aFont As Font = TextProps.GetFont
+            Dim si As SizeF = inPaper.MeasureString(Cap, aFont)
+            Dim TextBrush As Brush = New SolidBrush(TextProps.Color)
+            inPaper.DrawString(Cap, aFont, TextBrush, -0.5F * si.Width, -1.5F * Rad - si.Height)
+            TextBrush.Dispose()
+            aFont.Dispose()
+            Pen.Dispose()
+            TxtBrush.Dispose()
+            inPaper.ResetTransform()
+            Return True
         End Function
 
         ''' <summary>

@@ -38,5 +38,26 @@ Public Structure sTransformStep
 
     End Function
 
+    ''' <summary>
+    ''' Reads what WriteToXML writes, up to inEndTag or "/TransformStep".
+    ''' </summary>
+    Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
+        Dim aL() As String
+        Do Until inFile.EOF()
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "TransType"
+                    TransType = inFile.ValString
+                Case "CordSystem"
+                    CordSystem = inFile.ValString
+                Case "Value"
+                    aL = inFile.AttributesPairString
+                    Value = New sPoint3Din2D(cXMLFile.FindDblAttrFromPairList(aL, "X", 0), cXMLFile.FindDblAttrFromPairList(aL, "Y", 0), cXMLFile.FindDblAttrFromPairList(aL, "Z", 0))
+                Case inEndTag, "/TransformStep"
+                    Exit Do
+            End Select
+        Loop
+    End Sub
+
 End Structure
 End Namespace

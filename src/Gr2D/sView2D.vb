@@ -5,7 +5,7 @@ Namespace Gr2D
 
 
 Partial Public Structure sView2D
-    Implements iGraphicEntity2D
+    Implements iGraphicEntity2D, IComparable
 
     Public IDName As String                                             'System ID that can be used by program to easily locate veiw and objects inside view
     Public Caption As sViewCaption                                      'Title to used for that view
@@ -425,7 +425,7 @@ Partial Public Structure sView2D
                     ' A dimension is matched when its current ends equal the edited one's previous
                     ' ends, within the point-merge tolerance set above. Only the first match is
                     ' replaced.
-                    If (CompareObjectsMatch(DimLines.Item(myJ).Pt1, inView.DimLines(myI).Pt1Prev, False) AndAlso CompareObjectsMatch(DimLines.Item(myJ).Pt2, inView.DimLines(myI).Pt2Prev, False)) Then
+                    If (CompareObjectsMatch(DimLines.DimLines(myJ).Pt1, inView.DimLines(myI).Pt1Prev, False) AndAlso CompareObjectsMatch(DimLines.DimLines(myJ).Pt2, inView.DimLines(myI).Pt2Prev, False)) Then
                         DimLines.DimLines(myJ) = inView.DimLines(myI)
                         DimLines.DimLines(myJ).Move(myDx, myDy)
                         Exit For
@@ -476,10 +476,10 @@ Partial Public Structure sView2D
         For myI = 1 To myND
             If inView.RebarCalls.Items(myI).CallOut.Edited Then
                 For myJ = 1 To myND1
-                    If CompareObjectsMatch(RebarCalls.Item(myJ).CallOut.Points, inView.RebarCalls.Item(myI).CallOut.PtsPrev, False) Then
-                        RebarCalls.Items(myJ).CallOut = inView.RebarCalls.Item(myI).CallOut
-                        RebarCalls.Items(myJ).Lines = inView.RebarCalls.Item(myI).Lines
-                        RebarCalls.Items(myJ).Dots = inView.RebarCalls.Item(myI).Dots
+                    If CompareObjectsMatch(RebarCalls.Items(myJ).CallOut.Points, inView.RebarCalls.Items(myI).CallOut.PtsPrev, False) Then
+                        RebarCalls.Items(myJ).CallOut = inView.RebarCalls.Items(myI).CallOut
+                        RebarCalls.Items(myJ).Lines = inView.RebarCalls.Items(myI).Lines
+                        RebarCalls.Items(myJ).Dots = inView.RebarCalls.Items(myI).Dots
                         RebarCalls.Items(myJ).Move(myDx, myDy)
                         Exit For
                     End If
@@ -773,11 +773,11 @@ Partial Public Structure sView2D
     ''' AlignFromLineToOrigin the move is undone first and then the rotation. Neither of them
     ''' updates Bounds.
     ''' </summary>
-    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D)
+    Public Sub AlignFromOriginToLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.AlignFromOriginToLine
         Me.Rotate(-inLine.AngleDeg)
         Me.Move(inLine.Pt1.X, inLine.Pt1.Y)
     End Sub
-    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D)
+    Public Sub AlignFromLineToOrigin(ByVal inRefLine As cLine2D) Implements iGraphicEntity2D.AlignFromLineToOrigin
         Me.Move(-inRefLine.Pt1.X, -inRefLine.Pt1.Y)
         Me.Rotate(inRefLine.AngleDeg)
     End Sub
@@ -995,7 +995,7 @@ Partial Public Structure sView2D
     Private Sub ReadFromXML1(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGraphicEntity2D.ReadFromXML
         Me.ReadFromXML(inFile, inEndTag)
     End Sub
-    Public Sub Rotate(ByVal inAngle As Double)
+    Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
 
         For myI = 0 To myNEnts
             If Not Entities(myI) Is Nothing Then
@@ -1003,7 +1003,7 @@ Partial Public Structure sView2D
             End If
         Next
     End Sub
-    Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double)
+    Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
 
     End Sub
     Public Sub Scale1(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
@@ -1012,7 +1012,7 @@ Partial Public Structure sView2D
     ''' The first move brings the lower-left corner of the bounds to the origin, and all offsets
     ''' below are measured from there.
     ''' </summary>
-    Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean)
+    Public Sub ScaleToFitInRectangle(ByVal inRect As cRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
         'Bring it back to local point
         Me.ComputeBounds()
         Me.Move(-Me.Bounds.MinX, -Me.Bounds.MinY)
@@ -1050,9 +1050,9 @@ Partial Public Structure sView2D
         Me.Move(myDx, myDy)
         Me.ComputeBounds()
     End Sub
-    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
     End Function
-    Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean
+    Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
     End Function
     Private Property Tag1() As String Implements iGraphicEntity2D.Tag
         Get
@@ -1070,7 +1070,7 @@ Partial Public Structure sView2D
 
         End Set
     End Property
-    Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
 
     End Sub
     Public Function WriteToGraphicFile1(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile

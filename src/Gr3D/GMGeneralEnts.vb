@@ -46,11 +46,11 @@ Namespace Gr3D
         ' sub-models are not projected here.
         Select Case Entities(Ix).EntityType
           Case eGeomEntityTypes.Area
-            xV2D.Areas.Add(Entities(Ix).ToGraphicEnt2D(inPlane))
+            xV2D.Areas.Add(TryCast(Entities(Ix).ToGraphicEnt2D(inPlane), cPolygon2D))
           Case eGeomEntityTypes.Line
-            xV2D.Lines.Add(Entities(Ix).ToGraphicEnt2D(inPlane))
+            xV2D.Lines.Add(TryCast(Entities(Ix).ToGraphicEnt2D(inPlane), cLine2D))
           Case eGeomEntityTypes.DimLine
-            xV2D.DimLines.Add(Entities(Ix).ToGraphicEnt2D(inPlane))
+            xV2D.DimLines.Add(TryCast(Entities(Ix).ToGraphicEnt2D(inPlane), cDimLine2D))
         End Select
       Next Ix
       Return xV2D

@@ -216,7 +216,7 @@ Partial Public Structure sGMPath : Implements iGeomEntity3D
             nseg = Me.Points.GetUpperBound(0) - 1
             ents = New sGMEntities(nseg)
             For I = 1 To nseg
-                ents.Ents(I) = New sGMLine(Me.Points(I), Me.Points(I + 1), "")
+                ents.Items(I) = New sGMLine(Me.Points(I), Me.Points(I + 1), "")
             Next
             Return ents
         Else

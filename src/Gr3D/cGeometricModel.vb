@@ -62,7 +62,7 @@ Namespace Gr3D
                 End If
             End If
             If tDoInit Then
-                myGMEnts = New sGMEntities()
+                myGMEnts = New sGMEntities(0)
             End If
         End Sub
         ''' <summary>
@@ -608,18 +608,17 @@ Public Property GMEntities() As sGMEntities
         Public Equipment As Boolean = True
     End Class
     ''' <summary>
-    ''' Base graphic file reader. Its defaults read nothing and return empty results.
+    ''' Graphic file reader for 3D models: the 2D reader with GetGeometricMode added. Its defaults
+    ''' read nothing and return empty results.
     ''' </summary>
     <cClassIDAttribute("11624a54-1540-4808-b591-00c66fe877dd")> _
     Public Class cGraphicFileReader
-        Inherits cBaseObject
-        Protected myFileNo As Integer
-        Protected myFileName As String
+        Inherits Gr2D.cGraphicFileReader
 
-        Public Overridable Function ReadNativeModel(ByVal inFileName As String) As FunctionResponse
+        Public Overrides Function ReadNativeModel(ByVal inFileName As String) As FunctionResponse
             Return FunctionResponse.None
         End Function
-        Public Overridable Function GetLayerNames() As String()
+        Public Overrides Function GetLayerNames() As String()
             ' tNames(0) declares one element holding Nothing, so the default result has length 1,
             ' not 0.
             Dim tNames(0) As String
@@ -630,11 +629,11 @@ Public Property GMEntities() As sGMEntities
             Dim tModel As New sGeomModel("Model1")
             Return tModel
         End Function
-        Public Overridable Function GetEntityNames() As String()
+        Public Overrides Function GetEntityNames() As String()
             Dim tNames(0) As String
             Return tNames
         End Function
-        Public Overridable Function GetViewOptionsFromLayers() As cViewOptions
+        Public Overrides Function GetViewOptionsFromLayers() As cViewOptions
             Dim tOpts As New cViewOptions(0)
             Return tOpts
         End Function

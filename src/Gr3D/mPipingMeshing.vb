@@ -169,7 +169,7 @@ Public Module mPipingMeshing
         End Select
     End Function
     Function MakeQuadsFromTwoPaths(inPath1() As sPoint3D, inPath2() As sPoint3D, Optional isWindingPositive As Boolean = True) As sGMEntities
-        Dim ents As New sGMEntities
+        Dim ents As New sGMEntities(0)
         ' Only inPath1 sets the count, so inPath2 must have at least as many points. N points give
         ' N-1 quads.
         Dim nUDiv As Integer = UBound(inPath1)

@@ -103,7 +103,7 @@ Public Structure sGMPoints
     Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) Implements iGeomEntities3D.ReadFromXML
     End Sub
 
-    Public Function RemoveDuplicates() As FunctionResponse
+    Public Function RemoveDuplicates() As FunctionResponse Implements iGeomEntities3D.RemoveDuplicates
     End Function
 
     Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inAngle As Double) Implements iGeomEntities3D.Rotate

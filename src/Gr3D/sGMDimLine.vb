@@ -12,21 +12,17 @@ Public Structure sGMDimLine
 
 #Region " Constructors "
     Public Sub New(ByVal inCap As String)
-        MyBase.New()
         DL2D = New Gr2D.cDimLine2D(inCap)
     End Sub
     Public Sub New(ByVal inCap As String, ByVal inPt1 As sGMPoint, ByVal inPt2 As sGMPoint, ByVal inPt3 As sGMPoint)
-        MyBase.New()
         ' Each 3D point is projected onto the XY view plane before it reaches the 2D dimension
         ' line, so Z values are dropped.
         DL2D = New Gr2D.cDimLine2D(inCap, inPt1.ToGraphicEnt2D(Common.ViewPlanes.XY), inPt2.ToGraphicEnt2D(Common.ViewPlanes.XY), inPt3.ToGraphicEnt2D(Common.ViewPlanes.XY))
     End Sub
     Public Sub New(ByVal inCap As String, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double)
-        MyBase.New()
         DL2D = New Gr2D.cDimLine2D(inCap, X1, Y1, X2, Y2)
     End Sub
     Public Sub New(ByVal inCap As String, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal inOffset As Double)
-        MyBase.New()
         DL2D = New Gr2D.cDimLine2D(inCap, X1, Y1, X2, Y2)
     End Sub
 

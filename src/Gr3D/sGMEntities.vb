@@ -17,7 +17,6 @@ Public Structure sGMEntities
     ''' empty.
     ''' </summary>
     Public Sub New(ByVal inCount As Integer)
-        MyBase.New()
         ReDim Items(inCount + 20)
         myCount = inCount
     End Sub
@@ -57,7 +56,7 @@ Public Structure sGMEntities
 
         End If
     End Sub
-    Public Sub Add(ByVal inVal As iGeomEntities3D, ByVal inClr As Integer) Implements iGeomEntities3D.Add
+    Public Sub Add(ByVal inVal As iGeomEntities3D, ByVal inClr As Integer)
         If Not inVal Is Nothing Then
             Dim cnt As Integer = inVal.Count
             Dim st As Integer = myCount
@@ -92,13 +91,13 @@ Public Structure sGMEntities
     ''' Only the logical count changes and Items is not resized. inCount must not exceed
     ''' Items.GetUpperBound(0), or every loop over Count() will go out of range.
     ''' </summary>
-    Public Sub SetCount(ByVal inCount As Integer) Implements iGeomEntities3D.SetCount
+    Public Sub SetCount(ByVal inCount As Integer)
         myCount = inCount
     End Sub
     ''' <summary>
     ''' Drops the spare capacity. The next Add reallocates again.
     ''' </summary>
-    Public Sub RedimToCount() Implements iGeomEntities3D.RedimToCount
+    Public Sub RedimToCount()
         ReDim Preserve Items(myCount)
     End Sub
     Public Function GetEntities(ByVal inType As eGeomEntityTypes) As sGMEntities Implements iGeomEntities3D.GetEntities
@@ -113,7 +112,7 @@ Public Structure sGMEntities
     ''' The range is inclusive, and the end is clamped to Count(). After clamping, the end must be
     ''' greater than the start. For example, (3, 3) returns an empty set.
     ''' </summary>
-    Public Function GetEntities(ByVal inStartIndex As Integer, ByVal inEndIndex As Integer) As sGMEntities
+    Public Function GetEntities(ByVal inStartIndex As Integer, ByVal inEndIndex As Integer) As sGMEntities Implements iGeomEntities3D.GetEntities
         If inEndIndex > myCount Then inEndIndex = myCount
         If inEndIndex > inStartIndex Then
             Dim tent As New sGMEntities(0)
@@ -126,7 +125,7 @@ Public Structure sGMEntities
         End If
 
     End Function
-    Public Function GetEntities(ByVal inObjType As String) As sGMEntities
+    Public Function GetEntities(ByVal inObjType As String) As sGMEntities Implements iGeomEntities3D.GetEntities
         Return New sGMEntities(0)
     End Function
     ''' <summary>
@@ -144,7 +143,9 @@ Public Structure sGMEntities
 
 #End Region
     Public Sub MirrorAboutAxis(ByVal inAxis As eMirrorPlaneTypes, ByVal inFlipAsGroup As Boolean) Implements iGeomEntities3D.MirrorAboutAxis
-
+        For i As Integer = 1 To Count()
+            Items(i).MirrorAboutAxis(inAxis)
+        Next
     End Sub
     Public Sub MirrorAboutPlane(ByVal inPlane As sPlane, ByVal inFlipAsGroup As Boolean) Implements iGeomEntities3D.MirrorAboutPlane
         'Not Implemented
@@ -190,7 +191,7 @@ Public Structure sGMEntities
     ''' Rotates first, so that global Z points from inPt1 to inPt2, and then translates to inPt1.
     ''' Moving first would carry the offset through the rotation as well.
     ''' </summary>
-    Public Sub AlignWithLine(inPt1 As sPoint3D, inPt2 As sPoint3D) Implements iGeomEntities3D.AlignWithLine
+    Public Sub AlignWithLine(inPt1 As sPoint3D, inPt2 As sPoint3D)
         Dim tvector, vector_nrm As sVector3
         tvector = sVector3.Subtract(inPt2.ToVector3, inPt1.ToVector3)
         vector_nrm = tvector
@@ -230,7 +231,7 @@ Public Structure sGMEntities
     ''' run Pt1 of the first line, then Pt2 of every line in order. Entities that are not lines are
     ''' not copied into tlins.
     ''' </summary>
-    Public Function GetPathFromLines() As sGMEntities Implements iGeomEntities3D.GetPathFromLines
+    Public Function GetPathFromLines() As sGMEntities
         'register all of the lines into an array of lines to 
         Dim tmp1 As sGMEntities = GetEntities(eGeomEntityTypes.Line)
         Dim tcnt As Integer = tmp1.Count
@@ -244,7 +245,7 @@ Public Structure sGMEntities
         Next i
         '#first get list  of four way connection
         ReDim tEnt(0)
-        tcnt = Count()
+        tcnt = tmp1.Count
 
         Dim isJoined(tcnt) As Boolean
 

@@ -13,20 +13,17 @@ Public Structure sGMLine
     Public Params As Common.sParameterInTextSet
 
     Public Sub New(ByVal inLine As sLine3D)
-        MyBase.New()
         Pt1 = inLine.Pt1
         Pt2 = inLine.Pt2
         IsAlive = True
     End Sub
     Public Sub New(ByVal inP1 As sPoint3D, ByVal inP2 As sPoint3D, Optional inDispTag As String = "")
-        MyBase.New()
         Pt1 = inP1
         Pt2 = inP2
         IsAlive = True
         DisplayTag = inDispTag
     End Sub
     Public Sub New(ByVal inP1 As sPoint3D, ByVal inP2 As sPoint3D, inClr As Integer)
-        MyBase.New()
         Pt1 = inP1
         Pt2 = inP2
         Pt1.Color = inClr

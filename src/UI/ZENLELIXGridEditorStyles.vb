@@ -34,6 +34,26 @@ Namespace UI
         ''' A table editable grid with number or rows fixed
         ''' </summary>
         TableEditableFixedRows
+
+        ''' <summary>
+        ''' Two columns, name and numerical value; only the value column is editable
+        ''' </summary>
+        Numerical
+
+        ''' <summary>
+        ''' Display only, nothing is editable
+        ''' </summary>
+        [ReadOnly]
+
+        ''' <summary>
+        ''' Rows cannot be added or removed
+        ''' </summary>
+        NoRows
+
+        ''' <summary>
+        ''' Neither columns nor rows can be added or removed
+        ''' </summary>
+        NoColumnsOrRows
     End Enum
 
 End Namespace
