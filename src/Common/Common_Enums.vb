@@ -394,10 +394,10 @@ Public Enum LineOffsetChecks
     OnLevel
     FullyAbove
     FullyBelow
-    Both = Intersect
+    Both = FullyBelow
     OnLine = OnLevel
-    AbvOnly = FullyAbove
-    BlwOnly = FullyBelow
+    AbvOnly = Intersect
+    BlwOnly = FullyAbove
 End Enum
 Public Enum LocalLanguages
     ''' <summary>

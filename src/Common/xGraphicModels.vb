@@ -15,10 +15,10 @@ Namespace Common
         Protected myMargins As sMargins2D
         Protected myTables As cGrEntTables
         Protected myImages As cGrEntImages
-        Protected myTexts As sAnnotations2D
+        Protected myTexts As New sAnnotations2D(0)
 
 
-        Private myClientArea As cRectangle2D
+        Private myClientArea As New cRectangle2D
 
         Private myStyle As ReportPageStyles
         Private myHeader As New cGrView2D
@@ -117,7 +117,7 @@ Namespace Common
                 myHeader = myTB.GetGrView2D
             End If
             If Not (myFB Is Nothing) Then
-                myFooter = myTB.GetGrView2D
+                myFooter = myFB.GetGrView2D
             End If
 
             ' Replaces the tables and images with new empty collections, dropping anything held

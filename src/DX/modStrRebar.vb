@@ -153,7 +153,7 @@ Namespace DX
 
             ''' <summary>
             ''' Needs at least two points; with one, x(I + 1) at the first ring is out of range. The
-            ''' result is always False, and the mesh comes back through the ByRef arguments.
+            ''' mesh comes back through the ByRef arguments.
             ''' </summary>
             Public Function CreateTrianguleMesh(ByRef NumberPoints As Integer, ByRef outX() As Double, ByRef outy() As Double, ByRef outZ() As Double, ByRef nx() As Double, ByRef ny() As Double, ByRef nz() As Double, ByRef NumberTriangles As Integer, ByRef Connectivity(,) As Integer) As Boolean
                 ' There is one ring of ccc vertices per bar point, then the start cap centre at
@@ -347,7 +347,7 @@ Namespace DX
                         I = I
                     End If
                 Next
-                Return False
+                Return True
 
             End Function
 

@@ -116,15 +116,15 @@ Public Structure sTextProperties
         If Size > 0 And FontName <> "" Then
             s = xApp.GetTextEmSize(Size) * fact
             style = FontStyle.Regular
-            ' Each later line overrides the ones before it, so Bold with Underline but no Italic
-            ' ends as Underline alone, and Bold with Italic and Underline ends as Italic with
-            ' Underline.
+            ' Each later line overrides the ones before it, so every combination of the three
+            ' styles ends with all of its styles set.
             If Bold Then style = FontStyle.Bold
             If Italic Then style = FontStyle.Italic
             If Underline Then style = FontStyle.Underline
+            If Bold And Underline Then style = FontStyle.Bold Or FontStyle.Underline
             If Bold And Italic Then style = FontStyle.Bold Or FontStyle.Italic
-            If Bold And Italic And Underline Then style = FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline
             If Italic And Underline Then style = FontStyle.Italic Or FontStyle.Underline
+            If Bold And Italic And Underline Then style = FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline
             ' If the font cannot be created, Arial 8 is returned instead of raising an error, as
             ' it is for a zero size or empty name.
             Try
@@ -148,9 +148,10 @@ Public Structure sTextProperties
             If Bold Then style = FontStyle.Bold
             If Italic Then style = FontStyle.Italic
             If Underline Then style = FontStyle.Underline
+            If Bold And Underline Then style = FontStyle.Bold Or FontStyle.Underline
             If Bold And Italic Then style = FontStyle.Bold Or FontStyle.Italic
-            If Bold And Italic And Underline Then style = FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline
             If Italic And Underline Then style = FontStyle.Italic Or FontStyle.Underline
+            If Bold And Italic And Underline Then style = FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline
             Try
                 Return (New System.Drawing.Font(FontName, CSng(s), style))
             Catch ex As Exception

@@ -199,6 +199,22 @@ Namespace Gr2D
 
         End Sub
 
+        ''' <summary>
+        ''' Draws the view (its entities, tables and caption) and the entities added to it. With
+        ''' DrawViewFirst the view goes under the added entities, otherwise over them.
+        ''' </summary>
+        Public Overrides Sub Draw2D(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI)
+
+            If myDrawViewFirst Then myView.Draw2D(inPaper, inViewer)
+
+            For i As Integer = 0 To myGrEnts.Count - 1
+                If myGrEnts(i).Alive Then myGrEnts(i).Draw2D(inPaper, inViewer)
+            Next
+
+            If Not myDrawViewFirst Then myView.Draw2D(inPaper, inViewer)
+
+        End Sub
+
         Public Overrides Function GetSnapLines() As cLines2D
 
             Return myView.GetSnapLines

@@ -449,6 +449,7 @@ Public Structure sPoint2D : Implements iGraphicEntity2D : Implements IComparable
     End Set
   End Property
   Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
+    GetBounds = New sBounds2D(0.0) : UpdateBounds(GetBounds)
   End Function
   Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntity2D.ReadFromGraphicFile
   End Function

@@ -605,7 +605,7 @@ Namespace Gr2D
         ''' Returns the bounds of the entity.
         ''' </summary>
         Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
-            GetBounds = New sBounds2D
+            GetBounds = New sBounds2D(0.0) : UpdateBounds(GetBounds)
         End Function
 
         ''' <summary>

@@ -12,6 +12,7 @@ Partial Public Class cDimLine2D
             DrawProps = New sDrawProperties(Color.Black, 1)
             Arrow1 = New sArrowHead(eArrowHeadTypes.Tick)
             Arrow2 = New sArrowHead(eArrowHeadTypes.Tick)
+            DrawnRect = New cRectangle2D(True)
             Alive = True
         End If
     End Sub

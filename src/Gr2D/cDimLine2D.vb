@@ -432,7 +432,7 @@ Namespace Gr2D
       End Set
     End Property
     Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
-
+      GetBounds = New sBounds2D(0.0) : UpdateBounds(GetBounds)
     End Function
 
     ''' <summary>

@@ -502,6 +502,7 @@ Public Class cGrEntCurveGeneral
     End Sub
 
     Public Sub New(ByVal inPts As sPoint2D(), ByVal inCurveType As CurveTypes)
+        MyBase.New(False)
         Dim pts As New cPoints2D()
         pts.Points = inPts
         ' Repeated points are dropped before the polyline is built.

@@ -60,7 +60,7 @@ Public Class cGrGridSystemPlan
         Dim N1 As Integer = myLins1.GridLines.GetUpperBound(0)
         Dim N2 As Integer = myLins2.GridLines.GetUpperBound(0)
         ' Each of the N2 second-set lines gives N1-1 segments, and each of the N1 first-set lines
-        ' gives N2-1. Example: N1=3, N2=2 gives 3+4=7 filled, and N1*N2 adds 6 more slots.
+        ' gives N2-1. Example: N1=3, N2=2 gives 3+4=7 filled; the N1*N2 spare slots are trimmed at the end.
         aCount = (N2 - 1) * N1 + (N1 - 1) * N2
         aCount += N1 * N2
         '
@@ -95,6 +95,7 @@ Public Class cGrGridSystemPlan
                 Lins.Lines(aCount) = New cLine2D(x1, y1, x1, y2)
             Next j
         Next i
+        ReDim Preserve Lins.Lines(aCount)
         Return Lins
     End Function
     Private Function GenerateDimLines() As cDimLines2D

@@ -76,8 +76,10 @@ Namespace Gr2D
         Return myLines(1)
       End Get
       Set(value As cLine2D)
-        ' An empty collection is replaced by one of size 1, so index 1 exists before it is
+        ' The mesh is created on first use (the constructors from points set the line before
+        ' Initialize). An empty collection is replaced by one of size 1, so index 1 exists before it is
         ' assigned. Unlike the Line setter, this setter also marks the line Alive.
+        If myLines Is Nothing Then InitializeMesh()
         If myLines.Count = 0 Then myLines = New cLines2D(1)
         myLines(1) = value
         myLines.Lines(1).Alive = True
@@ -186,6 +188,17 @@ Namespace Gr2D
       End If
 
     End Sub
+    ''' <summary>
+    ''' The end points, one x, y pair per sizing handle: Pt1 then Pt2.
+    ''' </summary>
+    Public Overrides Function GetSizeParameters() As List(Of Object)
+      Return New List(Of Object) From {myLin.Pt1.X, myLin.Pt1.Y, myLin.Pt2.X, myLin.Pt2.Y}
+    End Function
+    Public Overrides Function SetSizeParameters(inObjects As List(Of Object)) As Boolean
+      If inObjects Is Nothing OrElse inObjects.Count < 4 Then Return False
+      myLin = New cLine2D(CDbl(inObjects(0)), CDbl(inObjects(1)), CDbl(inObjects(2)), CDbl(inObjects(3)))
+      Return True
+    End Function
     Public Overrides Function SelectAtPoint(inX As Double, inY As Double) As Boolean
 
       ' Handles are tested before the line itself, so clicking an end point selects it for
@@ -413,6 +426,7 @@ Namespace Gr2D
         Return myPLs(1)
       End Get
       Set(value As cPolyLine2D)
+        If myPLs Is Nothing Then InitializeMesh()
         If myPLs.Count = 0 Then myPLs = New cPolyLines2D(1)
         myPLs(1) = value
       End Set

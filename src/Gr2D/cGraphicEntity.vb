@@ -34,11 +34,12 @@ Public Class cGraphicEntity
 #Region "New and Initialization Routines"
 
     ''' <summary>
-    ''' The argument goes to the base constructor as a cGraphicObject. None of this class's
-    ''' collections are set here.
+    ''' New() starts with an empty mesh. The copy constructor passes its argument to the base
+    ''' constructor as a cGraphicObject and sets none of this class's collections.
     ''' </summary>
     Public Sub New()
         MyBase.New()
+        InitializeMesh()
     End Sub
     Public Sub New(ByVal value As cGraphicEntity)
         MyBase.New(CType(value, cGraphicObject))
@@ -197,12 +198,10 @@ Public Class cGraphicEntity
                     Return True
                 End If
             Else
-                ' An unfilled polygon is hit only on its outline. The outline is tested as Count -
-                ' 1 segments between consecutive points, so a polygon with fewer than two points
-                ' tests nothing.
-                For myInd As Integer = 1 To myPgs(myIndex).Points.Count - 1
-                    Dim myLine As New cLine2D(myPgs(myIndex).Points(myInd), myPgs(myIndex).Points(myInd + 1))
-                    If myLine.SelectAtPoint(inX, inY) Then Return True
+                ' An unfilled polygon is hit only on its outline, closing edge included.
+                For myInd As Integer = 1 To myPgs(myIndex).Points.Count
+                    Dim myLine As New cLine2D(myPgs(myIndex).Points(myInd), myPgs(myIndex).Points(myInd Mod myPgs(myIndex).Points.Count + 1))
+                    If myLine.SelectAtPoint(inX, inY) Then Selected = True : Return True
                 Next
             End If
 

@@ -145,6 +145,9 @@ Partial Public Class cGraphicViewerGDI
                             ZoomAll()
                         Case GrViewerModes.MovePan, GrViewerModes.Pan
                             RefreshDisplay()
+                        Case GrViewerModes.DrawText, GrViewerModes.DrawObject
+                            ' TwoEndedByPoints: the press and the release are the two ends
+                            If myObjDrawEnd = GrDrawEndModes.TwoEndedByPoints Then CheckAndTerminateObjectDraw(e)
                         Case GrViewerModes.ObjectEdit
                             If myModelJustMoved And myModel.SelectedObjects.Count > 0 Then
                                 aObjs = New cGraphicObjects
@@ -222,9 +225,10 @@ ErrLabel:
 
         ClearSnapEntities()
 
-        ' points, then mid points: the nearest within the snap distance
+        ' points, then mid points: the nearest within the snap distance. The point list also
+        ' holds the line crossings when intersections are on.
         aBest = mySnapDist
-        If mySnapPoints And mySnapPtList IsNot Nothing Then
+        If (mySnapPoints Or mySnapIntersections) And mySnapPtList IsNot Nothing Then
             For i = 1 To mySnapPtList.Count
                 aDist = aPt.DistanceFromPoint(mySnapPtList(i))
                 If aDist <= aBest Then

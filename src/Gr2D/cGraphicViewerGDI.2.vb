@@ -292,7 +292,7 @@ Partial Public Class cGraphicViewerGDI
             Select Case value
                 Case GrViewerModes.Normal, GrViewerModes.SelectObjects, GrViewerModes.MoveObjects, _
                      GrViewerModes.CopyObjects, GrViewerModes.ZoomIn, GrViewerModes.Pan, _
-                     GrViewerModes.ZoomOut
+                     GrViewerModes.ZoomOut, GrViewerModes.ObjectEdit
                     'Do Nothing
                 Case Else
                     myModel.ClearSelection(False)
@@ -591,9 +591,9 @@ Partial Public Class cGraphicViewerGDI
         End Get
     End Property
 
-    Public Property AllowHorizontalMove As Boolean
+    Public Property AllowHorizontalMove As Boolean = True
 
-    Public Property AllowVerticalMove As Boolean
+    Public Property AllowVerticalMove As Boolean = True
 
     Public Property AllowMouseWheelMove As Boolean
 

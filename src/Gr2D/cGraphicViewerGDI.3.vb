@@ -224,11 +224,13 @@ Namespace Gr2D
                                 myObjDrawClickCount = 1
                             End If
 
-                            AddToMouseTrack(myCurrMouse.Down)
+                            ' The device overload snaps the click and holds it to the draw constraint.
+                            AddToMouseTrack(e.X, e.Y)
                         Case GrViewerModes.DrawText, GrViewerModes.DrawObject
                             'the ene end mode here is set to ThreeClick
                             If Not myContDrawActive Then
                                 'This is the first point
+                                myObjDrawClickCount = 0
                                 Select Case myObjDrawEnd
                                     Case GrDrawEndModes.TwoClick, GrDrawEndModes.Free, GrDrawEndModes.OneClick, _
                                          GrDrawEndModes.TwoEndedByPoints, GrDrawEndModes.SingleClick_PreviewEnd ' pt like single pt objects
@@ -241,13 +243,15 @@ Namespace Gr2D
                                         AddToMouseTrack(myCurrMouse.Down)
                                         myObjDrawClickCount += 1
                                         myContDrawActive = True
+                                        ' One click places the object and ends the draw.
+                                        If myObjDrawEnd = GrDrawEndModes.OneClick Then CheckAndTerminateObjectDraw(e)
                                     Case GrDrawEndModes.ThreeClick 'polyline like and text 
 
                                         AddToMouseTrack(myCurrMouse.Down)
                                         AddToMouseTrack(myCurrMouse.Down)
                                         myObjDrawClickCount += 1
                                         myContDrawActive = True
-                                    Case GrDrawEndModes.FullAuto 'circle type objects
+                                    Case GrDrawEndModes.FullAuto, GrDrawEndModes.NPointsByEnter 'circle type objects
 
                                         AddToMouseTrack(myCurrMouse.Down)
                                         AddToMouseTrack(myCurrMouse.Down)
@@ -257,9 +261,9 @@ Namespace Gr2D
                             Else
                                 'We already have pts and now checking for drawd end
                                 If myObjDrawEnd = GrDrawEndModes.ThreeClick Then
-                                    ' In ThreeClick mode, clicks add points until the count
-                                    ' reaches 3. The next click ends the draw.
-                                    If myObjDrawClickCount < 3 Then
+                                    ' In ThreeClick mode, the second click adds a point and the
+                                    ' third click ends the draw.
+                                    If myObjDrawClickCount < 2 Then
                                         AddToMouseTrack(myCurrMouse.Down)
                                         AddToMouseTrack(myCurrMouse.Down)
                                         myObjDrawClickCount += 1
@@ -269,7 +273,7 @@ Namespace Gr2D
                                         CheckAndTerminateObjectDraw(e)
                                     End If
 
-                                ElseIf myObjDrawEnd = GrDrawEndModes.FullAuto Then
+                                ElseIf myObjDrawEnd = GrDrawEndModes.FullAuto Or myObjDrawEnd = GrDrawEndModes.NPointsByEnter Then
                                     AddToMouseTrack(myCurrMouse.Down)
                                     AddToMouseTrack(myCurrMouse.Down)
                                     myObjDrawClickCount += 1
@@ -281,6 +285,15 @@ Namespace Gr2D
                                 End If
                             End If
                     End Select  'close out object draw case 0 in
+
+                Case MouseButtons.Right
+                    ' The right button cancels a continuous draw: the points so far are dropped.
+                    If myContDrawActive Then
+                        myMouseTrack.Clear()
+                        myContDrawActive = False
+                        RefreshDisplay()
+                        RaiseEvent CancelContinuousDrawByRightClick(Me)
+                    End If
 
                 Case MouseButtons.Middle
 
@@ -320,6 +333,8 @@ ErrLabel:
             Dim X As Double = DeviceToProjectedX(e.X)
             Dim Y As Double = DeviceToProjectedY(e.Y)
             SnapMouseCords(X, Y)
+            ' The preview follows the draw constraint the next click will get.
+            If myContDrawActive And GetBasicDrawMode() = BasicDrawModes.DrawPoly And myMouseTrack.Count > 0 Then GetConstraintCords(myMouseTrack(myMouseTrack.Count).X, myMouseTrack(myMouseTrack.Count).Y, X, Y)
             myCurrMouse.Move.X = X
             myCurrMouse.Move.Y = Y
             myCurrMouse.Move.Active = True
@@ -410,7 +425,7 @@ ErrLabel:
                             Case GrViewerModes.DrawText, GrViewerModes.DrawObject
                                 'draw end by mouse
                                 Select Case myObjDrawEnd
-                                    Case GrDrawEndModes.TwoClick, GrDrawEndModes.Free
+                                    Case GrDrawEndModes.TwoClick, GrDrawEndModes.Free, GrDrawEndModes.TwoEndedByPoints
                                         ' In TwoClick and Free mode, point 2 is always the
                                         ' rubber-band copy added on the press.
                                         ModifyMouseTrackForSnappedCords(2, myCurrMouse.Move.X, myCurrMouse.Move.Y)
@@ -577,7 +592,7 @@ ErrLabel:
                     Case GrViewerModes.ZoomIn, GrViewerModes.ZoomOut
 
                     Case GrViewerModes.DrawArbPoly, GrViewerModes.DrawRectangle, GrViewerModes.DrawArbPolyline, _
-                         GrViewerModes.DrawCurve, _
+                         GrViewerModes.DrawCurve, GrViewerModes.DrawAngledRectangle, GrViewerModes.DrawDimLine3Point, GrViewerModes.Draw3PointArc, _
                           GrViewerModes.DrawCircle2Point, GrViewerModes.DrawCircle3Point
                         myContDrawActive = False
                         ' The track is cleared right after the event, so handlers must copy any
@@ -667,6 +682,8 @@ ErrLabel:
                         tempx = ProjectedToDeviceX(tempx)
                         tempy = ProjectedToDeviceY(tempy)
                         AddToMouseTrack(tempx, tempy)
+                        ' A typed first point starts the draw, so the next click adds to it.
+                        If IsDrawModeActive() Then myContDrawActive = True
 
                         RefreshDisplay()
                         Select Case myDrawMode

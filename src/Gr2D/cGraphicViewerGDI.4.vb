@@ -217,14 +217,15 @@ Partial Public Class cGraphicViewerGDI
 
             Case Keys.Enter, Keys.Return
                 ' A focused draw text box means Enter applies the typed value. Otherwise Enter is
-                ' a keyboard command. ProcessEnterDuringDraw runs in both cases, so in the poly,
-                ' box, circle and snapshot modes Enter also ends the current draw.
+                ' a keyboard command: a typed "P x,y" adds its point and the draw goes on, while
+                ' an Enter that adds no point ends the current draw.
                 If myFocusTB Is Nothing = False Then
                     ProcessDrawTextboxEnter()
                 Else
+                    J = myMouseTrack.Count
                     ProcessKeyboardCommand()
+                    If myMouseTrack.Count = J Then ProcessEnterDuringDraw()
                 End If
-                ProcessEnterDuringDraw()
 
         End Select
         '************************************************
@@ -258,7 +259,8 @@ Partial Public Class cGraphicViewerGDI
                 CheckAndTerminateObjectDrawByEnter()
 
             Case Else
-
+                ' Outside a draw, Enter on a text armed by EditTextBox starts editing it.
+                TerminateDrawingUsingEnter()
 
         End Select
         Exit Sub
@@ -485,10 +487,10 @@ Partial Public Class cGraphicViewerGDI
             myProjectedBounds = myModel.ProjectedBounds
             If myProjectedBounds.IsValid = True Then
                 Dim myTempBounds As New sBounds2D(0)
-                myTempBounds.MinX = -myProjectedBounds.Width / 2
-                myTempBounds.MaxX = myTempBounds.Width / 2
+                myTempBounds.MinX = myProjectedBounds.MinX
+                myTempBounds.MaxX = myProjectedBounds.MaxX
                 myTempBounds.MaxY = myProjectedBounds.MaxY
-                myTempBounds.MinY = myTempBounds.MaxY - myProjectedBounds.Height * 0.1
+                myTempBounds.MinY = myProjectedBounds.MinY
                 myOldBounds = myViewBounds
                 myViewBounds = myTempBounds
                 RefreshDisplay()
@@ -784,10 +786,11 @@ Partial Public Class cGraphicViewerGDI
                 mySnapMidPtList.Add(SnapLine.GetMidPoint)
 
             Next
-            ' The limit applies to mids and points together, and exceeding it also switches point
-            ' snapping off.
+            ' The limit applies to mids and points together, and exceeding it switches point and
+            ' mid point snapping off, so the line checks below are reached on the next pass.
             If mySnapMidPtList.Count + mySnapPtList.Count > myMaxSnapPoints Then
                 mySnapPoints = False
+                mySnapLineMids = False
                 RaiseEvent SnapPointsDeactivated(mySnapMidPtList.Count + mySnapPtList.Count)
                 Exit Sub
             End If

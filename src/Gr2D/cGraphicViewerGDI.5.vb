@@ -386,14 +386,14 @@ Partial Public Class cGraphicViewerGDI
       Dim myPt2X As Single
       Dim myPt2Y As Single
 
-      myPt1X = ProjectedToDeviceX(myCurrMouse.Down.XDev)
-      myPt1Y = ProjectedToDeviceY(myCurrMouse.Down.YDev)
-      myPt2X = ProjectedToDeviceX(myCurrMouse.Move.XDev)
-      myPt2Y = ProjectedToDeviceY(myCurrMouse.Move.YDev)
+      myPt1X = ProjectedToDeviceX(myCurrMouse.Down.X)
+      myPt1Y = ProjectedToDeviceY(myCurrMouse.Down.Y)
+      myPt2X = ProjectedToDeviceX(myCurrMouse.Move.X)
+      myPt2Y = ProjectedToDeviceY(myCurrMouse.Move.Y)
 
       myPaper.DrawLine(Pens.Black, myPt1X, myPt1Y, myPt2X, myPt2Y)
 
-      DrawLineAngleSymbol(myPaper, New cLine2D(myPt1X, myPt1Y, myPt2X, myPt2Y), xApp.App.CurrentArrowSizeInInch,
+      DrawLineAngleSymbol(myPaper, New cLine2D(myCurrMouse.Down.X, myCurrMouse.Down.Y, myCurrMouse.Move.X, myCurrMouse.Move.Y), xApp.App.CurrentArrowSizeInInch,
              New sDrawProperties(Color.DarkGray, 1), New sTextProperties(Color.Blue, "Arial", 0))
    End Sub
 

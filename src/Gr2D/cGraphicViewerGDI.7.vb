@@ -911,6 +911,7 @@ Partial Public Class cGraphicViewerGDI
             Next
             ' Passing False lets a caller paste several times and refresh once. The return value
             ' is the clipboard collection, not the new objects held in mX.
+            xApp.App.UndoList.AddNew("Paste", mX, "None")
             If inRefresh Then RefreshDisplay()
             Return myClipObjects
         End If

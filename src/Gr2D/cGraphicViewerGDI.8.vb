@@ -95,6 +95,7 @@ Partial Public Class cGraphicViewerGDI
                 ' selection, including objects that were not deletable. Undo sets Alive to True on
                 ' all of them, which leaves those objects as they were.
                 xApp.App.UndoList.AddNew("Delete", myModel.SelectedObjects(), "None")
+                RaiseEvent ObjectsDeleted(myModel.SelectedObjects)
             End If
         End If
     End Sub
@@ -294,6 +295,11 @@ Partial Public Class cGraphicViewerGDI
                             CType(RedoOp.TargetObjets(i), cGraphicObject).Move(mx, my, mz)
                         Next
                         Response = FunctionResponse.OK
+                    Case "Rotate"  ' do forward rotate
+                        For i As Integer = 0 To RedoOp.TargetObjets.Count - 1
+                            CType(RedoOp.TargetObjets(i), cGraphicObject).RotateZLocal(RedoOp.Parameters(0))
+                        Next
+                        Response = FunctionResponse.OK
                     Case "MoveHandleTo"  ' do forward move of handle
                         Dim last As Integer = RedoOp.Parameters.GetUpperBound(0)
                         Dim mx As Integer
@@ -304,7 +310,7 @@ Partial Public Class cGraphicViewerGDI
                         If last > 1 Then mz = RedoOp.Parameters(2)
 
                         For i As Integer = 0 To RedoOp.TargetObjets.Count - 1
-                            CType(RedoOp.TargetObjets(i), cGraphicObject).MoveHandleTo(mx, -my, -mz)
+                            CType(RedoOp.TargetObjets(i), cGraphicObject).MoveHandleTo(mx, my, mz)
                         Next
                         Response = FunctionResponse.OK
                     Case "Resized"  ' redo resize 
@@ -544,12 +550,12 @@ Partial Public Class cGraphicViewerGDI
                         myMouseTrack.Clear()
                         myContDrawActive = False
                     End If
-                Case GrDrawEndModes.SingleClick_PreviewEnd, GrDrawEndModes.TwoClick, GrDrawEndModes.Free
+                Case GrDrawEndModes.SingleClick_PreviewEnd, GrDrawEndModes.TwoClick, GrDrawEndModes.Free, GrDrawEndModes.OneClick
                     ModifyMouseTrack(2, e.X, e.Y)
                     DrawObjectbyMouse2Points()
-                    ' In single-click mode the draw ends on click 1, otherwise on click 2. In both
-                    ' cases point 2 follows the mouse first.
-                    If myUseSingleMouseClickForObjectDraw Then
+                    ' In single-click and OneClick mode the draw ends on click 1, otherwise on
+                    ' click 2. In both cases point 2 follows the mouse first.
+                    If myUseSingleMouseClickForObjectDraw Or EndMode = GrDrawEndModes.OneClick Then
                         If myObjDrawClickCount = 1 Then
                             RaiseEvent DrawEnded(Me, myMouseTrack)
                             myMouseTrack.Clear()
@@ -596,8 +602,10 @@ Partial Public Class cGraphicViewerGDI
                 myMouseTrack.Clear()
                 myContDrawActive = False
             Case GrDrawEndModes.SingleClick_PreviewEnd, GrDrawEndModes.TwoEndedByPoints
-                ' For two-point modes, Enter does not finish the draw. It raises the cancel event
-                ' and leaves the track and myContDrawActive unchanged.
+                ' For two-point modes, Enter does not finish the draw. It cancels it as the right
+                ' button does and raises the same event.
+                myMouseTrack.Clear()
+                myContDrawActive = False
                 RaiseEvent CancelContinuousDrawByRightClick(Me)
         End Select
     End Function

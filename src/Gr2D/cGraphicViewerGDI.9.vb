@@ -98,7 +98,7 @@ Partial Public Class cGraphicViewerGDI
                 Return BasicDrawModes.DrawPoly
             Case GrViewerModes.DrawLine, GrViewerModes.DrawLineList, GrViewerModes.DrawPolyLine
                 Return BasicDrawModes.DrawLine
-            Case GrViewerModes.Pan, GrViewerModes.ZoomA, GrViewerModes.ZoomIn, GrViewerModes.ZoomWindow, GrViewerModes.ZoomOut
+            Case GrViewerModes.Pan, GrViewerModes.MovePan, GrViewerModes.ZoomA, GrViewerModes.ZoomIn, GrViewerModes.ZoomWindow, GrViewerModes.ZoomOut
                 Return BasicDrawModes.ZoomPan
             Case GrViewerModes.DrawObject, GrViewerModes.DrawText
                 Return BasicDrawModes.DrawObject

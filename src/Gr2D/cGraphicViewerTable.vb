@@ -30,6 +30,7 @@ Public Class cGraphicViewerTable
         myPic = inPic
         myViewer = New cGraphicViewerGDI(inPic)
         With myViewer
+            .ViewSettings = New cViewSettings("Table")
             .ShowGrid = False
             .AllowMove = False
         End With

@@ -158,7 +158,8 @@ Namespace Gr2D
         ''' </summary>
         ''' <returns></returns>
         Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
-            Dim _bounds As sBounds2D
+            Dim _bounds As New sBounds2D(0.0)
+            UpdateBounds(_bounds)
             Return _bounds
         End Function
 
@@ -556,6 +557,7 @@ Namespace Gr2D
         End Sub
 
         Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
+            Return inRect.CheckPointInside(Pt1) And inRect.CheckPointInside(Pt2)
         End Function
 #End Region
 
@@ -578,10 +580,10 @@ Namespace Gr2D
             Dim lenTest As Double
             lenTest = mVectors.PointDistFromLineSegment2D(New sPoint2D With {.X = inX, .Y = inY}, Pt1, Pt2)
             If lenTest <= ZENLELIX.LorvoLix.Common.xApp.App.Tol.MousePickModel Then
-                Me.Selected = False
+                Me.Selected = True
                 Return True
             Else
-                Me.Selected = True
+                Me.Selected = False
                 Return False
             End If
         End Function

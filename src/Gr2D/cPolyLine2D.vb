@@ -611,6 +611,8 @@ Partial Public Class cPolyLine2D
     Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
     End Sub
     Public Function GetBounds() As sBounds2D Implements LorvoLix.Gr2D.iGraphicEntity2D.GetBounds
+        GetBounds = New sBounds2D(0.0)
+        UpdateBounds(GetBounds)
     End Function
     ''' <summary>
     ''' Inserts inPL's points at inIndex only when inIndex is not past the last point; otherwise

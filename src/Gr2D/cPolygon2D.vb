@@ -370,7 +370,8 @@ Namespace Gr2D
     End Function
     '
     Public Function SelectInRectangle(ByVal inRect As cRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
-
+      Dim B As sBounds2D = GetBounds()
+      Return inRect.CheckPointInside(New sPoint2D(B.MinX, B.MinY)) And inRect.CheckPointInside(New sPoint2D(B.MaxX, B.MaxY))
     End Function
     '
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move

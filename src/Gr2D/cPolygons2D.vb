@@ -99,7 +99,7 @@ Namespace Gr2D
             End With
         End Sub
         ''' <summary>
-        ''' Reads Polygon2D nodes until inEndTag or "/Polygongs2D". Count must come before the
+        ''' Reads Polygon2D nodes until inEndTag or "/Polygons2D". Count must come before the
         ''' nodes, because its ReDim drops anything read so far. More nodes than Count grow the
         ''' array 10 slots at a time, and fewer shrink it at the end tag.
         ''' </summary>
@@ -121,7 +121,7 @@ Namespace Gr2D
 
                     If Polygons(i) Is Nothing Then Polygons(i) = New cPolygon2D
                     Polygons(i).ReadFromXML(inFile, "/Polygon2D")
-                ElseIf aTag = inEndTag OrElse aTag = "/Polygongs2D" Then
+                ElseIf aTag = inEndTag OrElse aTag = "/Polygons2D" Then
                     If i < N Then
                         ReDim Preserve Polygons(i)
                     End If

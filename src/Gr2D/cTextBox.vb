@@ -1186,7 +1186,7 @@ Partial Public Class cTextBox
     End Sub
 
     Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
-
+        GetBounds = New sBounds2D(0.0) : UpdateBounds(GetBounds)
     End Function
 
     ''' <summary>

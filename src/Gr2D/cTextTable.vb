@@ -1314,6 +1314,20 @@ Namespace Gr2D
             ' over the earlier ones. Each stage has its own Try, so a failure in one still lets
             ' the later stages draw.
             If Alive = False Then Exit Sub
+            ' A partial view (SetPartialView) draws the header rows and ViewNRows rows from
+            ' ViewRowTop as a table of their own, top edge on this table's top edge, shifted left
+            ' by the widths of the columns before ViewColLeft.
+            If UsePartialView Then
+                Dim aPart As cTextTable = GetPortionByRows(ViewRowTop, ViewRowTop + ViewNRows - 1, True)
+                aPart.TransGlobal = TransGlobal
+                aPart.TransLocal = TransLocal
+                aPart.TransLocal.Dy += Border.Height - aPart.Border.Height
+                For LC = 1 To Math.Min(ViewColLeft, NCols + 1) - 1
+                    aPart.TransLocal.Dx -= Cols(LC).Width
+                Next
+                aPart.Draw2D(inPaper, inViewer)
+                Exit Sub
+            End If
             'Compute if not created
             GenerateRowColCords()
             ' Coordinates are regenerated on every draw, so changes to Rows, Cols, Border or the

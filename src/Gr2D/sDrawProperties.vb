@@ -122,8 +122,8 @@ Public Structure sDrawProperties
     End Function
 
     ''' <summary>
-    ''' Transparency, FillColor2, FillGradient, XMLTag and Params are not read here and keep their
-    ''' prior values. A missing LineStyle gives 1, which is DashStyle.Dash, not Solid.
+    ''' FillColor2, FillGradient, XMLTag and Params are not read here and keep their prior values.
+    ''' A missing LineStyle gives 1, which is DashStyle.Dash, not Solid.
     ''' </summary>
     Public Sub FromAttrPairList(ByVal inList() As String)
         Me.LineColor = cXMLFile.FindRGBAttrFromPairList(inList, "LineColor", Color.Black)
@@ -134,6 +134,7 @@ Public Structure sDrawProperties
         Me.Filled = cXMLFile.FindBoolAttrFromPairList(inList, "Filled", False)
         Me.TextureFile = cXMLFile.FindStrAttrFromPairList(inList, "TextureFile", "")
         Me.Textured = cXMLFile.FindBoolAttrFromPairList(inList, "Textured", False)
+        Me.Transparancy = cXMLFile.FindIntAttrFromPairList(inList, "Transparency", 255)
 
         Me.Visible = True
         Me.Layer = "General"

@@ -646,7 +646,7 @@ Namespace Gr2D
 
 #Region "Support Function"
         Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
-
+            GetBounds = New sBounds2D(0.0) : UpdateBounds(GetBounds)
         End Function
 
         Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds

@@ -152,15 +152,17 @@ Partial Public Structure sView2D
             If Not Entities(myI) Is Nothing Then
                 Dim myCnt As Integer = Entities(myI).Count
                 For myJ = 1 To myCnt
-                    Entities(myI).Item(myJ).IsAlive = False
+                    Dim myE As iGraphicEntity2D = Entities(myI).Item(myJ)
+                    myE.IsAlive = False
                     ' An entity stays alive only if its DisplayTag equals one of the given layers.
                     ' All others are switched off first.
                     For myK = 1 To myNL
                         If Entities(myI).Item(myJ).DisplayTag = inLayers(myK) Then
-                            Entities(myI).Item(myJ).IsAlive = True
+                            myE.IsAlive = True
                             Exit For
                         End If
                     Next
+                    Entities(myI).SetItem(myJ, myE)
                 Next
             End If
         Next
@@ -171,14 +173,16 @@ Partial Public Structure sView2D
             If Not Entities(myI) Is Nothing Then
                 Dim myCnt As Integer = Entities(myI).Count
                 For myJ = 1 To myCnt
-                    Entities(myI).Item(myJ).IsAlive = False
+                    Dim myE As iGraphicEntity2D = Entities(myI).Item(myJ)
+                    myE.IsAlive = False
                     ' The same 1-based rule applies: inTypes(0) is never compared.
                     For myK = 1 To myNL
                         If Entities(myI).Item(myJ).EntityType = inTypes(myK) Then
-                            Entities(myI).Item(myJ).IsAlive = True
+                            myE.IsAlive = True
                             Exit For
                         End If
                     Next
+                    Entities(myI).SetItem(myJ, myE)
                 Next
             End If
         Next
@@ -245,8 +249,10 @@ Partial Public Structure sView2D
             If Not Entities(myI) Is Nothing Then
                 Dim myCnt As Integer = Entities(myI).Count
                 For myJ = 1 To myCnt
-                    If Entities(myI).Item(myJ).DisplayTag = inDispTag Then
-                        Entities(myI).Item(myJ).IsAlive = inVal
+                    Dim myE As iGraphicEntity2D = Entities(myI).Item(myJ)
+                    If myE.DisplayTag = inDispTag Then
+                        myE.IsAlive = inVal
+                        Entities(myI).SetItem(myJ, myE)
                     End If
                 Next
             End If

@@ -43,7 +43,8 @@ Namespace Gr3D
       Dim xCnt As Integer = Entities.Count()
       For Ix As Integer = 1 To xCnt
         ' Only areas, lines and dimension lines are projected. Other entity types are skipped, and
-        ' sub-models are not projected here.
+        ' sub-models are not projected here. An entity with no 2D form (Nothing) is left out.
+        If Entities(Ix).ToGraphicEnt2D(inPlane) Is Nothing Then Continue For
         Select Case Entities(Ix).EntityType
           Case eGeomEntityTypes.Area
             xV2D.Areas.Add(TryCast(Entities(Ix).ToGraphicEnt2D(inPlane), cPolygon2D))

@@ -483,7 +483,7 @@ Partial Public Structure sGMPath : Implements iGeomEntity3D
     End Sub
 
     Public Sub UpdateBounds(ByRef inBound As sBounds3D) Implements iGeomEntity3D.UpdateBounds
-
+        inBound.Update(GetBounds())
     End Sub
 
     Public Sub WriteToXML(ByRef inFile As cXMLFile, inTabs As Integer) Implements iGeomEntity3D.WriteToXML

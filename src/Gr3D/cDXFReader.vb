@@ -64,7 +64,7 @@ Namespace Gr3D
         ''' layer field.
         ''' </summary>
         Public Function ToLine3D() As sGMLine
-            Return New sGMLine(Pt1.ToPoint3D, Pt2.ToPoint3D, "") With {.Tag = Layer}
+            Return New sGMLine(Pt1.ToPoint3D, Pt2.ToPoint3D, "") With {.Tag = Trim(Layer)}
         End Function
     End Structure
 
@@ -170,6 +170,7 @@ Namespace Gr3D
                 ReadNextLine()
                 ReadNextLine()
                 If myExp = "LAYER" Or myExp = " LAYER" Then
+                    ReadNextLine()
                     ReadLayers()
                     Exit Do
                 End If
@@ -227,7 +228,7 @@ Namespace Gr3D
     Public Overrides Function GetLayerNames() As String()
         Dim arr(myLayerCount) As String
         For i As Integer = 1 To myLayerCount
-            arr(i) = dxfLayers(i).Name
+            arr(i) = Trim(dxfLayers(i).Name)
         Next
         Return arr
     End Function
@@ -315,12 +316,14 @@ Namespace Gr3D
     End Function
 
     ''' <summary>
-    ''' Every line gets one leading space, so " 0" matches a raw line "0" and "  0" matches " 0".
-    ''' Stored names, handles and layers keep that space.
+    ''' Every line gets one leading space, so " 0" matches a raw line "0" and "  0" matches " 0". A
+    ''' group code right-justified to three places, as AutoCAD writes it ("  0", " 10"), loses one
+    ''' leading space first. Stored handles and layers keep the added space.
     ''' </summary>
     Private Function ReadNextLine() As String
         myCounter += 1
         myExp = LineInput(myFileNo)
+        If myExp.Length = 3 AndAlso myExp.StartsWith(" ") Then myExp = myExp.Substring(1)
         myExp = " " & myExp
         myLineProgCounter += 1
         ' The event fires every myLineCountStep + 1 lines. Example: a 100,000-byte file gives an

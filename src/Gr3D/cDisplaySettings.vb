@@ -90,15 +90,15 @@ Namespace Gr3D
         ''' </summary>
         Public Sub SetMeshPref(ByVal inMeshLevel As MeshLevels)
             Select Case inMeshLevel
-                Case MeshLevels.Fine
-                    MeshPrefs = New cMeshPreferences(12, 1, 24, 12, 24)
-                Case MeshLevels.Finest
-                    MeshPrefs = New cMeshPreferences(24, 2, 48, 24, 48)
                 Case MeshLevels.Coarse
+                    MeshPrefs = New cMeshPreferences(12, 1, 24, 12, 24)
+                Case MeshLevels.VeryFine
+                    MeshPrefs = New cMeshPreferences(24, 2, 48, 24, 48)
+                Case MeshLevels.Fine
                     MeshPrefs = New cMeshPreferences(16, 1, 36, 16, 36)
                 Case MeshLevels.VeryCoarse
                     MeshPrefs = New cMeshPreferences(8, 1, 8, 8, 8)
-                Case MeshLevels.VeryFine
+                Case MeshLevels.Finest
                     MeshPrefs = New cMeshPreferences(32, 4, 64, 32, 64)
             End Select
         End Sub

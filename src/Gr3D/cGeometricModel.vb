@@ -334,19 +334,19 @@ Public Property GMEntities() As sGMEntities
         End Property
 
         Public Sub Scale(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double)
-            SharpDX.Matrix.Scaling(CSng(inX), CSng(inY), CSng(inZ))
+            MatDx = SharpDX.Matrix.Multiply(MatDx, SharpDX.Matrix.Scaling(CSng(inX), CSng(inY), CSng(inZ)))
         End Sub
         Public Sub RotateX(ByVal inAng As Double)
-            SharpDX.Matrix.RotationX(CSng(inAng))
+            MatDx = SharpDX.Matrix.Multiply(MatDx, SharpDX.Matrix.RotationX(CSng(inAng)))
         End Sub
         Public Sub RotateZ(ByVal inAng As Double)
-            SharpDX.Matrix.RotationZ(CSng(inAng))
+            MatDx = SharpDX.Matrix.Multiply(MatDx, SharpDX.Matrix.RotationZ(CSng(inAng)))
         End Sub
         Public Sub RotateY(ByVal inAng As Double)
-            SharpDX.Matrix.RotationY(CSng(inAng))
+            MatDx = SharpDX.Matrix.Multiply(MatDx, SharpDX.Matrix.RotationY(CSng(inAng)))
         End Sub
         Public Sub Translate(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double)
-            SharpDX.Matrix.Translation(CSng(inX), CSng(inY), CSng(inZ))
+            MatDx = SharpDX.Matrix.Multiply(MatDx, SharpDX.Matrix.Translation(CSng(inX), CSng(inY), CSng(inZ)))
         End Sub
 
         ''' <summary>

@@ -41,12 +41,12 @@ Namespace Gr3D
                                 tPts(X1) = inPL.Points.Points(X2)
                                 ReDim Preserve tPts(X1)
                                 tGM.Add(GetPipeMeshForPoints2D(tPts, inDia, inDS))
-                                X1 = 1
-                                ' The next straight run starts from the arc's end point at index
-                                ' 1.
-                                ReDim tPts(CPts)
-                                tPts(X1) = inPL.Points.Points(X2 + 2)
                             End If
+                            X1 = 1
+                            ' The next straight run starts from the arc's end point at index
+                            ' 1.
+                            ReDim tPts(CPts)
+                            tPts(X1) = inPL.Points.Points(X2 + 2)
                             ' The point at X2+2 is passed second and X2+1 third.
                             Dim tArc As New cCircularArc(inPL.Points.Points(X2), inPL.Points.Points(X2 + 2), inPL.Points.Points(X2 + 1))
                             tArc.GenerateArcData()

@@ -591,6 +591,7 @@ Partial Public Structure sGMPolygon
         Next i
     End Sub
     Public Sub UpdateBounds(ByRef inBound As sBounds3D) Implements iGeomEntity3D.UpdateBounds
+        inBound.Update(GetBounds())
     End Sub
     Public Sub WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) Implements iGeomEntity3D.WriteToXML
 

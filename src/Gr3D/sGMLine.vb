@@ -267,18 +267,18 @@ Public Structure sGMLine
             myEnt.Tag = value
         End Set
     End Property
-    ''' <summary>
-    ''' Always returns Nothing, so callers must handle a missing 2D entity.
-    ''' </summary>
     Public Function ToGraphicEnt2D(inPlane As Common.ViewPlanes) As Gr2D.iGraphicEntity2D Implements iGeomEntity3D.ToGraphicEnt2D
-        Return Nothing
+        Dim tLn As New Gr2D.cLine2D(New sGMPoint(Pt1.X, Pt1.Y, Pt1.Z).ToGraphicEnt2D(inPlane), New sGMPoint(Pt2.X, Pt2.Y, Pt2.Z).ToGraphicEnt2D(inPlane))
+        tLn.DispTag = DisplayTag
+        Return tLn
     End Function
     Public Sub Transform(inMat As sMatrix) Implements iGeomEntity3D.Transform
         Pt1.Transform(inMat)
         Pt2.Transform(inMat)
     End Sub
     Public Sub UpdateBounds(ByRef inBound As sBounds3D) Implements iGeomEntity3D.UpdateBounds
-        'no bounds defined
+        Pt1.UpdateBounds(inBound)
+        Pt2.UpdateBounds(inBound)
     End Sub
     Public Sub WriteToXML(ByRef inFile As Common.cXMLFile, inTabs As Integer) Implements iGeomEntity3D.WriteToXML
 

@@ -82,6 +82,7 @@ Public Structure sHangerRigid
         hangerLM.Transform(sMatrix.GetMatrixForGlobalZToVector(DirVector))
         hangerLM.Move(midPt.X, midPt.Y, midPt.Z)
         GetLocalMesh.Add(hangerLM)
+        Pt2 = Pt2Save
 
     End Function
 
