@@ -65,7 +65,7 @@ Public Class CalculatorControl
         ZENLELIXCommon.xApplication.Calculator.Settings.CalculatorUnitType = _unitType
         ZENLELIXCommon.xApplication.Calculator.ShowCalculator()
         Dim retValue As String = ZENLELIXCommon.xApplication.Calculator.Settings.CalculatorResult
-        CheckValueChange(OldValue, retValue)
+        txtValue.Text = retValue
     End Sub
 
     Private Sub txtValue_TextChanged(sender As Object, e As EventArgs) Handles txtValue.TextChanged

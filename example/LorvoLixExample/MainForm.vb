@@ -146,8 +146,9 @@ Public Class MainForm
                                        myViewer.DrawControlForm.Show(Me)
                                    End Sub)
         Item(mnu, "3D settings", Sub()
-                                     Dim aForm As New fEdit3DSettings()
-                                     aForm.Show(Me)
+                                     Using aForm As New fEdit3DSettings()
+                                         aForm.ShowDialog(Me)
+                                     End Using
                                  End Sub)
         Item(mnu, "Shape parameters", Sub()
                                           Using aForm As New fXSShapeParamEdior()

@@ -459,12 +459,26 @@ Partial Public Class cGraphicViewerGDI
         End With
     End Sub
 
+    'with AutoAddToModel the object goes into the model when its draw ends
+    Private myAutoAddDrawObj As Boolean
+
+    Private Sub AddDrawnObjectToModel(ByVal Sender As cGraphicViewerGDI, ByVal Path As sPath2D) Handles Me.DrawEnded
+        If myAutoAddDrawObj And myDrawMode = GrViewerModes.DrawObject And myMouseDrawObj IsNot Nothing Then
+            myModel.GrObjects.Add(myMouseDrawObj)
+            ' added once: later clicks no longer size it
+            myMouseDrawObj = Nothing
+            myAutoAddDrawObj = False
+            RefreshDisplay()
+        End If
+    End Sub
+
     Public Function SetDrawObjectMode(ByVal inObj As cGraphicObject, ByVal inEndMode As GrDrawEndModes, Optional ByVal AutoAddToModel As Boolean = False) As FunctionResponse
         Dim ResponseVal As FunctionResponse
         ' The selection is cleared before drawing starts, and the click count is reset so the
         ' termination checks count clicks from zero.
         myModel.ClearSelection(False) ' erase selected objects
         myMouseDrawObj = inObj
+        myAutoAddDrawObj = AutoAddToModel
         myDrawMode = GrViewerModes.DrawObject
         myObjDrawEnd = inEndMode
         myObjDrawClickCount = 0

@@ -229,8 +229,8 @@ Namespace UI
             HandleExtendLastColumn()
         End Sub
         Protected Overrides Sub OnCellBeginEdit(ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs)
-            myOldCellVal = Item(e.ColumnIndex, e.RowIndex)
-            Item(e.ColumnIndex, e.RowIndex).Tag = myOldCellVal
+            myOldCellVal = Item(e.ColumnIndex, e.RowIndex).Value
+            If Item(e.ColumnIndex, e.RowIndex).Tag Is Nothing Then Item(e.ColumnIndex, e.RowIndex).Tag = CStr(myOldCellVal) & "|" & CStr(myOldCellVal)
 
             Dim vIndex As Integer
             If Not myNonEditableCols Is Nothing Then
@@ -398,11 +398,9 @@ Namespace UI
         Private Function ValidateCell(ByRef inCell As DataGridViewCell, ByVal inDataType As eDataTypes, ByVal inMinVal As Double, ByVal inMaxVal As Double, ByRef outErrMsg As String) As Boolean
             Dim vMsg As String
 
-            ' A cell whose Value is Nothing throws here. The caller's Try then skips validation
-            ' for that cell.
-            vMsg = GetValidationMessage(inCell.Value.ToString, inDataType, inMinVal, inMaxVal)
+            vMsg = GetValidationMessage(inCell.EditedFormattedValue.ToString, inDataType, inMinVal, inMaxVal)
             ActivateValidattionDialog(inCell, vMsg)
-            Return True
+            Return vMsg = ""
         End Function
         Private Shared Function GetValidationMessage(ByVal inVal As String, ByVal inDataType As eDataTypes, ByVal inMinVal As Double, ByVal inMaxVal As Double) As String
             Dim vMsg As String = ""
@@ -460,7 +458,7 @@ Namespace UI
         ''' then reset to the current value twice.
         ''' </summary>
         Private Function ActivateValidattionDialog(ByVal inTb As DataGridViewCell, ByVal inMsg As String) As Boolean
-            Dim vOldVal As String = inTb.Value.ToString
+            Dim vOldVal As String = inTb.EditedFormattedValue.ToString
             If inMsg = "" Then
                 If inTb.Tag Is Nothing Then
                     inTb.Tag = vOldVal & "|" & vOldVal

@@ -232,19 +232,23 @@ Namespace UI
         Private Sub myForm_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles myForm.KeyUp
             Dim key As Keys = e.KeyCode
 
-            ' Each handled key only closes the popup, which lets ShowDialog return.
+            ' Each handled key closes the popup, which lets ShowDialog return; P and D or F also write that value to the cell.
             Select Case key
                 Case Keys.Escape
                     myForm.Close()
                 Case Keys.P
                     myForm.Close()
                     Try
+                        myGridCell.Value = myPrevVal.ToString
+                        myGridCell.DataGridView.RefreshEdit()
                     Catch ex As Exception
                         ' just in case...
                     End Try
-                Case Keys.D
+                Case Keys.D, Keys.F
                     myForm.Close()
                     Try
+                        myGridCell.Value = myDefVal.ToString
+                        myGridCell.DataGridView.RefreshEdit()
                     Catch ex As Exception
                         ' just in case...
                     End Try
@@ -265,6 +269,8 @@ Namespace UI
         Private Sub myUseDefault_Click(sender As Object, e As System.EventArgs) Handles myLblDefault.Click
             myForm.Close()
             Try
+                myGridCell.Value = myDefVal.ToString
+                myGridCell.DataGridView.RefreshEdit()
             Catch ex As Exception
                 ' just in case...
             End Try
@@ -273,6 +279,8 @@ Namespace UI
         Private Sub myUsePrevious_Click(sender As Object, e As System.EventArgs) Handles myLblPrevious.Click
             myForm.Close()
             Try
+                myGridCell.Value = myPrevVal.ToString
+                myGridCell.DataGridView.RefreshEdit()
             Catch ex As Exception
                 ' just in case...
             End Try
