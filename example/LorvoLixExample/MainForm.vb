@@ -122,8 +122,8 @@ Public Class MainForm
 
         ' Each snap item switches the viewer property of the same name.
         mnu = TopMenu("&Snaps")
-        Dim aCaps() As String = {"Grid", "Points", "Mid-points", "Lines", "Intersections", "Normals", "Angles"}
-        Dim aProps() As String = {"SnapGrid", "SnapPoints", "SnapLineMids", "SnapLines", "SnapIntersections", "SnapNormals", "SnapAngles"}
+        Dim aCaps() As String = {"Grid", "Points", "Mid-points", "Lines", "Intersections", "Normals", "Angles", "Show snaps"}
+        Dim aProps() As String = {"SnapGrid", "SnapPoints", "SnapLineMids", "SnapLines", "SnapIntersections", "SnapNormals", "SnapAngles", "ShowSnaps"}
         For i As Integer = 0 To aProps.Length - 1
             Dim aProp As String = aProps(i)
             Dim aItem As ToolStripMenuItem = xApp.AddMenuItem(mnu, "mnu" & aProp, aCaps(i))
