@@ -84,7 +84,19 @@ Public Class MainForm
         Item(mnu, "Zoom window", Sub() myViewer.DrawMode = GrViewerModes.ZoomDiagonalBox)
         Item(mnu, "Zoom all", Sub() myViewer.ZoomAll())
         Item(mnu, "Zoom previous", Sub() myViewer.ZoomPrevious())
+        Item(mnu, "Zoom width", Sub() myViewer.ZoomWidth())
+        Item(mnu, "Zoom 200 %", Sub() myViewer.ZoomByPercentage(200))
+        Item(mnu, "Zoom selection", Sub() myViewer.ZoomSelection())
         Item(mnu, "Pan", Sub() myViewer.DrawMode = GrViewerModes.MovePan)
+        Item(mnu, "Pan left", Sub() myViewer.PanLeft())
+        Item(mnu, "Pan right", Sub() myViewer.PanRight())
+        Item(mnu, "Pan up", Sub() myViewer.PanUp())
+        Item(mnu, "Pan down", Sub() myViewer.PanDown())
+        Item(mnu, "Grid", Sub()
+                              myViewer.ShowGrid = Not myViewer.ShowGrid
+                              myViewer.RefreshDisplay()
+                          End Sub)
+        Item(mnu, "Back image...", AddressOf LoadBackImage)
         Item(mnu, "Rotate 90", Sub()
                                    myViewer.RotateZ(90)
                                    myViewer.ResetView()
@@ -155,6 +167,16 @@ Public Class MainForm
                                               aForm.ShowDialog(Me)
                                           End Using
                                       End Sub)
+    End Sub
+
+    Private Sub LoadBackImage()
+        Using aDlg As New OpenFileDialog()
+            aDlg.Filter = "Images|*.png;*.jpg;*.bmp;*.gif"
+            If aDlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            myViewer.BackImage = Image.FromFile(aDlg.FileName)
+            myViewer.ShowBackImage = True
+            myViewer.RefreshDisplay()
+        End Using
     End Sub
 
     Private Function TopMenu(ByVal inText As String) As ToolStripMenuItem

@@ -605,10 +605,10 @@ Public Class cWorkUnitsZENLELIX
 
 
             Case eDataTypes.SectionModulus
-                outVal = (inVal / Me.ToDbL) * 3
+                outVal = inVal / Me.ToDbL ^ 3
 
             Case eDataTypes.MomentOfInertia
-                outVal = (inVal / Me.ToDbL) * 4
+                outVal = inVal / Me.ToDbL ^ 4
 
             Case eDataTypes.Moment
                 outVal = inVal / Me.ToDbM
@@ -651,10 +651,10 @@ Public Class cWorkUnitsZENLELIX
                 outVal = inVal * Me.ToDbL
 
             Case eDataTypes.SectionModulus
-                outVal = inVal * Me.ToDbL * 3
+                outVal = inVal * Me.ToDbL ^ 3
 
             Case eDataTypes.MomentOfInertia
-                outVal = inVal * Me.ToDbL * 4
+                outVal = inVal * Me.ToDbL ^ 4
 
             Case eDataTypes.Moment
                 outVal = inVal * Me.ToDbM
@@ -677,7 +677,7 @@ Public Class cWorkUnitsZENLELIX
                 outVal = inVal * Me.ToDbL
 
             Case eDataTypes.RebarSpacing
-                outVal = inVal * Me.ToDbA
+                outVal = inVal * Me.ToDbL
 
             Case eDataTypes.Rotation
 

@@ -1176,7 +1176,7 @@ Public Class xApp
         GreekCharacters.Add("&Alpha;", ChrW(&H391))
         GreekCharacters.Add("&beta;", ChrW(&H3B2))
         GreekCharacters.Add("&Beta;", ChrW(&H392))
-        GreekCharacters.Add("&gamma;", ChrW(&H263))
+        GreekCharacters.Add("&gamma;", ChrW(&H3B3))
         GreekCharacters.Add("&Gamma;", ChrW(&H393))
         GreekCharacters.Add("&delta;", ChrW(&H3B4))
         GreekCharacters.Add("&Delta;", ChrW(&H394))
@@ -1997,7 +1997,7 @@ Public Class xApp
         lengthFact = cUnits.Factor.Length(ZENLELIXCommon.xApplication.ObjectModel.DatabaseUnits.Length) / cUnits.Factor.Length(inL)
         forceFact = cUnits.Factor.Force(ZENLELIXCommon.xApplication.ObjectModel.DatabaseUnits.Force) / cUnits.Factor.Force(inF)
 
-        Return forceFact / (forceFact * lengthFact)
+        Return forceFact / (lengthFact * lengthFact)
 
     End Function
 
@@ -2018,7 +2018,7 @@ Public Class xApp
         lengthFact = cUnits.Factor.Length(ZENLELIXCommon.xApplication.ObjectModel.DatabaseUnits.Length) / cUnits.Factor.Length(inL)
         forceFact = cUnits.Factor.Force(ZENLELIXCommon.xApplication.ObjectModel.DatabaseUnits.Force) / cUnits.Factor.Force(inF)
 
-        Return forceFact / (forceFact * lengthFact)
+        Return forceFact / (lengthFact * lengthFact)
 
     End Function
 
@@ -4003,7 +4003,7 @@ Public Class xApp
                 If search = ")" Then
                     mlParen = start
                     If mfParen = 0 Or mlParen = 0 Then
-                        PrintLine(mfile, "Error in brackets")
+                        Debug.WriteLine("Error in brackets")
                         Exit Do
                     Else
                         subLen = mlParen - mfParen
@@ -4023,7 +4023,7 @@ Public Class xApp
                 End If
             Next
 
-            Return result
+            Return SimpleExpression(expression)
         Loop
 
     End Function
