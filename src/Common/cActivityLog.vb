@@ -87,15 +87,17 @@ Public Class cActivityLog
     End Function
 
     ''' <summary>
-    ''' inType is not used. A current activity must already exist, otherwise this throws a
-    ''' NullReferenceException.
+    ''' The new activity takes inType. A current activity must already exist, otherwise this
+    ''' throws a NullReferenceException.
     ''' </summary>
     Public Function AddToCurrent(ByVal inCap As String, ByVal inType As ActivityLogTypes) As cActivity
         If Not (myMessageLabel Is Nothing) Then
             myMessageLabel.Text = "Detailing: " + inCap
             myMessageLabel.Refresh()
         End If
-        Return myCurrAct.AddNew(inCap)
+        Dim lAct As cActivity = myCurrAct.AddNew(inCap)
+        lAct.ActivityType = inType
+        Return lAct
     End Function
 
     ''' <summary>
@@ -145,6 +147,9 @@ Public Class cActivityLog
         Next
     End Function
     Public Function AddRow(ByVal inAct As cActivity) As Integer
+        If Not (myGrid Is Nothing) AndAlso myGrid.ColumnCount > 0 Then
+            myCurrRow = myGrid.Rows.Add(Space(2 * inAct.LevelID) + inAct.Caption, inAct.Status.ToString)
+        End If
         Return myCurrRow
     End Function
     ''' <summary>

@@ -50,7 +50,7 @@ Public Class cXMLArray
 
     Public Overrides Function ReadNextLine() As String
 
-        If (myCurrLineCount <= myEstLineCount) Then
+        If (myCurrLineCount < myEstLineCount) Then
             myLineProgCounter = myLineProgCounter + 1
             myCurrLineCount = myCurrLineCount + 1
             myTag = ""
@@ -71,6 +71,7 @@ Public Class cXMLArray
         ' Cuts off the unused capacity left by WriteLine, so the upper bound becomes the number of
         ' lines written.
         ReDim Preserve myArray(myCurrLineCount)
+        myEstLineCount = myCurrLineCount
 
     End Function
 

@@ -281,7 +281,7 @@ Public Class cXMLFile
         inString = ValString : sepChars = inSep.ToCharArray()
 
         ' Split depends on the string type so set up options
-        inString.Trim()
+        inString = inString.Trim()
         If Not (inString = "") Then
             ' Can be an empty string if the variable is defined as a pair list in the XML but
             ' has not value. For example, our group list in Block Layout will be empty when it 
@@ -340,7 +340,7 @@ Public Class cXMLFile
         inString = ValString : sepChars = inSep.ToCharArray()
 
         ' Split depends on the string type so set up options
-        inString.Trim()
+        inString = inString.Trim()
         If Not (inString = "") Then
             ' Can be an empty string if the variable is defined as a pair list in the XML but
             ' has not value. For example, our group list in Block Layout will be empty when it 
@@ -397,7 +397,7 @@ Public Class cXMLFile
         inString = ValString : sepChars = inSep.ToCharArray()
 
         ' Split depends on the string type so set up options
-        inString.Trim()
+        inString = inString.Trim()
         If Not (inString = "") Then
             ' Can be an empty string if the variable is defined as a pair list in the XML but
             ' has not value. For example, our group list in Block Layout will be empty when it 

@@ -4326,7 +4326,7 @@ Public Class xApp
         outVal.Initialize()
 
         outVal.Name = inSub.Name
-        For I As Integer = 1 To inSub.Items.Count - 2
+        For I As Integer = 1 To inSub.Count
             outVal.Add(New sParameterInText(inSub(I).Name, inSub(I).Value, ""))
         Next
 

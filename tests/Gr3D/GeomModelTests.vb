@@ -1,0 +1,93 @@
+''' <summary>Jobs 2 and 3 of the 3D issue: the entity model and its 2D views.</summary>
+Public Class GeomModelTests
+
+    Private Shared Function Pt(ByVal x As Double, ByVal y As Double, ByVal z As Double) As Gr3D.sPoint3D
+        Return New Gr3D.sPoint3D(x, y, z)
+    End Function
+
+    <Fact>
+    Public Sub ModelHoldsEntitiesAndMovesScalesMirrorsAndChainsLines()
+        StartupTests.StartApp()
+        Dim m As New Gr3D.sGeomModel("M")
+        m.Entities.Add(New Gr3D.sGMPoint(1, 2, 3))
+        m.Entities.Add(New Gr3D.sGMLine(Pt(0, 0, 0), Pt(4, 0, 0), "A"))
+        ' The middle line runs backwards: the chain must flip it.
+        m.Entities.Add(New Gr3D.sGMLine(Pt(4, 3, 0), Pt(4, 0, 0), "A"))
+        m.Entities.Add(New Gr3D.sGMLine(Pt(4, 3, 0), Pt(0, 3, 0), "A"))
+        m.Entities.Add(New Gr3D.sGMLine(Pt(10, 10, 0), Pt(11, 10, 0), "B"))
+        m.Entities.Add(New Gr3D.sGMPolygon(Pt(0, 0, -1), Pt(1, 0, -1), Pt(1, 1, -1), Pt(0, 1, -1)))
+        m.Entities.Add(New Gr3D.sGMTriangle(Pt(0, 0, 0), Pt(1, 0, 0), Pt(0, 1, 0)))
+        Assert.Equal(7, m.Entities.Count())
+        Assert.Equal(4, m.GetEntities(Gr3D.eGeomEntityTypes.Line).Count())
+        Assert.Equal(1, m.GetEntities(Gr3D.eGeomEntityTypes.Area).Count())
+        Assert.Equal(0, m.GetEntities(Gr3D.eGeomEntityTypes.TriangleMesh).Count())
+
+        Dim b As Gr3D.sBounds3D = m.GetBounds()
+        Assert.Equal(11.0, CDbl(b.MaxX), 6)
+        Assert.Equal(10.0, CDbl(b.MaxY), 6)
+        Assert.Equal(-1.0, CDbl(b.MinZ), 6)
+
+        Dim paths As Gr3D.sGMEntities = m.Entities.GetPathFromLines()
+        Assert.Equal(2, paths.Count())
+        Dim p1 As Gr3D.sGMPath = paths(1)
+        Assert.Equal(4, p1.Points.GetUpperBound(0))
+        Assert.Equal(0.0, p1.Points(1).X + p1.Points(1).Y)
+        Assert.Equal(3.0, p1.Points(3).Y)
+        Assert.Equal(0.0, p1.Points(4).X)
+
+        m.Move(1, 0, 0)
+        m.Scale(2, 2, 2)
+        m.AssignColor(5)
+        Dim l As Gr3D.sGMLine = m.Entities(2)
+        Assert.Equal(2.0, l.Pt1.X)
+        Assert.Equal(10.0, l.Pt2.X)
+        Assert.Equal(5, l.Pt2.Color)
+        ' About the Y axis (GlobalY_IE_XZ_Plane): X and Z change sign.
+        m.MirrorAboutAxis(Gr3D.eMirrorPlaneTypes.GlobalXZ)
+        l = m.Entities(4)
+        Assert.Equal(-10.0, l.Pt1.X)
+        Assert.Equal(6.0, l.Pt1.Y)
+
+        ' A vertical unit line laid along another line.
+        Dim s As New Gr3D.sGMEntities(0)
+        s.Add(New Gr3D.sGMLine(Pt(0, 0, 0), Pt(0, 0, 1), ""))
+        s.AlignWithLine(Pt(1, 1, 1), Pt(3, 1, 1))
+        l = s(1)
+        Assert.Equal(2.0, l.Pt2.X, 5)
+        Assert.Equal(1.0, l.Pt2.Z, 5)
+    End Sub
+
+    <Fact>
+    Public Sub ModelProjectsToView2DAndGridsTo2D()
+        StartupTests.StartApp()
+        Dim m As New Gr3D.sGeomModel("M")
+        m.Entities.Add(New Gr3D.sGMLine(Pt(0, 0, 0), Pt(1, 5, 2), "L"))
+        m.Entities.Add(New Gr3D.sGMPolygon(Pt(0, 0, 0), Pt(1, 0, 0), Pt(1, 1, 0), Pt(0, 1, 0)))
+        m.Entities.Add(New Gr3D.sGMDimLine("D", 0, 0, 3, 0))
+        ' Not projected: too few points for an area, and a point.
+        m.Entities.Add(New Gr3D.sGMPolygon(2))
+        m.Entities.Add(New Gr3D.sGMPoint(1, 1, 1))
+        Dim v As sView2D = m.ToView2D(ViewPlanes.XZ)
+        Assert.Equal("M-XZ", v.Caption.MainText)
+        Assert.Equal(1, v.Lines.Count())
+        Assert.Equal(1.0, v.Lines(1).Pt2.X)
+        Assert.Equal(2.0, v.Lines(1).Pt2.Y)
+        Assert.Equal("L", v.Lines(1).DispTag)
+        Assert.Equal(1, v.DimLines.Count())
+        Assert.Equal(1, v.Areas.Count())
+        Dim top As sView2D = m.ToView2D(ViewPlanes.ZVIEW)
+        Assert.Equal(5.0, top.Lines(1).Pt2.Y)
+
+        Dim gs As New cGridSystem2D()
+        gs.AddDimesions = True
+        Dim g As New Gr3D.sGridSystems3D(0)
+        g.Add(New Gr3D.sGridSystem3D(gs))
+        g.Add(New Gr3D.sGridSystem3D(New cGridSystem2D()))
+        Dim g2 As cGridSystems2D = g.GetGridSystems2D()
+        Assert.Equal(2, g2.Count())
+        Assert.NotSame(gs, g2.GridSys(1))
+        Assert.True(g2.GridSys(1).AddDimesions)
+        Assert.False(g2.GridSys(2).AddDimesions)
+    End Sub
+
+End Class
