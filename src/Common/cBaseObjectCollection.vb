@@ -273,7 +273,18 @@ Public Class cBaseObjectCollection
     ''' return value.  If inCloneMembers is False, theb return value is an empty clone of
     ''' the collection instance.</remarks>
     Public Overridable Function Clone(Optional ByVal inCloneMembers As Boolean = True) As cBaseObjectCollection
-        Return Nothing
+        Dim outCol As cBaseObjectCollection = CType(Activator.CreateInstance(Me.GetType()), cBaseObjectCollection)
+        outCol.IDName = IDName
+        outCol.Caption = Caption
+        outCol.Description = Description
+        outCol.ObjectType = ObjectType
+        outCol.Alive = Alive
+        If inCloneMembers Then
+            For i As Integer = 0 To Count() - 1
+                outCol.Add(CType(Me(i).Clone, cBaseObject))
+            Next
+        End If
+        Return outCol
     End Function
 
     ''' <summary>
@@ -338,27 +349,27 @@ Public Class cBaseObjectCollection
     End Function
 
     ''' <summary>
-    ''' Removes the first member from the collection with the same Guid as the passed item (it is found).
+    ''' Checks whether a member of the collection has the same Guid as the passed item.
     ''' </summary>
     ''' <param name="inCap">A cBaseObject.</param>
     ''' <returns>Boolean indicating if inCap is a member of the collection.</returns>
     Public Overridable Function Contains(ByVal inCap As cBaseObject) As Boolean
         For i As Integer = 0 To Count() - 1
-            If Me(i).Guid = inCap.Guid Then
-                List.RemoveAt(i)
-                Return True
-            End If
+            If Me(i).Guid = inCap.Guid Then Return True
         Next
         Return False
     End Function
     ''' <summary>
-    ''' Checks whether a member of the collection has the same Guid as the passed item.
+    ''' Removes the first member from the collection with the same Guid as the passed item (if it is found).
     ''' </summary>
     ''' <param name="inItem">A cBaseObject obkect.</param>
-    ''' <returns>Boolean indicating if inItem is a member of the collection.</returns>
+    ''' <returns>Boolean indicating if inItem was a member of the collection.</returns>
     Public Overridable Function RemoveItem(ByVal inItem As cBaseObject) As Boolean
         For i As Integer = 0 To Count() - 1
-            If Me(i).Guid = inItem.Guid Then Return True
+            If Me(i).Guid = inItem.Guid Then
+                List.RemoveAt(i)
+                Return True
+            End If
         Next
         Return False
     End Function
@@ -411,11 +422,11 @@ Public Class cBaseObjectCollection
     ''' </summary>
     ''' <param name="Index">The integer index, in the base of zero.</param>
     ''' <param name="inObj">The cBaseObject to be inserted.</param>
-    ''' <remarks>Inserts a member into the collection at position index - 1, 
+    ''' <remarks>Inserts a member into the collection at position index, 
     ''' or inserts the item at the start if index is zero.</remarks>
     Public Overridable Sub InsertItemBefore(ByVal Index As Integer, ByVal inObj As cBaseObject)
         If Index > 0 And Index < Count() Then
-            List.Insert(Index - 1, inObj)
+            List.Insert(Index, inObj)
         ElseIf Index = 0 Then
             List.Insert(Index, inObj)
         End If

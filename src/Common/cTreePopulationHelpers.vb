@@ -5,8 +5,8 @@ Imports System.Windows.Forms
 Namespace Common
 
 ''' <summary>
-''' A browser tree item. Its children live in myNodes, and Parent is only a back reference that this
-''' class never fills in.
+''' A browser tree item. Its children live in myNodes, and Parent is a back reference that
+''' AddSubItem and AddObjectReference fill in for the items they add.
 ''' </summary>
 <cClassID("cb2e0935-a23b-4b5d-bf9f-1df6c3c96264")> _
 Public Class cGenTreeItem
@@ -20,7 +20,7 @@ Public Class cGenTreeItem
 
     Dim myNodes As New cGenTreeItems
     ''' <summary>
-    ''' This is set only through the Parent property.
+    ''' This is set by the four-argument constructor or through the Parent property.
     ''' </summary>
     Dim myParent As cGenTreeItem
     Dim mySelected As Boolean = False
@@ -31,6 +31,7 @@ Public Class cGenTreeItem
     Dim myShowInTree As Boolean = True
     Dim myShowInTable As Boolean = True
     Private myItemType As String
+    Private myRefObjID As String = ""
 
     Public Sub New(ByVal inID As String, ByVal inCap As String)
         MyBase.New()
@@ -42,20 +43,24 @@ Public Class cGenTreeItem
         MyBase.New()
         IDName = inID
         Caption = inCap
+        myItemType = inType
+        myParent = inParent
     End Sub
 
     Public Sub AddObjectReference(ByVal inID As String, ByVal inCap As String, ByVal inObjID As String, ByVal inObjLibID As String, ByVal inDesc As String, ByVal inType As String)
 
+        AddSubItem(inID, inCap, inDesc, inType)
+        myNodes(myNodes.Count - 1).myRefObjID = inObjID
 
     End Sub
 
     Public Sub AddSubItem(ByVal inID As String, ByVal inCap As String, ByVal inDesc As String, ByVal inType As String)
-
+        myNodes.Add(New cGenTreeItem(inID, inCap, inType, Me)).Description = inDesc
     End Sub
 
     Public Function GetRefObjID() As String
 
-        Return ""
+        Return myRefObjID
 
     End Function
 
@@ -148,8 +153,9 @@ Public Class cGenTreeItems
 
 
         For iCount = 0 To Me.Count - 1 Step 1
-
-
+            If Item(iCount).Alive And Item(iCount).ShowInTree Then
+                Item(iCount).PopulateTreeViewNode(inTree.Nodes.Add(Item(iCount).Caption))
+            End If
         Next
 
     End Sub
@@ -357,7 +363,8 @@ Public Class cOperations
         ' A single object is wrapped in a one-item collection so every operation holds a
         ' collection.
         aObj.Add(inObject)
-        Me.List.Add(New cOperation(inID, aObj, inParam))
+        retOp = New cOperation(inID, aObj, inParam)
+        Me.List.Add(retOp)
 
         Return retOp
 
@@ -365,8 +372,8 @@ Public Class cOperations
 
     Public Overloads Function AddNew(ByVal inID As String, ByVal inObjs As cBaseObjectCollection, ParamArray inParam() As Object) As cOperation
 
-        Dim retOp As cOperation
-        MyBase.Add(New cOperation(inID, inObjs, inParam))
+        Dim retOp As cOperation = New cOperation(inID, inObjs, inParam)
+        MyBase.Add(retOp)
 
         Return retOp
 
@@ -374,15 +381,15 @@ Public Class cOperations
 
     Public Overloads Function AddNew(ByVal inID As String, ByVal inType As String, ByVal inObjs As cBaseObjectCollection, ParamArray inParam() As Object) As cOperation
 
-        Dim retOp As cOperation
-        MyBase.Add(New cOperation(inID, inType, inObjs, inParam))
+        Dim retOp As cOperation = New cOperation(inID, inType, inObjs, inParam)
+        MyBase.Add(retOp)
         Return retOp
 
     End Function
 
     Public Shadows Function Add(ByVal inObj As cOperation, Optional ByVal inKey As String = "") As cOperation
 
-        Dim retOp As cOperation
+        Dim retOp As cOperation = inObj
 
         If inKey = "" Then
             inKey = inObj.IDName
