@@ -142,7 +142,6 @@ Public Class cActivityLog
     Public Function UpdateGridDisplay() As FunctionResponse
         Dim I As Integer
         For I = 0 To myActs.Count - 1
-            AddRow(myActs(I))
             myActs(I).UpdateGridDisplay()
         Next
     End Function

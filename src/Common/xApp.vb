@@ -660,9 +660,10 @@ Public Class xApp
 
         Dim arU As Integer = inAr.GetUpperBound(0)
         Dim ND As Integer
-        Dim outAr(arU) As Double
+        Dim outAr() As Double = CType(inAr.Clone, Double())
 
-        ' Input is 1-based. Only the sorted path with at least two items builds the reduced array.
+        ' Input is 1-based. Only the sorted path with at least two items builds the reduced array;
+        ' otherwise a copy of the input is returned.
         If arU > 1 Then
             If IsSorted Then
                 'Array is sorted.
@@ -2813,7 +2814,7 @@ Public Class xApp
     ''' <remarks></remarks>
     Public Shared Function GenerateUniqueObjectID(ByVal inObj As cBaseObject) As String
 
-        Return "Obj"
+        Return "Obj" & NewGUID()
 
     End Function
 
@@ -3116,7 +3117,8 @@ Public Class xApp
         ' An empty message records the text as the last valid value. A non-empty message opens the
         ' box's validation display.
         ActivateValidattionDialog(inTb, str)
-        Return True
+        outErrMsg = str
+        Return str = ""
 
     End Function
 
@@ -3127,7 +3129,8 @@ Public Class xApp
         Dim str As String
         str = GetValidationMessage(inTb.Text, inDataType, inMinVal, inMaxVal, inDispMin, inDispMax)
         ActivateValidattionDialog(inTb, str)
-        Return True
+        outErrMsg = str
+        Return str = ""
 
     End Function
 
