@@ -592,9 +592,9 @@ Public Structure sTransformSequence
     Public Function Clone() As sTransformSequence
         With Clone
             If Not (Steps Is Nothing) Then
-                ' Steps.Count is the array length, and ReDim takes an upper bound, so the copy
-                ' holds one more slot than the source; slot 0 is copied along with the steps.
-                ReDim .Steps(Steps.Count)
+                ' The copy has the same upper bound as the source; slot 0 is copied along with
+                ' the steps.
+                ReDim .Steps(Steps.GetUpperBound(0))
                 For i As Integer = 0 To Steps.Count - 1
                     .Steps(i) = Steps(i).Clone
                 Next

@@ -874,13 +874,13 @@ Public Class cLines2D : Implements iGraphicEntities2D
             If Not isJoined(i) Then
                 ReDim ls(nLns)
                 ipt = Lines(i).Pt1
-                ' A step needs a free line whose Pt1 is on the current Pt2. Every other line
-                ' touching that point at either end is then counted, whether joined or not.
+                ' A step needs a free line whose Pt1 is on the current Pt2. Every free line
+                ' leaving that point is then a candidate.
                 If Pt2.CheckOnPoint(ipt) Then
                     ic = 0
                     For j = 1 To nLns
                         If Not j = curIndex Then
-                            If Pt2.CheckOnPoint(Me.Lines(j).Pt1) Or Pt2.CheckOnPoint(Me.Lines(j).Pt2) Then
+                            If Not isJoined(j) And Pt2.CheckOnPoint(Me.Lines(j).Pt1) Then
                                 ic = ic + 1 : ls(ic) = j
                             End If
                         End If

@@ -1,0 +1,119 @@
+''' <summary>Issue 14 job 4 (geometry) and the issue 4 drawing test.</summary>
+Public Class GeometryTests
+
+    ''' <summary>Issue 4: an L-shaped cPolygon2D: area, centroid and section properties, then drawn onto a Bitmap.</summary>
+    <Fact>
+    Public Sub PolygonAreaCentroidPropsAndDraw()
+        StartupTests.StartApp()
+        ' L shape: 4 x 1 foot plus a 1 x 2 leg, counter clockwise, closed by repeating point 1.
+        Dim pts() As sPoint2D = {P(0, 0), P(0, 0), P(4, 0), P(4, 1), P(1, 1), P(1, 3), P(0, 3), P(0, 0)}
+        Dim pg As New cPolygon2D(pts)
+        Assert.Equal(-6.0, pg.ComputeArea(), 6)            ' counter clockwise gives negative area
+        Dim c As sPoint2D = pg.Centroid()
+        Assert.Equal(1.5, c.X, 4) : Assert.Equal(1.0, c.Y, 4)
+        Dim a, x0, y0, ix, iy, ixy As Double
+        pg.ComputeBasicgeomProps(a, x0, y0, ix, iy, ixy)
+        Assert.Equal(6.0, a, 6)
+        Assert.Equal(1.5, x0, 6) : Assert.Equal(1.0, y0, 6)
+        ' Ix about centroid: rect 4x1 (y 0.5) + rect 1x2 (y 2)
+        Dim ixc As Double = 4.0 / 12.0 + 4.0 * (0.5 - y0) ^ 2 + 1.0 * 8.0 / 12.0 + 2.0 * (2.0 - y0) ^ 2
+        Assert.Equal(ixc, ix, 6)
+        Dim iyc As Double = 64.0 / 12.0 + 4.0 * (2.0 - x0) ^ 2 + 2.0 / 12.0 + 2.0 * (0.5 - x0) ^ 2
+        Assert.Equal(iyc, iy, 6)
+        Assert.True(pg.CheckPointInside(P(0.5, 2.5)))
+        Assert.False(pg.CheckPointInside(P(2.5, 2.5)))       ' inside the bounds, outside the L
+
+        ' A degenerate (zero area) polygon: centroid at the origin.
+        Dim flat As New cPolygon2D(P(1, 1), P(2, 1), P(3, 1))
+        Assert.Equal(0.0, flat.Centroid().X)
+
+        pg.DrawProps.Filled = True
+        pg.DrawProps.FillColor1 = Color.Red
+        Dim bm As Bitmap = DrawOnBitmap(New sBounds2D(-1, -1, 5, 4), Sub(g, v) pg.Draw2D(g, v))
+        Dim v2 As cGraphicViewerGDI = MakeViewer(New sBounds2D(-1, -1, 5, 4), 200, 200)
+        Dim inLeg As PointF = v2.ProjectedToDevice(P(0.5, 2.5))
+        Dim outL As PointF = v2.ProjectedToDevice(P(2.5, 2.5))
+        Assert.Equal(Color.Red.ToArgb, bm.GetPixel(CInt(inLeg.X), CInt(inLeg.Y)).ToArgb)
+        Assert.Equal(Color.White.ToArgb, bm.GetPixel(CInt(outL.X), CInt(outL.Y)).ToArgb)
+    End Sub
+
+    ''' <summary>Clip, subtract and add of two overlapping squares; add of two far apart; split by a ray; strip mesh.</summary>
+    <Fact>
+    Public Sub PolygonClipSubtractAddSplitAndStrips()
+        StartupTests.StartApp()
+        Dim a As New cPolygon2D(New cRectangle2D(0, 0, 2, 2))
+        Dim b As New cPolygon2D(New cRectangle2D(1, 1, 2, 2))
+        Assert.Equal(1.0, SumArea(a.ClipPolygon(b)), 6)
+        Assert.Equal(3.0, SumArea(a.Subtract(b)), 6)
+        Dim u As cPolygons2D = a.Add(b)
+        Assert.Equal(7.0, Math.Abs(u(1).ComputeArea()), 6)            ' the outer perimeter comes first
+        Dim far As New cPolygon2D(New cRectangle2D(10, 10, 1, 1))
+        Assert.Equal(2, a.Add(far).Count)                     ' bounds apart: both kept
+        Dim top As cPolygon2D = a.SplitByXRay(0.5, True)
+        Assert.Equal(3.0, Math.Abs(top.ComputeArea()), 6)
+        Assert.Equal(4.0, SumArea(a.GetStripMesh(0.5)), 6)
+        Assert.Equal(2, a.GetStripMesh(0.5).Count)                ' one cut at the middle of a tall gap
+    End Sub
+
+    Private Function SumArea(ByVal inPgs As cPolygons2D) As Double
+        Dim s As Double = 0
+        For i As Integer = 1 To inPgs.Count
+            s += Math.Abs(inPgs(i).ComputeArea())
+        Next
+        Return s
+    End Function
+
+    ''' <summary>Lines: length, angle, crossing and parallel checks, offset, extend, divide; polyline offset; lines to closed paths; rectangle packing; arc length.</summary>
+    <Fact>
+    Public Sub LinesPolylinesPathsPackingAndArcs()
+        StartupTests.StartApp()
+        Dim l1 As New cLine2D(0, 0, 3, 4)
+        Assert.Equal(5.0, l1.Length(), 9)
+        Assert.Equal(45.0, New cLine2D(0, 0, 1, 1).AngleDeg(), 9)
+        Dim pts() As sPoint2D = Nothing
+        Assert.Equal(LineLineChecks.Intersect, New cLine2D(0, 0, 2, 2).CheckIntersectionWithLine(New cLine2D(0, 2, 2, 0), pts))
+        Assert.Equal(1.0, pts(1).X, 9) : Assert.Equal(1.0, pts(1).Y, 9)
+        Assert.Equal(LineLineChecks.Parallel, New cLine2D(0, 0, 2, 0).CheckIntersectionWithLine(New cLine2D(0, 1, 2, 1)))
+        Dim off As cLine2D = New cLine2D(0, 0, 2, 0).GetOffsetLine(1.0)
+        Assert.Equal(-1.0, off.Pt1.Y, 9)                     ' right of the direction
+        Dim ext As New cLine2D(0, 0, 1, 0)
+        Assert.Equal(FunctionResponse.OK, ext.ExtendToMeet(New cLine2D(3, -1, 3, 1)))
+        Assert.Equal(3.0, ext.Pt2.X, 9)
+        Assert.Equal(FunctionResponse.NotOK, ext.ExtendToMeet(New cLine2D(0, 1, 1, 1)))
+        Dim parts() As cLine2D = New cLine2D(0, 0, 10, 0).DivideInEqualParts(4)
+        Assert.Equal(5.0, parts(2).Pt2.X, 9)
+
+        Dim pl As New cPolyLine2D(3)
+        pl.Points(1) = P(0, 0) : pl.Points(2) = P(2, 0) : pl.Points(3) = P(2, 2)
+        Dim opl As cPolyLine2D = pl.GetOffsetPLine(1.0)
+        Assert.Equal(3.0, opl.Points(2).X, 9) : Assert.Equal(-1.0, opl.Points(2).Y, 9)
+        Assert.Equal(3, opl.Points.Count)
+
+        Dim lins As New cLines2D()
+        lins.Add(New cLine2D(0, 0, 2, 0)) : lins.Add(New cLine2D(2, 2, 2, 0))
+        lins.Add(New cLine2D(2, 2, 0, 2)) : lins.Add(New cLine2D(0, 0, 0, 2))
+        lins.Add(New cLine2D(1, 1, 1, 1))                    ' a line whose ends merge is dropped
+        Dim paths As cPolygons2D = lins.GetClosedLinePaths()
+        Assert.Equal(1, paths.Count)
+        Assert.Equal(4.0, Math.Abs(paths(1).ComputeArea()), 6)
+
+        Dim rs As New cRectangles2D(0)
+        rs.Add(New cRectangle2D(0, 0, 4, 4)) : rs.Add(New cRectangle2D(0, 0, 2, 1))
+        rs.Add(New cRectangle2D(0, 0, 2, 1)) : rs.Add(New cRectangle2D(0, 0, 3, 3))
+        rs.ArrangeCompact(0, 6, 0)
+        For i As Integer = 1 To rs.Count
+            Assert.True(rs.Items(i).X1 >= 0 And rs.Items(i).X1 + rs.Items(i).Width <= 6, "rect " & i & " x " & rs.Items(i).X1)
+            For k As Integer = i + 1 To rs.Count
+                Dim ri As cRectangle2D = rs.Items(i), rk As cRectangle2D = rs.Items(k)
+                Dim ovx As Boolean = ri.X1 < rk.X1 + rk.Width - 0.000001 And rk.X1 < ri.X1 + ri.Width - 0.000001
+                Dim ovy As Boolean = ri.Y1 < rk.Y1 + rk.Height - 0.000001 And rk.Y1 < ri.Y1 + ri.Height - 0.000001
+                Assert.False(ovx And ovy, "rects " & i & " and " & k & " overlap")
+            Next
+        Next
+
+        Dim arc As New cCircularArc(P(0, 0), 2.0, 0.0, 90.0)
+        Assert.Equal(Math.PI, arc.GetLength(), 9)
+        Assert.Equal(Math.PI / 2, arc.ArcPart(0.25, 0.75).GetLength(), 9)
+    End Sub
+
+End Class

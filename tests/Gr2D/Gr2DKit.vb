@@ -1,0 +1,41 @@
+''' <summary>Shared set-up for the Gr2D tests: a viewer mapped onto a bitmap, and ink counting.</summary>
+Friend Module Gr2DKit
+
+    ''' <summary>A viewer on a PictureBox of the bitmap's size, whose window shows inBounds.</summary>
+    Friend Function MakeViewer(ByVal inBounds As sBounds2D, ByVal inW As Integer, ByVal inH As Integer) As cGraphicViewerGDI
+        StartupTests.StartApp()
+        Dim pic As New PictureBox()
+        pic.Width = inW : pic.Height = inH
+        Dim v As New cGraphicViewerGDI(pic)
+        v.ViewBounds = inBounds
+        v.SetPaperTransforms()
+        Return v
+    End Function
+
+    ''' <summary>Pixels of the bitmap that are not white.</summary>
+    Friend Function CountInk(ByVal inBm As Bitmap) As Integer
+        Dim n As Integer = 0
+        For x As Integer = 0 To inBm.Width - 1
+            For y As Integer = 0 To inBm.Height - 1
+                If inBm.GetPixel(x, y).ToArgb <> Color.White.ToArgb Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    ''' <summary>Draws inDraw onto a new white bitmap through a viewer that shows inBounds; returns the bitmap.</summary>
+    Friend Function DrawOnBitmap(ByVal inBounds As sBounds2D, ByVal inDraw As Action(Of Graphics, cGraphicViewerGDI)) As Bitmap
+        Dim bm As New Bitmap(200, 200)
+        Dim v As cGraphicViewerGDI = MakeViewer(inBounds, bm.Width, bm.Height)
+        Using g As Graphics = Graphics.FromImage(bm)
+            g.Clear(Color.White)
+            inDraw(g, v)
+        End Using
+        Return bm
+    End Function
+
+    Friend Function P(ByVal inX As Double, ByVal inY As Double) As sPoint2D
+        Return New sPoint2D(inX, inY)
+    End Function
+
+End Module

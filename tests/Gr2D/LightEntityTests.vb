@@ -1,0 +1,78 @@
+''' <summary>Issue 14 job 1: lightweight entities draw, select, bound, transform and round-trip through XML.</summary>
+Public Class LightEntityTests
+
+    Private Function Square() As cPolygon2D
+        Return New cPolygon2D(New cRectangle2D(0, 0, 2, 2))
+    End Function
+
+    Private Function Path() As cPolyLine2D
+        Dim pl As New cPolyLine2D(3)
+        pl.Points(1) = P(0, 0) : pl.Points(2) = P(2, 0) : pl.Points(3) = P(2, 2)
+        Return pl
+    End Function
+
+    Private Function Dim1() As cDimLine2D
+        Dim d As New cDimLine2D(True)
+        d.Pt1 = P(0, 0) : d.Pt2 = P(4, 0) : d.Pt3 = P(2, 1) : d.Caption = "4 ft"
+        Return d
+    End Function
+
+    Private Function Bnd(ByVal inE As iGraphicEntity2D) As String
+        Dim b As sBounds2D = inE.GetBounds()
+        Return String.Format("{0:0.###},{1:0.###},{2:0.###},{3:0.###}", b.MinX, b.MinY, b.MaxX, b.MaxY)
+    End Function
+
+    ''' <summary>Each entity written to a cXMLFile and read into a blank one gives back the same kind and bounds.</summary>
+    <Fact>
+    Public Sub WriteToXmlThenReadFromXmlGivesSameEntity()
+        StartupTests.StartApp()
+        Dim ents() As iGraphicEntity2D = {New cLine2D(1, 2, 3, 5), Square(), Path(), Dim1(), New cCallOut2D("A", New cPoints2D({P(0, 0), P(0, 0), P(3, 1)})), New cTextBox("AB", P(1, 1), 0.0)}
+        Dim blanks() As iGraphicEntity2D = {New cLine2D(), New cPolygon2D(), New cPolyLine2D(0), New cDimLine2D(True), New cCallOut2D(), New cTextBox()}
+        Dim f As String = IO.Path.GetTempFileName()
+        For i As Integer = 0 To ents.Length - 1
+            Dim w As New cXMLFile(f, OpenMode.Output)
+            ents(i).WriteToXML(w, 0)
+            w.CloseFile()
+            Dim r As New cXMLFile(f, OpenMode.Input)
+            blanks(i).ReadFromXML(r, "")
+            r.CloseFile()
+            Assert.Equal(ents(i).EntityType(), blanks(i).EntityType())
+            Assert.True(Bnd(blanks(i)) <> "0,0,0,0", ents(i).EntityType() & " read back nothing")
+            Assert.Equal(Bnd(ents(i)), Bnd(blanks(i)))
+        Next
+        IO.File.Delete(f)
+    End Sub
+
+    ''' <summary>Draw, select at a point and in a rectangle, and the transforms, through iGraphicEntity2D.</summary>
+    <Fact>
+    Public Sub DrawSelectAndTransform()
+        StartupTests.StartApp()
+        Dim ents() As iGraphicEntity2D = {New cLine2D(0, 0, 2, 2), Square(), Path()}
+        Dim picks() As sPoint2D = {P(1, 1), P(1, 1), P(2, 1)}
+        For i As Integer = 0 To ents.Length - 1
+            Dim e As iGraphicEntity2D = ents(i)
+            Dim bm As Bitmap = DrawOnBitmap(New sBounds2D(-1, -1, 3, 3), Sub(g, v) e.Draw2D(g, v))
+            Assert.True(CountInk(bm) > 0, e.EntityType() & " drew nothing")
+            Assert.True(e.SelectAtPoint(picks(i).X, picks(i).Y), e.EntityType() & " not picked")
+            Assert.False(e.SelectAtPoint(-5, 7), e.EntityType() & " picked far away")
+            Assert.True(e.SelectInRectangle(New cRectangle2D(-1, -1, 4, 4)), e.EntityType() & " not inside a window around it")
+            Assert.False(e.SelectInRectangle(New cRectangle2D(5, 5, 1, 1)), e.EntityType() & " inside a window away")
+            e.Move(1, 1)
+            Assert.Equal("1,1,3,3", Bnd(e))
+            e.Scale(2, 1)
+            Assert.Equal("2,1,6,3", Bnd(e))
+            e.Rotate(90.0)
+            Assert.Equal("1,-6,3,-2", Bnd(e))                  ' a positive angle turns clockwise
+            e.FlipAboutAxis(FlipAxisTypes.X)
+            Assert.Equal("1,2,3,6", Bnd(e))
+            Dim ax As New cLine2D(5, 5, 5, 9)
+            e.AlignFromOriginToLine(ax)
+            Assert.NotEqual("1,2,3,6", Bnd(e))
+            e.AlignFromLineToOrigin(ax)
+            Assert.Equal("1,2,3,6", Bnd(e))
+        Next
+        Dim ln As New cLine2D(0, 0, 2, 2)
+        Assert.True(ln.SelectAtPoint(1, 1) And ln.Selected)
+    End Sub
+
+End Class

@@ -1,0 +1,76 @@
+''' <summary>Issue 14 job 5: text boxes, text tables and equation boxes.</summary>
+Public Class TextTableEquationTests
+
+    ''' <summary>cTextBox wraps to its width, replaces Greek entities and draws sub/superscripts; cEquationBox lays out and draws an equation.</summary>
+    <Fact>
+    Public Sub TextBoxWrapsAndEquationDraws()
+        StartupTests.StartApp()
+        Dim words As String = "one two three four five six seven eight"
+        Dim narrow As New cTextBox(words, P(0, 0), 0.0, 0.6)
+        Dim wide As New cTextBox(words, P(0, 0), 0.0, 50.0)
+        narrow.FitInRect = True : wide.FitInRect = True
+        Assert.True(narrow.NumberofLines > 2, "lines " & narrow.NumberofLines)
+        Assert.Equal(1, wide.NumberofLines)
+        Assert.True(narrow.Height > wide.Height)
+        Assert.Equal("α = 2", New cTextBox("&alpha; = 2").Text)
+
+        Dim tb1 As New cTextBox("H2O", P(1, 1), 0.0), tb2 As New cTextBox("H_2O", P(1, 1), 0.0)
+        tb1.TextProps = New sTextProperties(Color.Black, "Arial", 10) : tb2.TextProps = tb1.TextProps
+        Dim plain As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb1.Draw2D(g, v))
+        Dim script As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb2.Draw2D(g, v))
+        Assert.True(CountInk(plain) > 0)
+        Assert.NotEqual(CountInk(plain), CountInk(script))         ' the 2 is drawn smaller as a subscript
+
+        Dim eq1 As New cEquationBox("a = b/c", P(1, 1), 0.0), eq2 As New cEquationBox("", P(1, 1), 0.0)
+        eq1.TextProps = tb1.TextProps : eq2.TextProps = tb1.TextProps
+        Dim eq As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eq1.Draw2D(g, v))
+        Assert.True(CountInk(eq) > 0)
+        Dim blank As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eq2.Draw2D(g, v))
+        Assert.Equal(0, CountInk(blank))
+    End Sub
+
+    ''' <summary>cTextTable: columns, cell text, merged cells, split by height, text and CSV output, a DataGridView and drawing.</summary>
+    <Fact>
+    Public Sub TextTableFillsMergesSplitsAndWrites()
+        StartupTests.StartApp()
+        Dim t As New cTextTable(0, 0, 6, 4, 4, 3, True, True, True, "1111")
+        t.DefineColumn(1, 2, "Name", HorAlignTypes.Left)
+        t.DefineColumn(9, 2, "None", HorAlignTypes.Left)               ' past the last column: ignored
+        For r As Integer = 1 To 4
+            t.CellText(r, 1) = "R" & r : t.CellText(r, 2) = CStr(r * 10) : t.CellText(r, 3) = ""
+        Next
+        Assert.Equal("R3", t.CellText(3, 1))
+        t.MergeCells(1, 2, 1, 2)
+        Assert.Equal(2, t.Cells(1, 1).NRows) : Assert.Equal(2, t.Cells(1, 1).NCols)
+        Assert.Equal(1, t.Cells(2, 2).NRows) : Assert.Equal(1, t.Cells(2, 2).NCols)
+        t.AutoMergeRowCells()
+        Assert.Equal(2, t.Cells(4, 2).NCols)                             ' column 3 is blank
+
+        Dim parts As cTextTables = t.SplitByHeight(2.5)
+        Assert.Equal(2, parts.Count)
+        Assert.Equal(1, t.SplitByHeight(10).Count)
+
+        Dim f As String = IO.Path.GetTempFileName()
+        t.Caption = "T1"
+        t.WriteToTextFile(f, ";")
+        Dim lines() As String = IO.File.ReadAllLines(f)
+        Assert.Equal("T1", lines(0))
+        Assert.Equal("R2;20;", lines(2))
+        Dim ts As New cTextTables(0)
+        ts.Add(t)
+        ts.SaveInCSVFile(f, False)
+        Assert.Equal("R1,10,", IO.File.ReadAllLines(f)(0))
+        IO.File.Delete(f)
+
+        Dim grid As New DataGridView()
+        grid.Width = 600
+        t.UpdateGridDisplay(grid)
+        Assert.Equal(5, grid.RowCount)
+        Assert.Equal(3, grid.ColumnCount)
+        Assert.Equal(300, grid.Columns(0).Width)                        ' 2 of 4 units
+
+        Dim bm As Bitmap = DrawOnBitmap(New sBounds2D(-1, -1, 7, 5), Sub(g, v) t.Draw2D(g, v))
+        Assert.True(CountInk(bm) > 0)
+    End Sub
+
+End Class
