@@ -50,7 +50,7 @@ Public Class cDescriptionAttributeBase
     End Property
 End Class
 
-''' <summary>A category whose text goes through cI18N.GT with MyType's full name as context.</summary>
+''' <summary>A category whose text goes through cI18N.GT with MyType's full name as context, without the order mark after a backslash ("Parameters\4" shows "Parameters").</summary>
 Public Class cCategoryAttributeBase
     Inherits CategoryAttribute
 
@@ -65,7 +65,7 @@ Public Class cCategoryAttributeBase
     End Property
 
     Protected Overrides Function GetLocalizedString(ByVal value As String) As String
-        Return cI18N.GT(value, MyType.FullName)
+        Return cI18N.GT(value.Split("\"c)(0), MyType.FullName)
     End Function
 End Class
 
