@@ -37,6 +37,7 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
     End Sub
     Public Sub New(ByVal value As cGrEntCircleInRect)
         MyBase.New(value)
+        myRect = CType(value.myRect.Clone, cGrEntRectangle) : myR = value.myR : myShowRect = value.myShowRect
     End Sub
 
     ''' <summary>
@@ -65,11 +66,8 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
     End Sub
 
     Overrides Function Clone() As cModelBase
-        ' Builds through the (x,y,r) constructor with zeros so the new instance has its own
-        ' rectangle. The copy constructor does not create one.
-        Dim myGrEntPoly As cBaseObject = New cGrEntCircleInRect(0, 0, 0)
-        xApp.CloneObject(CType(Me, cBaseObject), myGrEntPoly)
-        Return myGrEntPoly
+        ' The copy constructor gives the new instance its own copy of the rectangle.
+        Return New cGrEntCircleInRect(Me)
     End Function
 
     ''' <summary>

@@ -648,6 +648,12 @@ Namespace Gr2D
             Initialize()
         End Sub
 
+        Public Sub New(value As cGrEntTextInRect)
+            MyBase.New(value)
+            myTxt = value.myTxt.Duplicate
+            myShowRect = value.myShowRect : myShowTB = value.myShowTB : myRotatble = value.myRotatble
+        End Sub
+
         Public Sub New(inTxt As cTextBox)
             MyBase.New()
 
@@ -698,11 +704,7 @@ Namespace Gr2D
 #Region " Clone() "
 
         Public Overrides Function Clone() As ZENLELIXCommon.cModelBase
-            Dim objClone As LorvoLix.Common.cBaseObject
-
-            objClone = New cGrEntTextInRect()
-            xApp.CloneObject(Me, objClone)
-            Return objClone
+            Return New cGrEntTextInRect(Me)
         End Function
 
 #End Region
@@ -823,8 +825,16 @@ Namespace Gr2D
             SizingHandles.SetVisible(False)
         End Sub
 
+        ''' <summary>
+        ''' The text box draws the text, in its rectangle when it has one; it is hidden while the
+        ''' viewer's TextBox edits it in place (ShowTextBox False).
+        ''' </summary>
+        Public Overrides Sub Draw2D(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI)
+            If myShowTB Then myTxt.Draw2D(inPaper, inViewer)
+        End Sub
+
         Public Overrides Sub Move(Dx As Double, Dy As Double, Dz As Double)
-            myTxt.RefPoint.Move(Dx, Dy)
+            myTxt.Move(Dx, Dy)
             MyBase.Move(Dx, Dy, Dz)
         End Sub
 
@@ -947,9 +957,9 @@ Namespace Gr2D
                 If Selected Then
                     Dim xO As Double = myTxt.RefPoint.X
                     Dim yO As Double = myTxt.RefPoint.Y
-                    ' Only the text reference point follows the mouse delta here, whereas Move
-                    ' also moves the base entity.
-                    myTxt.RefPoint.Move(inArgs.DeltaX, inArgs.DeltaY)
+                    ' Only the text box (its reference point and rectangle) follows the mouse
+                    ' delta here, whereas Move also moves the base entity.
+                    myTxt.Move(inArgs.DeltaX, inArgs.DeltaY)
                 End If
             End If
         End Sub

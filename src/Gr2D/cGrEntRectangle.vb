@@ -32,11 +32,12 @@ Namespace Gr2D
 
         ''' <summary>
         ''' Initialize is not called here, so this constructor neither generates a new IDName nor
-        ''' rebuilds the sizing handles.
+        ''' rebuilds the sizing handles: the base copies the mesh and handles, this the size.
         ''' </summary>
         Public Sub New(ByVal value As cGrEntRectangle)
 
             MyBase.New(value)
+            myW = value.myW : myH = value.myH : myAng = value.myAng
 
         End Sub
 
@@ -185,6 +186,40 @@ Namespace Gr2D
             End With
 
         End Sub
+
+        ''' <summary>
+        ''' A dragged sizing handle takes its edge to the mouse while the opposite edge stays:
+        ''' handles 0 and 1 set the width, 2 and 3 the height. With no handle dragged the shape moves.
+        ''' </summary>
+        Public Overrides Sub OnMouseMove(ByRef inArgs As sMouseMovement, ByVal inDrawMode As GrViewerModes)
+            Dim idx As Integer = Me.SizingHandles.SelectedIndex
+            If idx < 0 Then
+                MyBase.OnMouseMove(inArgs, inDrawMode)
+                Exit Sub
+            End If
+            Dim opp As sPoint2D = Me.SizingHandles(idx Xor 1).GetPoint
+            Dim here As sPoint2D = Me.SizingHandles(idx).GetPoint
+            Dim L As Double = Math.Sqrt((here.X - opp.X) ^ 2 + (here.Y - opp.Y) ^ 2)
+            If L <= 0 Then Exit Sub
+            Dim ux As Double = (here.X - opp.X) / L, uy As Double = (here.Y - opp.Y) / L
+            Dim S As Double = Math.Max((inArgs.X - opp.X) * ux + (inArgs.Y - opp.Y) * uy, xApp.App.Tol.MinLength)
+            If idx < 2 Then myW = S Else myH = S
+            myX0 = opp.X + ux * S / 2 : myY0 = opp.Y + uy * S / 2
+            Me.GenerateMesh()
+        End Sub
+
+        ''' <summary>
+        ''' The centre and the size: X0, Y0, Width, Height.
+        ''' </summary>
+        Public Overrides Function GetSizeParameters() As List(Of Object)
+            Return New List(Of Object) From {myX0, myY0, myW, myH}
+        End Function
+        Public Overrides Function SetSizeParameters(inObjects As List(Of Object)) As Boolean
+            If inObjects Is Nothing OrElse inObjects.Count < 4 Then Return False
+            myX0 = CDbl(inObjects(0)) : myY0 = CDbl(inObjects(1)) : myW = CDbl(inObjects(2)) : myH = CDbl(inObjects(3))
+            Me.GenerateMesh()
+            Return True
+        End Function
 
         Public Overrides Function SelectAtPoint(inX As Double, inY As Double) As Boolean
             ' Handle 0 stands for the whole set, because SetVisible switches all handles together.

@@ -26,6 +26,7 @@ Namespace Gr2D
     End Sub
     Sub New(value As cGrEntLine)
       MyBase.New(value)
+      myPointPattern = value.myPointPattern
     End Sub
     Sub New(X1 As Double, Y1 As Double, X2 As Double, Y2 As Double)
       MyBase.New()
@@ -63,11 +64,8 @@ Namespace Gr2D
 
     End Sub
     Public Overrides Function Clone() As cModelBase
-      ' A fully initialized instance is created first, then xApp.CloneObject copies this one's
-      ' state into it.
-      Dim inLin As cBaseObject = New cGrEntLine()
-      xApp.CloneObject(Me, inLin)
-      Return inLin
+      ' The copy constructor copies the base state, the line and the point pattern.
+      Return New cGrEntLine(Me)
     End Function
 #End Region
 

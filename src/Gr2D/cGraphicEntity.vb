@@ -34,8 +34,8 @@ Public Class cGraphicEntity
 #Region "New and Initialization Routines"
 
     ''' <summary>
-    ''' New() starts with an empty mesh. The copy constructor passes its argument to the base
-    ''' constructor as a cGraphicObject and sets none of this class's collections.
+    ''' New() starts with an empty mesh. The copy constructor copies the base state, then
+    ''' duplicates this class's collections and values.
     ''' </summary>
     Public Sub New()
         MyBase.New()
@@ -43,6 +43,10 @@ Public Class cGraphicEntity
     End Sub
     Public Sub New(ByVal value As cGraphicEntity)
         MyBase.New(CType(value, cGraphicObject))
+        myPoints = value.myPoints.Duplicate : myLines = value.myLines.Duplicate
+        myPgs = value.myPgs.Duplicate : myPLs = value.myPLs.Duplicate
+        myX0 = value.myX0 : myY0 = value.myY0 : mySelDrawProps = value.mySelDrawProps.Clone
+        myScaleFact = value.myScaleFact : myEditable = value.myEditable : myRefPoint3D = value.myRefPoint3D
     End Sub
     ''' <summary>
     ''' Creates empty point, line, polygon and polyline collections.

@@ -201,12 +201,12 @@ Namespace Gr2D
       Return Nothing
     End Function
     Public Function Duplicate() As cGridLine2D
-      Duplicate = Me
+      Duplicate = CType(Me.MemberwiseClone, cGridLine2D)
       Duplicate.StartPt = StartPt.Duplicate
       Duplicate.EndPt = EndPt.Duplicate
-      Duplicate.CLine = CLine.Duplicate
-      Duplicate.CLGlobal = CLGlobal.Duplicate
-      Duplicate.CLLocal = CLLocal.Duplicate
+      If CLine IsNot Nothing Then Duplicate.CLine = CLine.Duplicate
+      If CLGlobal IsNot Nothing Then Duplicate.CLGlobal = CLGlobal.Duplicate
+      If CLLocal IsNot Nothing Then Duplicate.CLLocal = CLLocal.Duplicate
     End Function
 #End Region
 #Region " Geometric Functions:"

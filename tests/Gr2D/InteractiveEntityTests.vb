@@ -73,4 +73,15 @@ Public Class InteractiveEntityTests
         Assert.Equal(0, c.GetSnapPoints().Count)
     End Sub
 
+    ''' <summary>A cGrEntTextInRect, as the host's Draw > Text makes it, draws its text inside its rectangle.</summary>
+    <Fact>
+    Public Sub TextInRectDrawsItsTextInItsRectangle()
+        StartupTests.StartApp()
+        Dim t As New cGrEntTextInRect(0, 0, 4, 2, "Hello")
+        Dim bm As Bitmap = DrawOnBitmap(New sBounds2D(-2, -2, 6, 6), Sub(g, v) t.Draw2D(g, v))
+        Dim inside As Integer = CountInk(bm.Clone(New Rectangle(50, 100, 100, 50), bm.PixelFormat))
+        Assert.True(inside > 0)
+        Assert.Equal(inside, CountInk(bm))
+    End Sub
+
 End Class

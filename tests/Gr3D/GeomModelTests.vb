@@ -80,6 +80,7 @@ Public Class GeomModelTests
 
         Dim gs As New cGridSystem2D()
         gs.AddDimesions = True
+        gs.GridLines.Add(New cGridLine2D("A", GridLineDirections.X, 5))     ' a line as its own constructor makes it
         Dim g As New Gr3D.sGridSystems3D(0)
         g.Add(New Gr3D.sGridSystem3D(gs))
         g.Add(New Gr3D.sGridSystem3D(New cGridSystem2D()))
@@ -88,6 +89,8 @@ Public Class GeomModelTests
         Assert.NotSame(gs, g2.GridSys(1))
         Assert.True(g2.GridSys(1).AddDimesions)
         Assert.False(g2.GridSys(2).AddDimesions)
+        Assert.NotSame(gs.GridLines(1), g2.GridSys(1).GridLines(1))
+        Assert.Equal(5.0, g2.GridSys(1).GridLines(1).Cord)
     End Sub
 
 End Class

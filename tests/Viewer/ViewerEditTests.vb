@@ -170,6 +170,22 @@ Public Class ViewerEditTests
         myViewer.RedoOperation()
         Assert.Equal(y2, ln.Line.Pt2.Y, 6)
         Assert.Equal(0.0, ln.Line.Pt1.Y, 6)
+
+        ' a rectangle's right-hand handle takes that edge to the mouse; the left edge stays
+        Dim r As New cGrEntRectangle(0, 0, 10, 4)
+        Setup(r)
+        Click(5, 1)
+        myViewer.RefreshDisplay()
+        myViewer.OnKeyDown(myPic, New KeyEventArgs(Keys.ShiftKey Or Keys.Shift))
+        Drag(5, 0, 8, 1)
+        myViewer.OnKeyUp(myPic, New KeyEventArgs(Keys.ShiftKey))
+        Assert.True(Math.Abs(r.Width - 13) < 0.2, r.Width.ToString)
+        Assert.Equal(4.0, r.Height, 6)
+        Assert.Equal(-5.0, r.ProjectedBounds.MinX, 6)
+        myViewer.UndoOperation()
+        Assert.Equal(5.0, r.ProjectedBounds.MaxX, 6)
+        myViewer.RedoOperation()
+        Assert.True(Math.Abs(r.ProjectedBounds.MaxX - 8) < 0.2, r.ProjectedBounds.MaxX.ToString)
     End Sub
 
     <Fact>
@@ -204,17 +220,19 @@ Public Class ViewerEditTests
 
     <Fact>
     Public Sub CutCopyPasteAndUndo()
-        Dim a As New cGrEntTextInRect(0, 0, "Hi")
+        Dim a As New cGrEntRectangle(0, 0, 10, 5)
         Setup(a)
-        Click(0, 0)
+        Click(5, 1)
         Assert.Equal(1, Sel.Count)
         Assert.Equal(1, myViewer.SelectionCopy().Count)
         myViewer.SelectionPaste()
         Assert.Equal(2, myModel.GrObjects.Count)
-        Dim p As cGraphicObject = myModel.GrObjects(1)
+        Dim p As cGrEntRectangle = myModel.GrObjects(1)
         Assert.True(p.Alive)
         Assert.NotSame(a, p)
-        Assert.Equal(0.2, p.ProjectedBounds.MinX, 6)
+        Assert.Equal(-4.8, p.ProjectedBounds.MinX, 6)
+        Assert.Equal(10.0, p.Width, 6)
+        Assert.Equal(-5.0, a.ProjectedBounds.MinX, 6)
 
         myViewer.UndoOperation()
         Assert.False(p.Alive)
@@ -225,6 +243,20 @@ Public Class ViewerEditTests
         Assert.False(a.Alive)
         myViewer.UndoOperation()
         Assert.True(a.Alive)
+
+        ' a line, a text and a circle: a paste of the copy of the copy keeps the kind, the text and the size
+        For Each k As cGraphicObject In New cGraphicObject() {New cGrEntLine(0, 0, 10, 0), New cGrEntTextInRect(0, 0, 10, 5, "Hi"), New cGrEntCircleInRect(0, 0, 4)}
+            Setup(k)
+            Key(Keys.Control Or Keys.A)
+            myViewer.SelectionCopy()
+            myViewer.SelectionPaste()
+            myViewer.SelectionPaste()
+            Dim c As cGraphicObject = myModel.GrObjects(2)
+            Assert.IsType(k.GetType, c)
+            Assert.Equal(k.Caption, c.Caption)
+            Assert.Equal(k.ProjectedBounds.MinX + 0.2, c.ProjectedBounds.MinX, 6)
+            Assert.Equal(k.ProjectedBounds.MaxY + 0.2, c.ProjectedBounds.MaxY, 6)
+        Next
     End Sub
 
     <Fact>
