@@ -460,7 +460,7 @@ Partial Public Class cGraphicViewerGDI
             Return mySnapDist
         End Get
         Set(value As Double)
-            ' A distance set by the host is kept: the refresh no longer recomputes it.
+            ' A distance set by the host is kept; only an automatic distance is recomputed on refresh.
             mySnapDist = value
             myAutoSnapDist = False
         End Set

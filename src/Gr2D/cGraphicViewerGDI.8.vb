@@ -465,7 +465,7 @@ Partial Public Class cGraphicViewerGDI
     Private Sub AddDrawnObjectToModel(ByVal Sender As cGraphicViewerGDI, ByVal Path As sPath2D) Handles Me.DrawEnded
         If myAutoAddDrawObj And myDrawMode = GrViewerModes.DrawObject And myMouseDrawObj IsNot Nothing Then
             myModel.GrObjects.Add(myMouseDrawObj)
-            ' added once: later clicks no longer size it
+            ' added once, so later clicks don't size it
             myMouseDrawObj = Nothing
             myAutoAddDrawObj = False
             RefreshDisplay()

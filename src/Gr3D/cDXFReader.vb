@@ -317,7 +317,7 @@ Namespace Gr3D
 
     ''' <summary>
     ''' Every line gets one leading space, so " 0" matches a raw line "0" and "  0" matches " 0". A
-    ''' group code right-justified to three places, as AutoCAD writes it ("  0", " 10"), loses one
+    ''' group code right-justified to three places, as CAD programs write it ("  0", " 10"), loses one
     ''' leading space first. Stored handles and layers keep the added space.
     ''' </summary>
     Private Function ReadNextLine() As String

@@ -1,4 +1,4 @@
-''' <summary>Job 6 of the 3D issue: reading an ASCII DXF as AutoCAD writes it (group codes
+''' <summary>Job 6 of the 3D issue: reading an ASCII DXF as CAD programs write it (group codes
 ''' right-justified to three places).</summary>
 Public Class DXFReaderTests
 
@@ -47,7 +47,7 @@ Public Class DXFReaderTests
     End Function
 
     <Fact>
-    Public Sub ReadsLayersAndLinesOfAnAutoCADDxf()
+    Public Sub ReadsLayersAndLinesOfAnAsciiDxf()
         StartupTests.StartApp()
         Dim progress As Integer
         Dim rd As Gr3D.cDXFReader = Read(Drawing(Line("WALLS", 0, 0, 120.5, 0), Line("0", 120.5, 0, 120.5, 80),
