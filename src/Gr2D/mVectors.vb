@@ -164,6 +164,24 @@ Namespace Gr2D
     ''' <returns>Intersect (one point), Overlapped (two points), Parallel (parallel and apart) or
     ''' NoIntersect (the lines cross outside a segment, or collinear segments do not meet).</returns>
     Public Function SegmentIntersection2D(ByVal inL0 As cLine2D, ByVal inL1 As cLine2D, ByRef outPts() As sPoint2D) As LineLineChecks
+        Return LineIntersection2D(inL0, inL1, True, outPts)
+    End Function
+
+    ''' <summary>
+    ''' Intersects the unbounded lines through inL0 and inL1; outPt gets the meeting point.
+    ''' </summary>
+    ''' <returns>Intersect, Parallel (parallel and apart) or SameRay (both on one line; outPt is
+    ''' left as it was).</returns>
+    Public Function RayIntersection2D(ByVal inL0 As cLine2D, ByVal inL1 As cLine2D, ByRef outPt As sPoint2D) As LineLineChecks
+        Dim tPts() As sPoint2D = Nothing
+        RayIntersection2D = LineIntersection2D(inL0, inL1, False, tPts)
+        If RayIntersection2D = LineLineChecks.Intersect Then outPt = tPts(1)
+    End Function
+
+    ''' <summary>
+    ''' The work of SegmentIntersection2D (inSegments) and RayIntersection2D (not inSegments).
+    ''' </summary>
+    Private Function LineIntersection2D(ByVal inL0 As cLine2D, ByVal inL1 As cLine2D, ByVal inSegments As Boolean, ByRef outPts() As sPoint2D) As LineLineChecks
         Const SqrEps As Double = 0.000001
         Const ParTol As Double = 0.000000001
         Dim P0 As sPoint2D = inL0.Pt1
@@ -172,14 +190,13 @@ Namespace Gr2D
         Dim Ex As Double = inL1.Pt1.X - P0.X, Ey As Double = inL1.Pt1.Y - P0.Y
         Dim SqrLen0 As Double = D0x * D0x + D0y * D0y
         Dim SqrLen1 As Double = D1x * D1x + D1y * D1y
-        If SqrLen0 = 0 Or SqrLen1 = 0 Then Return LineLineChecks.NoIntersect
+        If inSegments And (SqrLen0 = 0 Or SqrLen1 = 0) Then Return LineLineChecks.NoIntersect
         Dim Kross As Double = D0x * D1y - D0y * D1x
-        If Kross * Kross > SqrEps * SqrLen0 * SqrLen1 Then
-            'the lines cross: the point must lie on both segments
+        If SqrLen0 > 0 And SqrLen1 > 0 And Kross * Kross > SqrEps * SqrLen0 * SqrLen1 Then
+            'the lines cross: for segments the point must lie on both
             Dim s As Double = (Ex * D1y - Ey * D1x) / Kross
-            If s < -ParTol Or s > 1 + ParTol Then Return LineLineChecks.NoIntersect
             Dim t As Double = (Ex * D0y - Ey * D0x) / Kross
-            If t < -ParTol Or t > 1 + ParTol Then Return LineLineChecks.NoIntersect
+            If inSegments And (s < -ParTol Or s > 1 + ParTol Or t < -ParTol Or t > 1 + ParTol) Then Return LineLineChecks.NoIntersect
             ReDim outPts(1)
             outPts(1) = New sPoint2D(P0.X + s * D0x, P0.Y + s * D0y)
             Return LineLineChecks.Intersect
@@ -188,6 +205,7 @@ Namespace Gr2D
         Dim SqrLenE As Double = Ex * Ex + Ey * Ey
         Kross = Ex * D0y - Ey * D0x
         If Kross * Kross > SqrEps * SqrLen0 * SqrLenE Then Return LineLineChecks.Parallel
+        If Not inSegments Then Return LineLineChecks.SameRay
         Dim s0 As Double = (D0x * Ex + D0y * Ey) / SqrLen0
         Dim s1 As Double = s0 + (D0x * D1x + D0y * D1y) / SqrLen0
         Dim W() As Double = Nothing
@@ -199,31 +217,6 @@ Namespace Gr2D
         Next
         If n = 2 Then Return LineLineChecks.Overlapped
         Return LineLineChecks.Intersect
-    End Function
-
-    ''' <summary>
-    ''' Intersects the unbounded lines through inL0 and inL1; outPt gets the meeting point.
-    ''' </summary>
-    ''' <returns>Intersect, Parallel (parallel and apart) or SameRay (both on one line; outPt is
-    ''' left as it was).</returns>
-    Public Function RayIntersection2D(ByVal inL0 As cLine2D, ByVal inL1 As cLine2D, ByRef outPt As sPoint2D) As LineLineChecks
-        Const SqrEps As Double = 0.000001
-        Dim P0 As sPoint2D = inL0.Pt1
-        Dim D0x As Double = inL0.Pt2.X - P0.X, D0y As Double = inL0.Pt2.Y - P0.Y
-        Dim D1x As Double = inL1.Pt2.X - inL1.Pt1.X, D1y As Double = inL1.Pt2.Y - inL1.Pt1.Y
-        Dim Ex As Double = inL1.Pt1.X - P0.X, Ey As Double = inL1.Pt1.Y - P0.Y
-        Dim SqrLen0 As Double = D0x * D0x + D0y * D0y
-        Dim SqrLen1 As Double = D1x * D1x + D1y * D1y
-        Dim Kross As Double = D0x * D1y - D0y * D1x
-        If SqrLen0 > 0 And SqrLen1 > 0 And Kross * Kross > SqrEps * SqrLen0 * SqrLen1 Then
-            Dim s As Double = (Ex * D1y - Ey * D1x) / Kross
-            outPt = New sPoint2D(P0.X + s * D0x, P0.Y + s * D0y)
-            Return LineLineChecks.Intersect
-        End If
-        Dim SqrLenE As Double = Ex * Ex + Ey * Ey
-        Kross = Ex * D0y - Ey * D0x
-        If Kross * Kross > SqrEps * SqrLen0 * SqrLenE Then Return LineLineChecks.Parallel
-        Return LineLineChecks.SameRay
     End Function
 
     Public Function CheckThreePointsColinear2D(ByVal inPt1 As sPoint2D, ByVal inPt2 As sPoint2D, ByVal inPt3 As sPoint2D) As Boolean

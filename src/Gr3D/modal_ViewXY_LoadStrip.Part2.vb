@@ -5,14 +5,9 @@ Partial Public Structure sGMPolygon
     ''' its Z. Any other entity leaves the polygon as it is.
     ''' </summary>
     Public Sub FromGraphicEntity2D(ByVal inEnt As Gr2D.iGraphicEntity2D) Implements iGeomEntity3D.FromGraphicEntity2D
-        Dim tPts As Gr2D.cPoints2D = Nothing
-        If TypeOf inEnt Is Gr2D.cPolygon2D Then tPts = DirectCast(inEnt, Gr2D.cPolygon2D).Points
-        If TypeOf inEnt Is Gr2D.cPolyLine2D Then tPts = DirectCast(inEnt, Gr2D.cPolyLine2D).Points
+        Dim tPts() As sPoint3D = sGMPath.PointsOf2D(inEnt)
         If tPts Is Nothing Then Return
-        ReDim Me.Points(tPts.Count)
-        For i As Integer = 1 To tPts.Count
-            Me.Points(i) = New sPoint3D(tPts.Points(i))
-        Next
+        Me.Points = tPts
         Me.IsAlive = True
     End Sub
     ''' <summary>

@@ -3,29 +3,13 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
 
-''' <summary>Identifies a class by a fixed GUID string.</summary>
+''' <summary>Identifies a class by a fixed GUID string; nothing here reads it.</summary>
 <AttributeUsage(AttributeTargets.All, AllowMultiple:=False, Inherited:=False)>
 Public Class cClassIDAttribute
     Inherits Attribute
 
-    Private ReadOnly m_ClassID As String
-
     Public Sub New(ByVal inClassID As String)
-        m_ClassID = inClassID
     End Sub
-
-    Public ReadOnly Property ClassID() As String
-        Get
-            Return m_ClassID
-        End Get
-    End Property
-
-    ''' <summary>The class ID of inType, or "" when it has none.</summary>
-    Public Shared Function GetClassID(ByVal inType As Type) As String
-        Dim a As cClassIDAttribute = TryCast(Attribute.GetCustomAttribute(inType, GetType(cClassIDAttribute), False), cClassIDAttribute)
-        If a Is Nothing Then Return ""
-        Return a.ClassID
-    End Function
 End Class
 
 ''' <summary>A description whose text goes through cI18N.GT with MyType's full name as context.</summary>
@@ -90,92 +74,34 @@ Public Class cDisplayNameAttributeBase
     End Property
 End Class
 
-''' <summary>Marks a property as a column of user tables: default field name, shown or not, repeated at table breaks.</summary>
+''' <summary>Marks a property as a column of user tables: default field name, shown or not, repeated at
+''' table breaks; nothing here reads them. Derived attributes name their owner class in MyType.</summary>
 <AttributeUsage(AttributeTargets.Property Or AttributeTargets.Field, AllowMultiple:=False)>
 Public Class cUserTableAttributeBase
     Inherits Attribute
 
-    Private ReadOnly m_DefaultUserFieldName As String
-    Private ReadOnly m_ShowField As Boolean
-    Private ReadOnly m_RepeatFieldAtTableBreaks As Boolean
-
     Public Sub New(ByVal DefaultUserFieldName As String, ByVal ShowField As Boolean, Optional ByVal RepeatFieldAtTableBreaks As Boolean = False)
-        m_DefaultUserFieldName = DefaultUserFieldName
-        m_ShowField = ShowField
-        m_RepeatFieldAtTableBreaks = RepeatFieldAtTableBreaks
     End Sub
 
     Protected Overridable ReadOnly Property MyType() As Type
         Get
             Return Me.GetType()
-        End Get
-    End Property
-
-    ''' <summary>The field name, through cI18N.GT with MyType's full name as context.</summary>
-    Public ReadOnly Property DefaultUserFieldName() As String
-        Get
-            Return cI18N.GT(m_DefaultUserFieldName, MyType.FullName)
-        End Get
-    End Property
-
-    Public ReadOnly Property ShowField() As Boolean
-        Get
-            Return m_ShowField
-        End Get
-    End Property
-
-    Public ReadOnly Property RepeatFieldAtTableBreaks() As Boolean
-        Get
-            Return m_RepeatFieldAtTableBreaks
         End Get
     End Property
 End Class
 
-''' <summary>The text shown as the object type of a class, with an optional base type filter, sort order and default flag.</summary>
+''' <summary>The text shown as the object type of a class, with an optional base type filter, sort order
+''' and default flag; nothing here reads them. Derived attributes name their owner class in MyType.</summary>
 <AttributeUsage(AttributeTargets.Class Or AttributeTargets.Struct, AllowMultiple:=False, Inherited:=False)>
 Public Class cClassTypeTextAttributeBase
     Inherits Attribute
 
-    Private ReadOnly m_TypeText As String
-    Private ReadOnly m_BaseType As Type
-    Private ReadOnly m_SortOrder As Integer
-    Private ReadOnly m_IsDefaultType As Boolean
-
     Public Sub New(ByVal typeText As String, Optional ByVal baseType As Type = Nothing, Optional ByVal sortOrder As Integer = 0, Optional ByVal isDefaultType As Boolean = False)
-        m_TypeText = typeText
-        m_BaseType = baseType
-        m_SortOrder = sortOrder
-        m_IsDefaultType = isDefaultType
     End Sub
 
     Protected Overridable ReadOnly Property MyType() As Type
         Get
             Return Me.GetType()
-        End Get
-    End Property
-
-    ''' <summary>The type text, through cI18N.GT with MyType's full name as context.</summary>
-    Public ReadOnly Property TypeText() As String
-        Get
-            Return cI18N.GT(m_TypeText, MyType.FullName)
-        End Get
-    End Property
-
-    Public ReadOnly Property BaseType() As Type
-        Get
-            Return m_BaseType
-        End Get
-    End Property
-
-    Public ReadOnly Property SortOrder() As Integer
-        Get
-            Return m_SortOrder
-        End Get
-    End Property
-
-    Public ReadOnly Property IsDefaultType() As Boolean
-        Get
-            Return m_IsDefaultType
         End Get
     End Property
 End Class

@@ -49,16 +49,7 @@ Public Class cException
         Tooold = 1
     End Enum
 
-    Private ReadOnly m_Type As eType
-
     Public Sub New(ByVal inType As eType)
         MyBase.New(inType.ToString())
-        m_Type = inType
     End Sub
-
-    Public ReadOnly Property ExceptionType() As eType
-        Get
-            Return m_Type
-        End Get
-    End Property
 End Class

@@ -47,10 +47,6 @@ Public MustInherit Class cModelBase
     Private m_Guid As String
     Private m_Alive As Boolean
 
-    Public Sub New()
-        Me.New(True)
-    End Sub
-
     Public Sub New(ByVal DoInitialize As Boolean)
         If DoInitialize Then Initialize()
     End Sub
@@ -150,10 +146,6 @@ Public MustInherit Class cModelNamed
     Private Const s_ClassVersion As Integer = 1
     Private m_Name As String
 
-    Public Sub New()
-        Me.New(True)
-    End Sub
-
     Public Sub New(ByVal DoInitialize As Boolean)
         MyBase.New(DoInitialize)
     End Sub
@@ -206,14 +198,6 @@ Public Class cModel
 
     Private m_DatabaseUnits As cUnits
 
-    Public Sub New()
-        Me.New(True)
-    End Sub
-
-    Public Sub New(ByVal DoInitialize As Boolean)
-        Me.New(DoInitialize, Nothing)
-    End Sub
-
     ''' <summary>inDatabaseUnits (copied) are kept through Initialize; Nothing gives the default units.</summary>
     Public Sub New(ByVal DoInitialize As Boolean, ByVal inDatabaseUnits As cUnits)
         MyBase.New(False)
@@ -231,19 +215,10 @@ Public Class cModel
         End If
     End Sub
 
-    Public Overrides Function Clone() As cModelBase
-        Dim c As cModel = DirectCast(MyBase.Clone(), cModel)
-        c.m_DatabaseUnits = New cUnits(m_DatabaseUnits)
-        Return c
-    End Function
-
-    Public Property DatabaseUnits() As cUnits
+    Public ReadOnly Property DatabaseUnits() As cUnits
         Get
             Return m_DatabaseUnits
         End Get
-        Set(ByVal value As cUnits)
-            m_DatabaseUnits = value
-        End Set
     End Property
 
 End Class
@@ -253,10 +228,6 @@ Public Class cObjectModel
     Inherits cModel
 
     Private m_CurrentDisplayUnitSet As cDisplayUnitSet
-
-    Public Sub New()
-        Me.New(True, Nothing)
-    End Sub
 
     Public Sub New(ByVal DoInitialize As Boolean)
         Me.New(DoInitialize, Nothing)
@@ -269,13 +240,6 @@ Public Class cObjectModel
         If DoInitialize Then Initialize()
     End Sub
 
-    Public Overrides Function Clone() As cModelBase
-        Dim c As cObjectModel = DirectCast(MyBase.Clone(), cObjectModel)
-        c.m_CurrentDisplayUnitSet = New cDisplayUnitSet(c)
-        c.m_CurrentDisplayUnitSet.Units = m_CurrentDisplayUnitSet.Units
-        Return c
-    End Function
-
     Public ReadOnly Property CurrentDisplayUnitSet() As cDisplayUnitSet
         Get
             Return m_CurrentDisplayUnitSet
@@ -286,7 +250,6 @@ End Class
 
 ''' <summary>The list of open object models; Add returns the new model's index.</summary>
 Public Class cObjectModels
-    Implements IEnumerable(Of cObjectModel)
 
     Private ReadOnly m_List As New List(Of cObjectModel)
 
@@ -311,18 +274,10 @@ Public Class cObjectModels
         End Get
     End Property
 
-    Public Function GetEnumerator() As IEnumerator(Of cObjectModel) Implements IEnumerable(Of cObjectModel).GetEnumerator
-        Return m_List.GetEnumerator()
-    End Function
-
-    Private Function GetEnumerator1() As Collections.IEnumerator Implements Collections.IEnumerable.GetEnumerator
-        Return m_List.GetEnumerator()
-    End Function
-
 End Class
 
 ''' <summary>
-''' A concrete tagged stream held in memory, savable as text. Each WriteStart/WriteEnd pair is a
+''' A concrete tagged stream held in memory. Each WriteStart/WriteEnd pair is a
 ''' block; Read finds its tag among the values of the current block, so fields written but not
 ''' read are skipped, and a tag not found leaves the variable unchanged.
 ''' </summary>
@@ -479,74 +434,6 @@ Public Class cTagStream
         If Not Boolean.TryParse(t, v) Then Throw New cException(cException.eType.ReadError)
         outValue = v
     End Sub
-#End Region
-
-#Region "Text form"
-    ''' <summary>One line per entry: "{" type, "}" or "=" tag TAB value, with \ escapes.</summary>
-    Public Function ToText() As String
-        Dim sb As New Text.StringBuilder
-        For Each e As sEntry In m_Entries
-            Select Case e.Kind
-                Case eKind.BlockStart : sb.Append("{").Append(Escape(e.Tag))
-                Case eKind.BlockEnd : sb.Append("}")
-                Case Else : sb.Append("=").Append(Escape(e.Tag)).Append(ControlChars.Tab).Append(Escape(e.Text))
-            End Select
-            sb.Append(ControlChars.Lf)
-        Next
-        Return sb.ToString()
-    End Function
-
-    Public Shared Function FromText(ByVal inText As String) As cTagStream
-        Dim s As New cTagStream
-        For Each line As String In inText.Split(ControlChars.Lf)
-            line = line.TrimEnd(ControlChars.Cr)
-            If line = "" Then Continue For
-            Select Case line(0)
-                Case "{"c : s.Add(eKind.BlockStart, Unescape(line.Substring(1)), "")
-                Case "}"c : s.Add(eKind.BlockEnd, "", "")
-                Case "="c
-                    Dim tab As Integer = line.IndexOf(ControlChars.Tab)
-                    If tab < 0 Then Throw New cException(cException.eType.BadFormat)
-                    s.Add(eKind.Value, Unescape(line.Substring(1, tab - 1)), Unescape(line.Substring(tab + 1)))
-                Case Else
-                    Throw New cException(cException.eType.BadFormat)
-            End Select
-        Next
-        Return s
-    End Function
-
-    Public Sub SaveToFile(ByVal inPath As String)
-        IO.File.WriteAllText(inPath, ToText(), Text.Encoding.UTF8)
-    End Sub
-
-    Public Shared Function LoadFromFile(ByVal inPath As String) As cTagStream
-        Return FromText(IO.File.ReadAllText(inPath, Text.Encoding.UTF8))
-    End Function
-
-    Private Shared Function Escape(ByVal s As String) As String
-        Return s.Replace("\", "\\").Replace(ControlChars.Tab, "\t").Replace(ControlChars.Lf, "\n").Replace(ControlChars.Cr, "\r")
-    End Function
-
-    Private Shared Function Unescape(ByVal s As String) As String
-        Dim sb As New Text.StringBuilder
-        Dim i As Integer = 0
-        While i < s.Length
-            Dim c As Char = s(i)
-            If c = "\"c AndAlso i + 1 < s.Length Then
-                i += 1
-                Select Case s(i)
-                    Case "t"c : sb.Append(ControlChars.Tab)
-                    Case "n"c : sb.Append(ControlChars.Lf)
-                    Case "r"c : sb.Append(ControlChars.Cr)
-                    Case Else : sb.Append(s(i))
-                End Select
-            Else
-                sb.Append(c)
-            End If
-            i += 1
-        End While
-        Return sb.ToString()
-    End Function
 #End Region
 
 End Class

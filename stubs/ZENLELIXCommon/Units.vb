@@ -220,9 +220,6 @@ Public Class cDisplayUnitSet
         End Set
     End Property
 
-    ''' <summary>Decimal places shown by cDisplayUnit.GetDisplayValue.</summary>
-    Public Property DecimalPlaces() As Integer = 4
-
 End Class
 
 ''' <summary>
@@ -324,10 +321,7 @@ Public NotInheritable Class cDisplayUnit
         Dim f, l As Integer
         Dim label As String = ""
         Dimensions(inType, f, l, label)
-        Dim places As Integer = 4
-        Dim om As cObjectModel = xApplication.ObjectModel
-        If om IsNot Nothing AndAlso om.CurrentDisplayUnitSet IsNot Nothing Then places = Math.Max(0, om.CurrentDisplayUnitSet.DecimalPlaces)
-        Dim text As String = GetValueInDisplayUnits(inValue, inType).ToString("0." & New String("#"c, places))
+        Dim text As String = GetValueInDisplayUnits(inValue, inType).ToString("0.####")
         If inShowUnits AndAlso label <> "" Then
             Dim disp As cUnits = DisplayUnits()
             text &= " " & label.Replace("{L}", cUnits.LengthName(disp.Length)).Replace("{F}", cUnits.ForceName(disp.Force))

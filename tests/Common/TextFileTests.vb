@@ -4,27 +4,32 @@ Public Class TextFileTests
     <Fact>
     Public Sub TextArrayReadsSheetsAndWritesThemBack()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_sheet.txt")
-        IO.File.WriteAllLines(path, New String() {"a,b,c", ",,", "1,,3", "4,5,6,7"})
-        Dim ta As New cTextArray()
-        Assert.True(ta.ReadFromFile(path))
-        Assert.Equal(3, ta.NRows)                       ' the line of commas is skipped
-        Assert.Equal(4, ta.NCols)                       ' taken from the third kept line
-        Assert.Equal("c", ta.Data(1, 3))
-        Assert.Equal("0", ta.Data(2, 2))                ' empty field
-        Assert.Equal("7", ta.Data(3, 4))
-
-        Dim outSheet As New cTextArray(3, 2)
-        For r As Integer = 1 To 3
-            For c As Integer = 1 To 2
-                outSheet.Data(r, c) = (r * 10 + c).ToString
-            Next
-        Next
         Dim path2 As String = IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_sheet2.txt")
-        outSheet.WriteSheet(path2)
-        Dim back As New cTextArray()
-        Assert.True(back.ReadFromFile(path2))
-        Assert.Equal(3, back.NRows)
-        Assert.Equal("32", back.Data(3, 2))
+        Try
+            IO.File.WriteAllLines(path, New String() {"a,b,c", ",,", "1,,3", "4,5,6,7"})
+            Dim ta As New cTextArray()
+            Assert.True(ta.ReadFromFile(path))
+            Assert.Equal(3, ta.NRows)                       ' the line of commas is skipped
+            Assert.Equal(4, ta.NCols)                       ' taken from the third kept line
+            Assert.Equal("c", ta.Data(1, 3))
+            Assert.Equal("0", ta.Data(2, 2))                ' empty field
+            Assert.Equal("7", ta.Data(3, 4))
+
+            Dim outSheet As New cTextArray(3, 2)
+            For r As Integer = 1 To 3
+                For c As Integer = 1 To 2
+                    outSheet.Data(r, c) = (r * 10 + c).ToString
+                Next
+            Next
+            outSheet.WriteSheet(path2)
+            Dim back As New cTextArray()
+            Assert.True(back.ReadFromFile(path2))
+            Assert.Equal(3, back.NRows)
+            Assert.Equal("32", back.Data(3, 2))
+        Finally
+            IO.File.Delete(path)
+            IO.File.Delete(path2)
+        End Try
 
         Assert.False(New cTextArray().ReadFromFile(IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_nofile", "x.txt")))
     End Sub
@@ -45,11 +50,15 @@ Public Class TextFileTests
     Public Sub ItemsInTextWriteReadAndConvert()
         Dim item As sObjectDataInText = MakeItem()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_items.txt")
-        Using sw As New IO.StreamWriter(path)
-            item.WriteInTextFile(sw)
-        End Using
-        Assert.Equal(New String() {"StartClass=Beam Name=B1 Version=2", "Name=Pars W=10", "Name=Pars H=20",
-                                   "EndClass=Beam Name=B1 Version=2"}, IO.File.ReadAllLines(path))
+        Try
+            Using sw As New IO.StreamWriter(path)
+                item.WriteInTextFile(sw)
+            End Using
+            Assert.Equal(New String() {"StartClass=Beam Name=B1 Version=2", "Name=Pars W=10", "Name=Pars H=20",
+                                       "EndClass=Beam Name=B1 Version=2"}, IO.File.ReadAllLines(path))
+        Finally
+            IO.File.Delete(path)
+        End Try
 
         Dim stream As New cTagStream()
         CType(item, IFileIO).WriteSelf(stream)

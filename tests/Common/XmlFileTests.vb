@@ -5,49 +5,53 @@ Public Class XmlFileTests
     Public Sub XMLFileWritesAndReadsBackValuesAndAttributes()
         StartupTests.StartApp()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_xmlfile.xml")
-        Dim outFile As New cXMLFile(path, OpenMode.Output)
-        Assert.True(outFile.IsFileOpen)
-        outFile.WriteHeaderLine("Model")
-        outFile.WriteNodeStart("Model", 0)
-        outFile.WriteValueLine("Name", "Beam 1", 1)
-        outFile.WriteValueLine("Width", 12.5, 1)
-        outFile.WriteValueLine("Ok", CObj(True), 1)
-        outFile.WriteValueLine("Colour", xApp.ColorRGBToStr(Color.FromArgb(1, 2, 3)), 1)
-        outFile.WriteAttributeLine("Pt", 1, "x", "1.5", "y", "2")
-        outFile.WriteAttributeLine("List", 1, "a,b,c")
-        outFile.WriteNodeEnd("Model", 0)
-        outFile.CloseFile()
+        Try
+            Dim outFile As New cXMLFile(path, OpenMode.Output)
+            Assert.True(outFile.IsFileOpen)
+            outFile.WriteHeaderLine("Model")
+            outFile.WriteNodeStart("Model", 0)
+            outFile.WriteValueLine("Name", "Beam 1", 1)
+            outFile.WriteValueLine("Width", 12.5, 1)
+            outFile.WriteValueLine("Ok", CObj(True), 1)
+            outFile.WriteValueLine("Colour", xApp.ColorRGBToStr(Color.FromArgb(1, 2, 3)), 1)
+            outFile.WriteAttributeLine("Pt", 1, "x", "1.5", "y", "2")
+            outFile.WriteAttributeLine("List", 1, "a,b,c")
+            outFile.WriteNodeEnd("Model", 0)
+            outFile.CloseFile()
 
-        Dim inFile As New cXMLFile(path, OpenMode.Input)
-        Dim progress As Integer = 0
-        AddHandler inFile.FileReadProgress, Sub(tot, cur, pc, line) progress += 1
-        inFile.RaiseProgressEvents = True
-        Dim name As String = "", width As Double, ok As Boolean, col As Color, pt() As Double = Nothing
-        Dim pairs() As String = Nothing, list() As String = Nothing, ended As Boolean = False
-        Do Until inFile.EOF
-            inFile.ReadNextLine()
-            Select Case inFile.TagText
-                Case "Name" : name = inFile.ValString
-                Case "Width" : width = inFile.ValDouble
-                Case "Ok" : ok = inFile.ValBool
-                Case "Colour" : col = inFile.ValRGBColor
-                Case "Pt" : pt = inFile.AttributesDouble() : pairs = inFile.AttributesPairString()
-                Case "List" : list = inFile.AttributesString()
-                Case "/Model" : ended = True
-            End Select
-        Loop
-        inFile.CloseFile()
+            Dim inFile As New cXMLFile(path, OpenMode.Input)
+            Dim progress As Integer = 0
+            AddHandler inFile.FileReadProgress, Sub(tot, cur, pc, line) progress += 1
+            inFile.RaiseProgressEvents = True
+            Dim name As String = "", width As Double, ok As Boolean, col As Color, pt() As Double = Nothing
+            Dim pairs() As String = Nothing, list() As String = Nothing, ended As Boolean = False
+            Do Until inFile.EOF
+                inFile.ReadNextLine()
+                Select Case inFile.TagText
+                    Case "Name" : name = inFile.ValString
+                    Case "Width" : width = inFile.ValDouble
+                    Case "Ok" : ok = inFile.ValBool
+                    Case "Colour" : col = inFile.ValRGBColor
+                    Case "Pt" : pt = inFile.AttributesDouble() : pairs = inFile.AttributesPairString()
+                    Case "List" : list = inFile.AttributesString()
+                    Case "/Model" : ended = True
+                End Select
+            Loop
+            inFile.CloseFile()
 
-        Assert.Equal("Beam 1", name)
-        Assert.Equal(12.5, width)
-        Assert.True(ok)
-        Assert.Equal(Color.FromArgb(1, 2, 3).ToArgb(), col.ToArgb())
-        Assert.Equal(New Double() {0, 1.5, 2}, pt)
-        Assert.Equal(2.0, cXMLFile.FindDblAttrFromPairList(pairs, "y", 0.0))
-        Assert.Equal("none", cXMLFile.FindStrAttrFromPairList(pairs, "z", "none"))
-        Assert.Equal(New String() {Nothing, "a", "b", "c"}, list)
-        Assert.True(ended)
-        Assert.True(progress > 0)
+            Assert.Equal("Beam 1", name)
+            Assert.Equal(12.5, width)
+            Assert.True(ok)
+            Assert.Equal(Color.FromArgb(1, 2, 3).ToArgb(), col.ToArgb())
+            Assert.Equal(New Double() {0, 1.5, 2}, pt)
+            Assert.Equal(2.0, cXMLFile.FindDblAttrFromPairList(pairs, "y", 0.0))
+            Assert.Equal("none", cXMLFile.FindStrAttrFromPairList(pairs, "z", "none"))
+            Assert.Equal(New String() {Nothing, "a", "b", "c"}, list)
+            Assert.True(ended)
+            Assert.True(progress > 0)
+        Finally
+            IO.File.Delete(path)
+        End Try
 
         ' a file that cannot be opened reports closed and reads nothing
         Dim missing As New cXMLFile(IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_nofile", "x.xml"), OpenMode.Input)
@@ -78,17 +82,21 @@ Public Class XmlFileTests
         Assert.Equal("", xa.ReadNextLine())          ' past the end
 
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "commonjobs_xmlarray.xml")
-        xa.SaveToFile(path)
-        Dim xb As New cXMLArray()
-        xb.ReadFromFile(path)
-        Assert.Equal(xa.GetArray(), xb.GetArray())
+        Try
+            xa.SaveToFile(path)
+            Dim xb As New cXMLArray()
+            xb.ReadFromFile(path)
+            Assert.Equal(xa.GetArray(), xb.GetArray())
 
-        xb.SetArray(New String() {Nothing, "<a>5</a>"})
-        Assert.False(xb.EOF)
-        xb.ReadNextLine()
-        Assert.Equal(5, xb.ValInteger)
-        Assert.True(xb.EOF)
-        Assert.Equal("", xb.ReadNextLine())
+            xb.SetArray(New String() {Nothing, "<a>5</a>"})
+            Assert.False(xb.EOF)
+            xb.ReadNextLine()
+            Assert.Equal(5, xb.ValInteger)
+            Assert.True(xb.EOF)
+            Assert.Equal("", xb.ReadNextLine())
+        Finally
+            IO.File.Delete(path)
+        End Try
     End Sub
 
     <Fact>

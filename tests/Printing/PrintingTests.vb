@@ -99,14 +99,18 @@ Public Class PrintingTests
         StartupTests.StartApp()
         Dim aFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "LorvoLixPrintingTests.emf")
         If IO.File.Exists(aFile) Then IO.File.Delete(aFile)
-        Dim aWriter As New cGraphicsMetaFileWriter()
-        aWriter.GraphicModel = RectangleModel()
-        Assert.Equal(FunctionResponse.OK, aWriter.WriteFile(aFile))
-        Assert.True(IO.File.Exists(aFile))
-        ' the 4 x 2 model spans the page width and is centred on its height
-        Assert.Equal(0.0F, aWriter.ProjectedToDeviceX(3), 3)
-        Assert.Equal(600.0F, aWriter.ProjectedToDeviceX(7), 3)
-        Assert.Equal(400.0F, aWriter.ProjectedToDeviceY(3), 3)
+        Try
+            Dim aWriter As New cGraphicsMetaFileWriter()
+            aWriter.GraphicModel = RectangleModel()
+            Assert.Equal(FunctionResponse.OK, aWriter.WriteFile(aFile))
+            Assert.True(IO.File.Exists(aFile))
+            ' the 4 x 2 model spans the page width and is centred on its height
+            Assert.Equal(0.0F, aWriter.ProjectedToDeviceX(3), 3)
+            Assert.Equal(600.0F, aWriter.ProjectedToDeviceX(7), 3)
+            Assert.Equal(400.0F, aWriter.ProjectedToDeviceY(3), 3)
+        Finally
+            IO.File.Delete(aFile)
+        End Try
     End Sub
 
     ''' <summary>What the picture box shows, got by raising its Paint the way Windows does.</summary>

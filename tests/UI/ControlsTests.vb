@@ -7,16 +7,25 @@ Public Class ControlsTests
         inCtl.GetType().GetMethod(inWhat, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {inArgs.GetType()}, Nothing).Invoke(inCtl, New Object() {inArgs})
     End Sub
 
-    ''' <summary>Runs inAction once from a timer while a modal window is open.</summary>
-    Private Shared Function WhileModal(ByVal inAction As Action) As Timer
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               t.Stop()
-                               inAction()
-                           End Sub
-        t.Start()
-        Return t
-    End Function
+    ''' <summary>Runs inOpen, which opens a modal window, and inAction once from a timer while it is open. If
+    ''' inAction fails, the window is closed with Abort and the error is thrown here.</summary>
+    Private Shared Sub WhileModal(ByVal inOpen As Action, ByVal inAction As Action)
+        Dim failure As Exception = Nothing
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   t.Stop()
+                                   Try
+                                       inAction()
+                                   Catch ex As Exception
+                                       failure = ex
+                                       Application.OpenForms.Cast(Of Form)().Last().DialogResult = DialogResult.Abort
+                                   End Try
+                               End Sub
+            t.Start()
+            inOpen()
+        End Using
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
 
     <Fact>
     Public Sub CalculatorControlTakesTypedValueOnEnterAndTheCalculatorResult()
@@ -42,15 +51,14 @@ Public Class ControlsTests
             ' "..." opens the calculator on the value; its result replaces it.
             changes.Clear()
             Dim shownInput As String = Nothing
-            Using WhileModal(Sub()
-                                 Dim f As Form = Application.OpenForms.Cast(Of Form)().Last()
-                                 Dim input As TextBox = f.Controls.OfType(Of TextBox)().First()
-                                 shownInput = input.Text
-                                 input.Text = "2*3"
-                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                             End Sub)
-                CType(calc.Controls.Find("btnShowCalc", True)(0), Button).PerformClick()
-            End Using
+            WhileModal(Sub() CType(calc.Controls.Find("btnShowCalc", True)(0), Button).PerformClick(),
+                       Sub()
+                           Dim f As Form = Application.OpenForms.Cast(Of Form)().Last()
+                           Dim input As TextBox = f.Controls.OfType(Of TextBox)().First()
+                           shownInput = input.Text
+                           input.Text = "2*3"
+                           f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                       End Sub)
             Assert.Equal("2.5", shownInput)
             Assert.Equal("6", txt.Text)
             Assert.Equal(New String() {"6"}, changes)
@@ -143,13 +151,12 @@ Public Class ControlsTests
             grid.CurrentCell = grid.Rows(0).Cells(1)
             Assert.True(grid.BeginEdit(True))
             grid.EditingControl.Text = "500"
-            Using WhileModal(Sub()
-                                 Dim f As Form = Application.OpenForms.Cast(Of Form)().Last()
-                                 message = f.Controls(0).Text
-                                 Raise(f, "OnKeyUp", New KeyEventArgs(Keys.P))
-                             End Sub)
-                Assert.False(grid.EndEdit())
-            End Using
+            WhileModal(Sub() Assert.False(grid.EndEdit()),
+                       Sub()
+                           Dim f As Form = Application.OpenForms.Cast(Of Form)().Last()
+                           message = f.Controls(0).Text
+                           Raise(f, "OnKeyUp", New KeyEventArgs(Keys.P))
+                       End Sub)
             Assert.Equal("Value should be between '0' and '100'", message)
             Assert.Equal("5", grid.EditingControl.Text)
             grid.EditingControl.Text = "50"

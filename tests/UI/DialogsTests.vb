@@ -1,19 +1,26 @@
 ''' <summary>The library's dialogs, shown modal as the example host shows them.</summary>
 Public Class DialogsTests
 
-    ''' <summary>Shows inForm modal; once it is up, runs inAction and clicks the button inButton (Abort if that leaves it open).</summary>
+    ''' <summary>Shows inForm modal; once it is up, runs inAction and clicks the button inButton (Abort if that leaves
+    ''' it open). An error in either is thrown here once the dialog has closed.</summary>
     Private Shared Function ShowAndClick(ByVal inForm As Form, ByVal inButton As String, Optional ByVal inAction As Action = Nothing) As DialogResult
+        Dim failure As Exception = Nothing
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    t.Stop()
-                                   If inAction IsNot Nothing Then inAction()
-                                   CType(inForm.Controls.Find(inButton, True)(0), Button).PerformClick()
-                                   ' A button that sets no result would leave the dialog open.
+                                   Try
+                                       If inAction IsNot Nothing Then inAction()
+                                       CType(inForm.Controls.Find(inButton, True)(0), Button).PerformClick()
+                                   Catch ex As Exception
+                                       failure = ex
+                                   End Try
+                                   ' A button that sets no result, or a failed action, would leave the dialog open.
                                    If inForm.DialogResult = DialogResult.None Then inForm.DialogResult = DialogResult.Abort
                                End Sub
             t.Start()
-            Return inForm.ShowDialog()
+            ShowAndClick = inForm.ShowDialog()
         End Using
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Function
 
     <Fact>

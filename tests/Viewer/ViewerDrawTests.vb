@@ -3,61 +3,22 @@
 ''' viewer on a PictureBox with clicks raised on it.
 ''' </summary>
 Public Class ViewerDrawTests
+    Inherits ViewerKit
 
-    Private myPic As PictureBox
-    Private myViewer As cGraphicViewerGDI
     Private myPaths As New List(Of sPath2D)
 
     ''' <summary>A viewer over an empty model showing 0..100 both ways on a 400 x 400 box.</summary>
     Private Function NewViewer() As cGraphicViewerGDI
-        StartupTests.StartApp()
-        myPic = New PictureBox()
-        myPic.Width = 400 : myPic.Height = 400
-        myViewer = New cGraphicViewerGDI(myPic)
-        myViewer.GraphicModel = New cGraphicModel()
-        myViewer.ViewSettings = New cViewSettings(1)
+        OpenViewer(400, 400)
         myViewer.CurrentViewBounds = New sBounds2D(0, 0, 100, 100)
         AddHandler myViewer.DrawEnded, Sub(s As cGraphicViewerGDI, p As sPath2D) myPaths.Add(p.Duplicate)
         Return myViewer
     End Function
 
-    Private Sub Raise(inTarget As Control, inName As String, inArgs As EventArgs)
-        GetType(Control).GetMethod(inName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(inTarget, New Object() {inArgs})
-    End Sub
-
-    Private Function Args(inButton As MouseButtons, inClicks As Integer, inX As Double, inY As Double) As MouseEventArgs
-        Return New MouseEventArgs(inButton, inClicks, CInt(Math.Round(myViewer.ProjectedToDeviceX(inX))), CInt(Math.Round(myViewer.ProjectedToDeviceY(inY))), 0)
-    End Function
-
-    ''' <summary>Moves to and clicks at a projected point.</summary>
-    Private Sub ClickAt(inX As Double, inY As Double, Optional inButton As MouseButtons = MouseButtons.Left)
-        Raise(myPic, "OnMouseMove", Args(MouseButtons.None, 0, inX, inY))
-        Raise(myPic, "OnMouseDown", Args(inButton, 1, inX, inY))
-        Raise(myPic, "OnMouseUp", Args(inButton, 1, inX, inY))
-    End Sub
-
-    ''' <summary>Double-clicks at a projected point the way Windows reports it.</summary>
-    Private Sub DoubleClickAt(inX As Double, inY As Double)
-        ClickAt(inX, inY)
-        Raise(myPic, "OnMouseDown", Args(MouseButtons.Left, 2, inX, inY))
-        Raise(myPic, "OnDoubleClick", EventArgs.Empty)
-        Raise(myPic, "OnMouseUp", Args(MouseButtons.Left, 1, inX, inY))
-    End Sub
-
-    Private Sub Key(inKey As Keys)
-        myViewer.OnKeyDown(myPic, New KeyEventArgs(inKey))
-        myViewer.OnKeyUp(myPic, New KeyEventArgs(inKey))
-    End Sub
-
     Private Sub TypeText(inText As String)
         For Each aChar As Char In inText
             myViewer.OnKeyPress(myPic, New KeyPressEventArgs(aChar))
         Next
-    End Sub
-
-    Private Sub AssertPoint(inX As Double, inY As Double, inPt As sPoint2D)
-        Assert.Equal(inX, inPt.X, 2)
-        Assert.Equal(inY, inPt.Y, 2)
     End Sub
 
     ''' <summary>
@@ -91,9 +52,9 @@ Public Class ViewerDrawTests
                         Key(Keys.Escape)
                 End Select
                 Assert.True(1 = myPaths.Count, aModes(i).ToString & " ended " & myPaths.Count & " times")
-                AssertPoint(10, 10, myPaths(0)(1))
-                AssertPoint(30, 10, myPaths(0)(2))
-                AssertPoint(30, 40, myPaths(0)(3))
+                AssertPoint(10, 10, myPaths(0)(1), 2)
+                AssertPoint(30, 10, myPaths(0)(2), 2)
+                AssertPoint(30, 40, myPaths(0)(3), 2)
                 Assert.Equal(0, myViewer.MousTrack.Count)
             Next
         Finally
@@ -118,7 +79,7 @@ Public Class ViewerDrawTests
         Key(Keys.Enter)
         Assert.Equal(1, myPaths.Count)
         Assert.Equal(2, myPaths(0).Count)
-        AssertPoint(30, 10, myPaths(0)(2))
+        AssertPoint(30, 10, myPaths(0)(2), 2)
 
         ClickAt(10, 10)
         ClickAt(30, 10)
@@ -130,7 +91,7 @@ Public Class ViewerDrawTests
         Key(Keys.Enter)
         Assert.Equal(2, myPaths.Count)
         Assert.Equal(2, myPaths(1).Count)
-        AssertPoint(70, 70, myPaths(1)(1))
+        AssertPoint(70, 70, myPaths(1)(1), 2)
 
         ' Enter in a two-point object draw cancels it the same way
         myViewer.SetDrawObjectMode(New cGrEntRectangle(5, 5), GrDrawEndModes.SingleClick_PreviewEnd)
@@ -179,8 +140,8 @@ Public Class ViewerDrawTests
                 Key(Keys.Enter)
             End If
             Assert.True(1 = myPaths.Count, aEnds(i).ToString & " ended " & myPaths.Count & " times")
-            AssertPoint(10, 10, myPaths(0)(1))
-            AssertPoint(10 * aClicks(i), 10, myPaths(0)(myPaths(0).Count))
+            AssertPoint(10, 10, myPaths(0)(1), 2)
+            AssertPoint(10 * aClicks(i), 10, myPaths(0)(myPaths(0).Count), 2)
         Next
 
         myPaths.Clear()
@@ -200,8 +161,8 @@ Public Class ViewerDrawTests
         ClickAt(10, 10)
         ClickAt(60, 20)
         Assert.Equal(1, myPaths.Count)
-        AssertPoint(10, 10, myPaths(0)(1))
-        AssertPoint(60, 20, myPaths(0)(2))
+        AssertPoint(10, 10, myPaths(0)(1), 2)
+        AssertPoint(60, 20, myPaths(0)(2), 2)
     End Sub
 
     ''' <summary>
@@ -223,8 +184,8 @@ Public Class ViewerDrawTests
         Key(Keys.Enter)
         Assert.Equal(1, myPaths.Count)
         Assert.Equal(2, myPaths(0).Count)
-        AssertPoint(20, 30, myPaths(0)(1))
-        AssertPoint(40, 30, myPaths(0)(2))
+        AssertPoint(20, 30, myPaths(0)(1), 2)
+        AssertPoint(40, 30, myPaths(0)(2), 2)
 
         Dim aTBs(4) As TextBox
         For i As Integer = 0 To 4
@@ -250,7 +211,7 @@ Public Class ViewerDrawTests
         Dim aExpected(,) As Double = {{10, 10}, {10, 35}, {60, 35}, {60, 25}, {50, 20}}
         Assert.Equal(5, myPaths(1).Count)
         For i As Integer = 0 To 4
-            AssertPoint(aExpected(i, 0), aExpected(i, 1), myPaths(1)(i + 1))
+            AssertPoint(aExpected(i, 0), aExpected(i, 1), myPaths(1)(i + 1), 2)
         Next
     End Sub
 
@@ -282,8 +243,8 @@ Public Class ViewerDrawTests
         myViewer.DrawConstraint = GrDrawContraintTypes.Vertical
         ClickAt(43, 30)
         Key(Keys.Enter)
-        AssertPoint(40, 10, myPaths(0)(2))
-        AssertPoint(40, 30, myPaths(0)(3))
+        AssertPoint(40, 10, myPaths(0)(2), 2)
+        AssertPoint(40, 30, myPaths(0)(3), 2)
 
         Dim aForm As New UI.frmGRDrawControls()
         aForm.DrawData = New sDrawConstraintData(GrDrawContraintTypes.None, 0, 0, 0, 0)

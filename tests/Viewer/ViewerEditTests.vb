@@ -1,52 +1,30 @@
-Imports System.Reflection
-
 ''' <summary>Issue 12: select, move, delete, clipboard, rotate, align, stack, in-place text, undo and redo,
 ''' through the viewer on a PictureBox with clicks and keys raised on it.</summary>
 Public Class ViewerEditTests
+    Inherits ViewerKit
 
-    Private myPic As PictureBox
-    Private myViewer As cGraphicViewerGDI
     Private myModel As cGraphicModel
 
     Private Sub Setup(ParamArray inObjs() As cGraphicObject)
-        StartupTests.StartApp()
+        OpenViewer(400, 300, inObjs)
         xApp.App.UndoList.Clear()
         xApp.App.RedoList.Clear()
-        myPic = New PictureBox()
-        myPic.Width = 400 : myPic.Height = 300
-        myViewer = New cGraphicViewerGDI(myPic)
-        myModel = New cGraphicModel()
-        For Each aObj As cGraphicObject In inObjs
-            myModel.GrObjects.Add(aObj, "")
-        Next
+        myModel = myViewer.GraphicModel
         myModel.UseFixedBounds = True
         myModel.ProjectedBounds = New sBounds2D(-20, -20, 60, 40)
-        myViewer.GraphicModel = myModel
-        myViewer.ViewSettings = New cViewSettings(1)
         myViewer.ResetView()
     End Sub
 
-    Private Sub RaiseMouse(inName As String, inButton As MouseButtons, inX As Double, inY As Double, Optional inClicks As Integer = 1)
-        Dim e As New MouseEventArgs(inButton, inClicks, CInt(myViewer.ProjectedToDeviceX(inX)), CInt(myViewer.ProjectedToDeviceY(inY)), 0)
-        GetType(Control).GetMethod(inName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(myPic, New Object() {e})
-    End Sub
-
     Private Sub Click(inX As Double, inY As Double)
-        RaiseMouse("OnMouseDown", MouseButtons.Left, inX, inY)
-        RaiseMouse("OnMouseUp", MouseButtons.Left, inX, inY)
+        Raise(myPic, "OnMouseDown", Args(MouseButtons.Left, 1, inX, inY))
+        Raise(myPic, "OnMouseUp", Args(MouseButtons.Left, 1, inX, inY))
     End Sub
 
     Private Sub Drag(inX1 As Double, inY1 As Double, inX2 As Double, inY2 As Double)
-        RaiseMouse("OnMouseDown", MouseButtons.Left, inX1, inY1)
-        RaiseMouse("OnMouseMove", MouseButtons.Left, (inX1 + inX2) / 2, (inY1 + inY2) / 2)
-        RaiseMouse("OnMouseMove", MouseButtons.Left, inX2, inY2)
-        RaiseMouse("OnMouseUp", MouseButtons.Left, inX2, inY2)
-    End Sub
-
-    Private Sub Key(inKey As Keys)
-        Dim e As New KeyEventArgs(inKey)
-        myViewer.OnKeyDown(myPic, e)
-        myViewer.OnKeyUp(myPic, e)
+        Raise(myPic, "OnMouseDown", Args(MouseButtons.Left, 1, inX1, inY1))
+        Raise(myPic, "OnMouseMove", Args(MouseButtons.Left, 1, (inX1 + inX2) / 2, (inY1 + inY2) / 2))
+        Raise(myPic, "OnMouseMove", Args(MouseButtons.Left, 1, inX2, inY2))
+        Raise(myPic, "OnMouseUp", Args(MouseButtons.Left, 1, inX2, inY2))
     End Sub
 
     Private Function Sel() As cGraphicObjects
@@ -93,31 +71,41 @@ Public Class ViewerEditTests
         Setup(a, b)
         Dim pick As Integer = 1
         Dim frm As New frmGRSelectedList()
-        ' the list is answered once the dialog's own message loop is idle
+        Dim failure As Exception = Nothing
+        ' the list is answered once the dialog's own message loop is idle; an error closes it with Abort
         Dim answer As EventHandler = Sub(s, e)
                                          If Not frm.Visible Then Exit Sub
-                                         If pick >= 0 Then
-                                             CType(frm.Controls.Find("lstEnts", True)(0), ListBox).SelectedIndex = pick
-                                         Else
-                                             CType(frm.Controls.Find("cmdCancel", True)(0), Button).PerformClick()
-                                         End If
+                                         Try
+                                             If pick >= 0 Then
+                                                 CType(frm.Controls.Find("lstEnts", True)(0), ListBox).SelectedIndex = pick
+                                             Else
+                                                 CType(frm.Controls.Find("cmdCancel", True)(0), Button).PerformClick()
+                                             End If
+                                         Catch ex As Exception
+                                             failure = ex
+                                             frm.DialogResult = DialogResult.Abort
+                                         End Try
                                      End Sub
         AddHandler Application.Idle, answer
-        myViewer.SelectionListForm = frm
-        myViewer.AllowMultiSelect = True
+        Try
+            myViewer.SelectionListForm = frm
+            myViewer.AllowMultiSelect = True
 
-        ' both outlines pass through (5, 0): the list is offered and the second entry picked
-        Click(5, 0)
-        Assert.Equal(1, Sel.Count)
-        Assert.Same(myModel.GrObjects(1), Sel(0))
+            ' both outlines pass through (5, 0): the list is offered and the second entry picked
+            Click(5, 0)
+            Assert.Equal(1, Sel.Count)
+            Assert.Same(myModel.GrObjects(1), Sel(0))
 
-        ' the next click after a pick is skipped by the viewer; the one after opens the list again
-        Click(20, 15)
-        Click(20, 15)
-        Assert.Equal(0, Sel.Count)
-        pick = -1
-        Click(5, 0)
-        RemoveHandler Application.Idle, answer
+            ' the next click after a pick is skipped by the viewer; the one after opens the list again
+            Click(20, 15)
+            Click(20, 15)
+            Assert.Equal(0, Sel.Count)
+            pick = -1
+            Click(5, 0)
+        Finally
+            RemoveHandler Application.Idle, answer
+            If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+        End Try
         Assert.Equal(UserResponseTypes.Cancel, frm.UserResponse)
         Assert.Equal(0, Sel.Count)
     End Sub
@@ -303,7 +291,7 @@ Public Class ViewerEditTests
 
     <Fact>
     Public Sub DoubleClickOrEnterOpensTheTextBoxAndTheNextClickWritesTheCaption()
-        Dim t As New cGrEntTextInRect(0, 0, "Hello")
+        Dim t As New cGrEntTextInRect(0, 0, 10, 5, "Hello")
         Setup(t)
         Dim frm As New Form()
         Dim tb As New TextBox()
@@ -313,9 +301,11 @@ Public Class ViewerEditTests
         myViewer.TextBox = tb
         frm.Show()
         myViewer.RefreshDisplay()
+        Click(5, 2)
+        Assert.Equal(1, Sel.Count)
 
         myViewer.EditTextBox(t.TextBox, t)
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(myPic, New Object() {EventArgs.Empty})
+        Raise(myPic, "OnDoubleClick", EventArgs.Empty)
         Assert.True(tb.Visible)
         Assert.Equal("Hello", tb.Text)
         tb.Text = "World"

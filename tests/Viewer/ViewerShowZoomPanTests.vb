@@ -1,31 +1,23 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' The viewer's show, zoom, pan and rotate jobs, through cGraphicViewerGDI on a PictureBox.
 ''' One rectangle 10 x 5 centred on the origin, in a 400 x 300 box with 10% margins, fills
 ''' 320 x 160 px (40..360, 70..230) after ResetView.
 ''' </summary>
 Public Class ViewerShowZoomPanTests
+    Inherits ViewerKit
 
     Private Shared ReadOnly EntColor As Color = Color.Blue
 
     ''' <summary>A viewer on a new picture box, showing one rectangle as the host sets it up.</summary>
-    Private Shared Function NewViewer(ByRef outPic As PictureBox, ByRef outRect As cGrEntRectangle) As cGraphicViewerGDI
-        StartupTests.StartApp()
-        outPic = New PictureBox()
-        outPic.Width = 400
-        outPic.Height = 300
-        Dim aViewer As New cGraphicViewerGDI(outPic)
-        Dim aModel As New cGraphicModel()
+    Private Function NewViewer(ByRef outPic As PictureBox, ByRef outRect As cGrEntRectangle) As cGraphicViewerGDI
+        outPic = OpenViewer(400, 300).PicBox
         ' Owners of a cGrEntRectangle give it its draw properties (as cGrEntCircleInRect does).
         outRect = New cGrEntRectangle(0, 0, 10, 5)
         outRect.DrawProperties = New sDrawProperties(EntColor, 1)
-        aModel.GrObjects.Add(outRect, "")
-        aViewer.GraphicModel = aModel
-        aViewer.ViewSettings = New cViewSettings(1)
-        aViewer.SetMargins(0.1, 0.1, 0.1, 0.1)
-        aViewer.ResetView()
-        Return aViewer
+        myViewer.GraphicModel.GrObjects.Add(outRect, "")
+        myViewer.SetMargins(0.1, 0.1, 0.1, 0.1)
+        myViewer.ResetView()
+        Return myViewer
     End Function
 
     ''' <summary>The box around the pixels that are mostly the given colour (Empty if none).</summary>
@@ -59,20 +51,11 @@ Public Class ViewerShowZoomPanTests
         Assert.True(inExpected = inShown, "expected " & inExpected.ToString & ", shown " & inShown.ToString)
     End Sub
 
-    ''' <summary>Raises a mouse event on the picture box the way a real one arrives.</summary>
-    Private Shared Sub Raise(inPic As PictureBox, inWhat As String, inArgs As EventArgs)
-        GetType(Control).GetMethod("On" & inWhat, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(inPic, New Object() {inArgs})
-    End Sub
-
-    Private Shared Function Mouse(inButton As MouseButtons, inX As Integer, inY As Integer, Optional inDelta As Integer = 0) As MouseEventArgs
-        Return New MouseEventArgs(inButton, 1, inX, inY, inDelta)
-    End Function
-
     ''' <summary>What the screen shows: the picture box painted into a bitmap through its Paint event.</summary>
     Private Shared Function Screen(inPic As PictureBox) As Bitmap
         Dim aBM As New Bitmap(inPic.Width, inPic.Height)
         Using aGr As Graphics = Graphics.FromImage(aBM)
-            Raise(inPic, "Paint", New PaintEventArgs(aGr, New Rectangle(0, 0, inPic.Width, inPic.Height)))
+            Raise(inPic, "OnPaint", New PaintEventArgs(aGr, New Rectangle(0, 0, inPic.Width, inPic.Height)))
         End Using
         Return aBM
     End Function
@@ -80,14 +63,10 @@ Public Class ViewerShowZoomPanTests
     ''' <summary>Issue 5: a model with one first-commit entity, ResetView, and its pixels in DrawnImage.</summary>
     <Fact>
     Public Sub ResetViewDrawsTheModelEntityIntoDrawnImage()
-        StartupTests.StartApp()
-        Dim aViewer As New cGraphicViewerGDI(New PictureBox())
-        Dim aModel As New cGraphicModel()
+        Dim aViewer As cGraphicViewerGDI = OpenViewer(100, 50)   ' a new PictureBox's own size
         Dim aRect As New cGrEntRectangle(0, 0, 10, 5)
         aRect.DrawProperties = New sDrawProperties(EntColor, 1)
-        aModel.GrObjects.Add(aRect, "")
-        aViewer.GraphicModel = aModel
-        aViewer.ViewSettings = New cViewSettings(1)
+        aViewer.GraphicModel.GrObjects.Add(aRect, "")
         aViewer.ResetView()
         Assert.False(Extent(aViewer.DrawnImage, EntColor).IsEmpty)
     End Sub
@@ -175,10 +154,10 @@ Public Class ViewerShowZoomPanTests
 
         ' a box dragged from the model's top left corner to its centre fills the view
         aViewer.DrawMode = GrViewerModes.ZoomDiagonalBox
-        Raise(aPic, "MouseDown", Mouse(MouseButtons.Left, 40, 70))
-        Raise(aPic, "MouseMove", Mouse(MouseButtons.Left, 120, 110))
-        Raise(aPic, "MouseMove", Mouse(MouseButtons.Left, 200, 150))
-        Raise(aPic, "MouseUp", Mouse(MouseButtons.Left, 200, 150))
+        Raise(aPic, "OnMouseDown", Mouse(MouseButtons.Left, 40, 70))
+        Raise(aPic, "OnMouseMove", Mouse(MouseButtons.Left, 120, 110))
+        Raise(aPic, "OnMouseMove", Mouse(MouseButtons.Left, 200, 150))
+        Raise(aPic, "OnMouseUp", Mouse(MouseButtons.Left, 200, 150))
         Dim aBox As Rectangle = Extent(Screen(aPic), EntColor)
         AssertNear(40, aBox.Left) : AssertNear(70, aBox.Top)
         Assert.Equal(aPic.Width, aBox.Right) : Assert.Equal(aPic.Height, aBox.Bottom)
@@ -186,11 +165,11 @@ Public Class ViewerShowZoomPanTests
         ' wheel forward zooms in, back zooms out (the pointer is in the box)
         aViewer.DrawMode = GrViewerModes.ObjectEdit
         aViewer.ZoomAll()
-        Raise(aPic, "MouseEnter", EventArgs.Empty)
-        Raise(aPic, "MouseWheel", Mouse(MouseButtons.None, 200, 150, 120))
+        Raise(aPic, "OnMouseEnter", EventArgs.Empty)
+        Raise(aPic, "OnMouseWheel", Mouse(MouseButtons.None, 200, 150, 120))
         Assert.True(Extent(Screen(aPic), EntColor).Width > aFit.Width + 20, "wheel in " & Extent(Screen(aPic), EntColor).ToString)
-        Raise(aPic, "MouseWheel", Mouse(MouseButtons.None, 200, 150, -120))
-        Raise(aPic, "MouseWheel", Mouse(MouseButtons.None, 200, 150, -120))
+        Raise(aPic, "OnMouseWheel", Mouse(MouseButtons.None, 200, 150, -120))
+        Raise(aPic, "OnMouseWheel", Mouse(MouseButtons.None, 200, 150, -120))
         Assert.True(Extent(Screen(aPic), EntColor).Width < aFit.Width - 20, "out " & Extent(Screen(aPic), EntColor).ToString)
     End Sub
 
@@ -221,10 +200,10 @@ Public Class ViewerShowZoomPanTests
 
         ' in the pan mode a left drag moves the model with the mouse
         aViewer.DrawMode = GrViewerModes.MovePan
-        Raise(aPic, "MouseDown", Mouse(MouseButtons.Left, 100, 100))
-        Raise(aPic, "MouseMove", Mouse(MouseButtons.Left, 120, 110))
-        Raise(aPic, "MouseMove", Mouse(MouseButtons.Left, 130, 120))
-        Raise(aPic, "MouseUp", Mouse(MouseButtons.Left, 130, 120))
+        Raise(aPic, "OnMouseDown", Mouse(MouseButtons.Left, 100, 100))
+        Raise(aPic, "OnMouseMove", Mouse(MouseButtons.Left, 120, 110))
+        Raise(aPic, "OnMouseMove", Mouse(MouseButtons.Left, 130, 120))
+        Raise(aPic, "OnMouseUp", Mouse(MouseButtons.Left, 130, 120))
         Dim aDrag As Rectangle = Extent(Screen(aPic), EntColor)
         AssertNear(aFit.Left + 30, aDrag.Left) : AssertNear(aFit.Top + 20, aDrag.Top)
 
@@ -233,9 +212,9 @@ Public Class ViewerShowZoomPanTests
         Assert.Equal(GrViewerModes.ObjectEdit, aViewer.DrawMode)
 
         ' a middle button drag pans from the edit mode and returns to it
-        Raise(aPic, "MouseDown", Mouse(MouseButtons.Middle, 130, 120))
-        Raise(aPic, "MouseMove", Mouse(MouseButtons.Middle, 100, 100))
-        Raise(aPic, "MouseUp", Mouse(MouseButtons.Middle, 100, 100))
+        Raise(aPic, "OnMouseDown", Mouse(MouseButtons.Middle, 130, 120))
+        Raise(aPic, "OnMouseMove", Mouse(MouseButtons.Middle, 100, 100))
+        Raise(aPic, "OnMouseUp", Mouse(MouseButtons.Middle, 100, 100))
         AssertShown(aFit, Extent(Screen(aPic), EntColor))
         Assert.Equal(GrViewerModes.ObjectEdit, aViewer.DrawMode)
     End Sub

@@ -3,56 +3,18 @@
 ''' click near the place a snap names lands on it.
 ''' </summary>
 Public Class ViewerSnapTests
+    Inherits ViewerKit
 
-    Private myPic As PictureBox
-    Private myViewer As cGraphicViewerGDI
     Private myPath As sPath2D
 
     ''' <summary>A viewer over a model holding the given objects, in the polyline draw mode.</summary>
     Private Function NewViewer(ParamArray inObjs() As cGraphicObject) As cGraphicViewerGDI
-        StartupTests.StartApp()
-        myPic = New PictureBox()
-        myPic.Width = 400 : myPic.Height = 300
-        myViewer = New cGraphicViewerGDI(myPic)
-        Dim aModel As New cGraphicModel()
-        For Each aObj As cGraphicObject In inObjs
-            aModel.GrObjects.Add(aObj, "")
-        Next
-        myViewer.GraphicModel = aModel
-        myViewer.ViewSettings = New cViewSettings(1)
+        OpenViewer(400, 300, inObjs)
         myViewer.ResetView()
         AddHandler myViewer.DrawEnded, Sub(s As cGraphicViewerGDI, p As sPath2D) myPath = p.Duplicate
         myViewer.DrawMode = GrViewerModes.DrawArbPolyline
         Return myViewer
     End Function
-
-    Private Sub Raise(inName As String, inArgs As EventArgs)
-        GetType(Control).GetMethod(inName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(myPic, New Object() {inArgs})
-    End Sub
-
-    Private Function Args(inButton As MouseButtons, inClicks As Integer, inX As Double, inY As Double) As MouseEventArgs
-        Return New MouseEventArgs(inButton, inClicks, CInt(Math.Round(myViewer.ProjectedToDeviceX(inX))), CInt(Math.Round(myViewer.ProjectedToDeviceY(inY))), 0)
-    End Function
-
-    ''' <summary>Moves to and clicks at a projected point.</summary>
-    Private Sub ClickAt(inX As Double, inY As Double)
-        Raise("OnMouseMove", Args(MouseButtons.None, 0, inX, inY))
-        Raise("OnMouseDown", Args(MouseButtons.Left, 1, inX, inY))
-        Raise("OnMouseUp", Args(MouseButtons.Left, 1, inX, inY))
-    End Sub
-
-    ''' <summary>Double-clicks at a projected point, which ends the draw.</summary>
-    Private Sub DoubleClickAt(inX As Double, inY As Double)
-        ClickAt(inX, inY)
-        Raise("OnMouseDown", Args(MouseButtons.Left, 2, inX, inY))
-        Raise("OnDoubleClick", EventArgs.Empty)
-        Raise("OnMouseUp", Args(MouseButtons.Left, 1, inX, inY))
-    End Sub
-
-    Private Sub AssertPoint(inX As Double, inY As Double, inPt As sPoint2D)
-        Assert.Equal(inX, inPt.X, 6)
-        Assert.Equal(inY, inPt.Y, 6)
-    End Sub
 
     ''' <summary>Counts the red pixels of the snap symbol in a box around a projected point.</summary>
     Private Function RedPixelsAround(inImage As Bitmap, inX As Double, inY As Double, inHalf As Integer) As Integer
@@ -97,10 +59,10 @@ Public Class ViewerSnapTests
         AssertPoint(5, 0, myPath(2))
 
         ' the symbol shows where the moving mouse snapped, and only with ShowSnaps
-        Raise("OnMouseMove", Args(MouseButtons.None, 0, 5.15, 4.85))
+        Raise(myPic, "OnMouseMove", Args(MouseButtons.None, 0, 5.15, 4.85))
         Assert.Equal(0, RedPixelsAround(v.DrawnImage, 5, 5, 6))
         v.ShowSnaps = True
-        Raise("OnMouseMove", Args(MouseButtons.None, 0, 5.15, 4.85))
+        Raise(myPic, "OnMouseMove", Args(MouseButtons.None, 0, 5.15, 4.85))
         Dim aImage As Bitmap = v.DrawnImage
         Assert.True(RedPixelsAround(aImage, 5, 5, 6) > 10)
         Assert.True(RedPixelsAround(aImage, 5 - 5 / 40.0, 5, 1) > 0)   'the left side of the square, 5 pixels off
