@@ -68,7 +68,22 @@ Public Class MainForm
 
     Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
         MyBase.OnKeyUp(e)
+        If e.KeyCode = Keys.Enter And Not myTB.Focused Then ArmTextEditing()
         If Not myTB.Focused Then myViewer.OnKeyUp(Me, e)
+    End Sub
+
+    ''' <summary>
+    ''' A double-click or Enter on one selected text opens the viewer's in-place editor over it: the
+    ''' host hands the text to EditTextBox just before the viewer's own double-click or Enter runs.
+    ''' </summary>
+    Private Sub ArmTextEditing()
+        If myViewer.DrawMode <> GrViewerModes.ObjectEdit OrElse myViewer.GraphicModel.SelectedObjects.Count <> 1 Then Exit Sub
+        Dim aText As cGrEntTextInRect = TryCast(myViewer.GraphicModel.SelectedObjects(0), cGrEntTextInRect)
+        If aText IsNot Nothing Then myViewer.EditTextBox(aText.TextBox, aText)
+    End Sub
+
+    Private Sub myPic_DoubleClick(sender As Object, e As EventArgs) Handles myPic.DoubleClick
+        ArmTextEditing()
     End Sub
 
 #End Region
@@ -112,7 +127,11 @@ Public Class MainForm
         DrawItem(mnu, "Circle, 3 points", GrViewerModes.DrawCircle3Point)
         DrawItem(mnu, "Arc, 3 points", GrViewerModes.Draw3PointArc)
         DrawItem(mnu, "Dimension line", GrViewerModes.DrawDimLine3Point)
-        DrawItem(mnu, "Text", GrViewerModes.DrawText)
+        ' A text takes its corners from the clicks; Enter or a double-click ends it.
+        Item(mnu, "Text", Sub()
+                              myViewer.DrawMode = GrViewerModes.DrawText
+                              myViewer.ObjectDrawEndMode = GrDrawEndModes.NPointsByEnter
+                          End Sub)
 
         mnu = TopMenu("&Edit")
         Item(mnu, "Select / edit", Sub() myViewer.DrawMode = GrViewerModes.ObjectEdit)
@@ -288,10 +307,11 @@ Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Most new entities have no pen of their own (empty colour, width 0): the host gives them one.
+    ''' Most new entities have no pen or text colour of their own (empty colour, width 0): the host gives them one.
     ''' </summary>
     Private Sub AddToModel(ByVal inEnt As cGraphicObject)
         If inEnt.DrawProperties.LineColor.IsEmpty Then inEnt.DrawProperties = New sDrawProperties(Color.Black, 1)
+        If inEnt.TextProperties.Color.IsEmpty Then inEnt.TextProperties = New sTextProperties(Color.Black, "Arial", 0)
         myViewer.GraphicModel.GrObjects.Add(inEnt)
     End Sub
 

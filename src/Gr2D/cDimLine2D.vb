@@ -114,7 +114,7 @@ Namespace Gr2D
       ' offset from that line.
       LOffsetPt = Pt3
       LOffsetPt.AlignFromLineToOrigin(lDimLine)
-      lDimLine = lDimLine.GetOffsetLine(LOffsetPt.Y)
+      lDimLine = lDimLine.GetOffsetLine(-LOffsetPt.Y)
       LDimPt2 = lDimLine.Pt2
       ' This overwrites the Pt3 field, so after a draw it holds the start of the offset line
       ' rather than the point the user gave.

@@ -611,9 +611,9 @@ ErrLabel:
                         ModifyMouseTrackForSnappedCords(myMouseTrack.Count, myCurrMouse.Move.X, myCurrMouse.Move.Y)
                         DrawObjectbyMouseNPoints(False)
                         'now buid the test 
+                        myContDrawActive = False
                         RaiseEvent DrawEnded(Me, myMouseTrack)
                         myMouseTrack.Clear()
-                        myContDrawActive = False
                 End Select
             End If
         End Sub

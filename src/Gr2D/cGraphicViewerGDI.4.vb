@@ -457,6 +457,8 @@ Partial Public Class cGraphicViewerGDI
     Public Sub ZoomByPercentage(inPercentage As Double,
                                 Optional inRefreshDisplay As Boolean = True)
         If myModel Is Nothing = False Then
+            ' The model's bounds are brought up to date first: objects may have moved since the last ResetView.
+            myModel.GenerateProjectedView(myViewSettings)
             Dim myProjectedBounds As sBounds2D
             myProjectedBounds = myModel.ProjectedBounds
             If myProjectedBounds.IsValid = True Then
@@ -483,6 +485,7 @@ Partial Public Class cGraphicViewerGDI
 
     Public Sub ZoomAll()
         If myModel Is Nothing = False Then
+            myModel.GenerateProjectedView(myViewSettings)
             Dim myProjectedBounds As sBounds2D
             myProjectedBounds = myModel.ProjectedBounds
             If myProjectedBounds.IsValid = True Then
@@ -501,6 +504,7 @@ Partial Public Class cGraphicViewerGDI
 
     Public Sub ZoomWidth()
         If myModel Is Nothing = False Then
+            myModel.GenerateProjectedView(myViewSettings)
             Dim myProjectedBounds As sBounds2D
             myProjectedBounds = myModel.ProjectedBounds
             If myProjectedBounds.IsValid = True Then

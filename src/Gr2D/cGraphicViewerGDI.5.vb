@@ -595,7 +595,7 @@ Partial Public Class cGraphicViewerGDI
             myDimLine.Draw2D(inPaper, Me)
          Else ''more than 2 points
             Ln = New cLine2D(ProjectedPointFromDevicePoint(myPoints(0)), ProjectedPointFromDevicePoint(myPoints(1)))  ''ln
-            TempLine = Ln
+            TempLine = New cLine2D(Ln.Pt1, Ln.Pt2)
             Pt = ProjectedPointFromDevicePoint(myPoints(2))
 
             TempLine.AlignFromLineToOrigin(Ln)

@@ -905,6 +905,9 @@ Partial Public Class cGraphicViewerGDI
                 ' Each paste adds fresh clones, so pasting twice adds two sets. Both land 0.2
                 ' model units from the clipboard copies, not 0.2 from each other.
                 D = myClipObjects(m).Clone
+                ' The copy was taken from a selected object; it is not in the selection, so it
+                ' shows no handles.
+                D.Selected = False
                 D.Move(0.2, 0.2, 0)
                 myModel.GrObjects.Add(D, "")
                 mX.Add(D, "")

@@ -612,9 +612,9 @@ Partial Public Class cGraphicViewerGDI
                 ' position. This path does not check myContDrawActive.
                 ModifyMouseTrackForSnappedCords(myMouseTrack.Count, myCurrMouse.Move.X, myCurrMouse.Move.Y)
                 DrawObjectbyMouseNPoints(False)
+                myContDrawActive = False
                 RaiseEvent DrawEnded(Me, myMouseTrack)
                 myMouseTrack.Clear()
-                myContDrawActive = False
             Case GrDrawEndModes.SingleClick_PreviewEnd, GrDrawEndModes.TwoEndedByPoints
                 ' For two-point modes, Enter does not finish the draw. It cancels it as the right
                 ' button does and raises the same event.

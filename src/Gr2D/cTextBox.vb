@@ -285,7 +285,7 @@ Partial Public Class cTextBox
     End Class
     ''' <summary>
     ''' Draws the text either fitted into Rectangle (FitInRect) or as a rotated label at RefPoint.
-    ''' In the rotated case it records DrawnRect for selection.
+    ''' Either way it records DrawnRect for selection.
     ''' </summary>
     Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
         'Purpose: Draw the entity using the provided graphic object
@@ -338,6 +338,8 @@ Partial Public Class cTextBox
                 'See if text need to be fitted in a rectangle.
                 'This option is usually used for entities in tables.
                 DrawTextInRectangle(inPaper, inViewer, Me.Text, Me.TextProps, Me.Rectangle, 1)
+                ' DrawnRect holds the centre and size for SelectAtPoint, as the rotated case records.
+                Me.DrawnRect = New cRectangle2D(Me.Rectangle.GetMidX, Me.Rectangle.GetMidY, Me.Rectangle.Width, Me.Rectangle.Height)
 
             Else
                 'This section is used when this text box is to be treated as its

@@ -73,6 +73,11 @@ Public Class LightEntityTests
         Next
         Dim ln As New cLine2D(0, 0, 2, 2)
         Assert.True(ln.SelectAtPoint(1, 1) And ln.Selected)
+        Dim dl As cDimLine2D = Dim1()
+        For i As Integer = 1 To 2
+            DrawOnBitmap(New sBounds2D(-1, -1, 5, 3), Sub(g, v) dl.Draw2D(g, v))
+            Assert.Equal(1.0, dl.Pt3.Y, 6)                     ' the dimension line stays on Pt3's side
+        Next
     End Sub
 
 End Class

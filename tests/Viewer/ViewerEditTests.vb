@@ -241,6 +241,7 @@ Public Class ViewerEditTests
             myViewer.SelectionPaste()
             Dim c As cGraphicObject = myModel.GrObjects(2)
             Assert.IsType(k.GetType, c)
+            Assert.False(c.Selected)                            ' the paste is not in the selection: no handles
             Assert.Equal(k.Caption, c.Caption)
             Assert.Equal(k.ProjectedBounds.MinX + 0.2, c.ProjectedBounds.MinX, 6)
             Assert.Equal(k.ProjectedBounds.MaxY + 0.2, c.ProjectedBounds.MaxY, 6)

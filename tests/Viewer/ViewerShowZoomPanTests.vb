@@ -144,6 +144,11 @@ Public Class ViewerShowZoomPanTests
         AssertShown(aFit, Extent(Screen(aPic), EntColor))
         aViewer.ZoomPrevious()
         AssertNear(160, Extent(Screen(aPic), EntColor).Width)
+
+        ' ZoomAll fits the model where it is now, after a move
+        aRect.Move(30, 0, 0)
+        aViewer.ZoomAll()
+        AssertShown(aFit, Extent(Screen(aPic), EntColor))
     End Sub
 
     <Fact>
