@@ -130,7 +130,7 @@ Public Class xTransform
 
          jj = 0.000001R
 
-         xMath.CrossProduct(X, ZZ, Y, jj)
+         xMath.CrossProduct(ZZ, X, Y, jj)
 
          jj = 0.000001R
          xMath.CrossProduct(X, Y, Z, jj)

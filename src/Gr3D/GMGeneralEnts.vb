@@ -290,7 +290,8 @@ Namespace Gr3D
 
     End Function
     Public Sub Transform(ByVal inMat As sMatrix) Implements iGeomEntity3D.Transform
-
+      Entities.Transform(inMat)
+      SubModels.Transform(inMat)
     End Sub
     ''' <summary>
     ''' Extends the given bounds by those of all sub-models and entities of the model
@@ -524,7 +525,11 @@ Namespace Gr3D
     End Property
 
     Public Sub Transform(ByVal inMat As sMatrix) Implements iGeomEntities3D.Transform
-
+      Dim xUpper As Int32, xI As Int32
+      xUpper = Count()
+      For xI = 1 To xUpper
+        Items(xI).Transform(inMat)
+      Next xI
     End Sub
     ''' <summary>
     ''' Extends inBound in place with every model, in the same way as sGeomModel.UpdateBounds.

@@ -187,6 +187,13 @@ Partial Public Structure sGMPath : Implements iGeomEntity3D
 
     Public Sub AssignColor(ByVal inClr As Integer) Implements iGeomEntity3D.AssignColor
 
+        Dim I As Integer
+        If Not (Me.Points Is Nothing) Then
+            For I = 1 To Me.Points.GetUpperBound(0)
+                Me.Points(I).Color = inClr
+            Next
+        End If
+
     End Sub
     ''' <summary>A geometry entity dealing with Object location (fields, rebars, tendons...)
     ''' </summary>
@@ -400,6 +407,14 @@ Partial Public Structure sGMPath : Implements iGeomEntity3D
     End Sub
 
     Public Sub Rotate(inAngle As Double, inLine As sLine3D) Implements iGeomEntity3D.Rotate
+
+        Dim I, N As Integer
+        If Not (Me.Points Is Nothing) Then
+            N = Me.Points.GetUpperBound(0)
+            For I = 1 To N
+                Me.Points(I).Rotate(inAngle, inLine)
+            Next
+        End If
 
     End Sub
 
@@ -1188,7 +1203,7 @@ Public Structure sGMPoint : Implements iGeomEntity3D
             Case ViewPlanes.ZX
                 P = New ZENLELIX.LorvoLix.Gr2D.sPoint2D(Me.Z, Me.X, -Me.Y)
             Case ViewPlanes.XY
-                P = New ZENLELIX.LorvoLix.Gr2D.sPoint2D(Me.Z, Me.Y, -Me.X)
+                P = New ZENLELIX.LorvoLix.Gr2D.sPoint2D(Me.X, Me.Y, Me.Z)
 
         End Select
 

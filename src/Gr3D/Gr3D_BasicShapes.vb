@@ -177,7 +177,7 @@ Partial Public Structure sThickPipe
         Dim DiskLocal As sGMEntities
         ' The end rings span the inner to outer diameter. The Rad1 ring sits at z = 0 and the Rad2
         ' ring is moved to z = Length, so the local axis runs along +Z from Pt1.
-        DiskLocal = Me.GetDiskFace(2 * Me.InnerRad1, 2 * Me.OuterRad1, 0, 0, inDiv, False, inMeshPref)
+        DiskLocal = Me.GetDiskFace(2 * Me.InnerRad1, 2 * Me.OuterRad1, 0, 0, inDiv, True, inMeshPref)
         outGMSet.Add(DiskLocal)
         DiskLocal = Me.GetDiskFace(2 * Me.InnerRad2, 2 * Me.OuterRad2, 0, 0, inDiv, False, inMeshPref)
         DiskLocal.Move(0, 0, Me.Length)

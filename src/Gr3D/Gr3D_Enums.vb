@@ -26,6 +26,7 @@ Namespace Gr3D
         Triangle = 6
         TriangleMesh = 7
         Model = 8
+        Text = 9
     End Enum
     ''' <summary>
     ''' An axis names the plane normal to it (X about the Y-Z plane, Y about X-Z, Z about X-Y), so

@@ -95,7 +95,17 @@ Public Structure sPoint3D
                 Y = -loPt.X * inCY + loPt.Y * inCX
         End Select
     End Sub
+    ''' <summary>
+    ''' inAngle is in degrees, turning by the right hand about the line from Pt1 to Pt2.
+    ''' </summary>
     Sub Rotate(ByVal inAngle As Double, ByVal inLine As sLine3D)
+        Dim loL As Double = inLine.Length(), loC As Double = Math.Cos(xApp.DegToRad(inAngle)), loS As Double = Math.Sin(xApp.DegToRad(inAngle))
+        Dim kX As Double = inLine.Dx / loL, kY As Double = inLine.Dy / loL, kZ As Double = inLine.Dz / loL
+        Dim vX As Double = X - inLine.Pt1.X, vY As Double = Y - inLine.Pt1.Y, vZ As Double = Z - inLine.Pt1.Z
+        Dim loD As Double = (kX * vX + kY * vY + kZ * vZ) * (1 - loC)
+        X = inLine.Pt1.X + vX * loC + (kY * vZ - kZ * vY) * loS + kX * loD
+        Y = inLine.Pt1.Y + vY * loC + (kZ * vX - kX * vZ) * loS + kY * loD
+        Z = inLine.Pt1.Z + vZ * loC + (kX * vY - kY * vX) * loS + kZ * loD
     End Sub
     Sub Scale(ByVal inSx As Double, ByVal inSy As Double, ByVal inSz As Double)
         X *= inSx

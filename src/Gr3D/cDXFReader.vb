@@ -162,10 +162,11 @@ Namespace Gr3D
         myLineProgCounter = 0
 
         ' Skips the group code and value after TABLE to reach the table name. It stops after the
-        ' first LAYER table, so entities are read only if a LAYER table comes before the ENTITIES
-        ' section.
+        ' first LAYER table, or reads the ENTITIES section when that comes first (a file without
+        ' tables).
         Do While Not EOF(myFileNo)
             Call ReadNextLine()
+            If myExp = "ENTITIES" Or myExp = " ENTITIES" Then ReadEntities() : Exit Do
             If myExp = "TABLE" Or myExp = " TABLE" Then
                 ReadNextLine()
                 ReadNextLine()
@@ -177,8 +178,7 @@ Namespace Gr3D
             End If
         Loop
 
-        ' Picks up where the layer scan stopped. If that scan reached end of file, nothing more is
-        ' read.
+        ' Picks up where the layer scan stopped.
         Do Until EOF(myFileNo)
             Call ReadNextLine()
             If myExp = "SECTION" Or myExp = " SECTION" Then

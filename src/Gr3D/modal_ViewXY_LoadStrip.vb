@@ -541,6 +541,10 @@ Partial Public Structure sGMPolygon
         Next i
     End Sub
     Public Sub Rotate(ByVal inAngle As Double, ByVal inLine As sLine3D) Implements iGeomEntity3D.Rotate
+        If Me.Points Is Nothing Then Return
+        For i As Integer = 1 To Me.Points.GetUpperBound(0)
+            Me.Points(i).Rotate(inAngle, inLine)
+        Next i
     End Sub
     Public Sub Scale(ByVal inSx As Double, ByVal inSy As Double, ByVal inSz As Double) Implements iGeomEntity3D.Scale
         If Me.Points IsNot Nothing Then
@@ -571,10 +575,9 @@ Partial Public Structure sGMPolygon
             ' same as for a missing array.
             If lC > 2 Then
                 Dim r As New Gr2D.cPolygon2D(lC)
-                ' inPlane is not read here; the X, Y and Z of each point go into the 2D point
-                ' unchanged.
+                ' Each point is projected onto inPlane as sGMPoint projects it.
                 For i As Integer = 1 To lC
-                    r.Points(i) = New Gr2D.sPoint2D(Me.Points(i).X, Me.Points(i).Y, Me.Points(i).Z)
+                    r.Points(i) = New sGMPoint(Me.Points(i)).ToGraphicEnt2D(inPlane)
                 Next i
                 r.DispTag = Me.DisplayTag
                 Return r
@@ -653,7 +656,7 @@ Public Structure sGMText
         End Set
     End Property
     Public Function EntityType() As eGeomEntityTypes Implements iGeomEntity3D.EntityType
-        Return eGeomEntityTypes.DimLine
+        Return eGeomEntityTypes.Text
     End Function
     Public Sub FromGraphicEntity2D(ByVal inEnt As Gr2D.iGraphicEntity2D) Implements iGeomEntity3D.FromGraphicEntity2D
     End Sub

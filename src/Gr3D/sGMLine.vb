@@ -244,6 +244,8 @@ Public Structure sGMLine
     End Sub
 
     Public Sub Rotate(inAngle As Double, inLine As sLine3D) Implements iGeomEntity3D.Rotate
+        Pt1.Rotate(inAngle, inLine)
+        Pt2.Rotate(inAngle, inLine)
     End Sub
 
     Public Sub Scale(inSx As Double, inSy As Double, inSz As Double) Implements iGeomEntity3D.Scale

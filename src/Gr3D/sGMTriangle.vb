@@ -238,7 +238,12 @@ Namespace Gr3D
         End Property
 
         Public Sub MirrorAboutAxis(ByVal inAxis As eMirrorPlaneTypes) Implements iGeomEntity3D.MirrorAboutAxis
-
+            Pt1.MirrorAboutAxis(inAxis)
+            Pt2.MirrorAboutAxis(inAxis)
+            Pt3.MirrorAboutAxis(inAxis)
+            N1.MirrorAboutAxis(inAxis)
+            N2.MirrorAboutAxis(inAxis)
+            N3.MirrorAboutAxis(inAxis)
         End Sub
 
         Public Sub MirrorAboutPlane(ByVal inPlane As sPlane) Implements iGeomEntity3D.MirrorAboutPlane
@@ -298,7 +303,14 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAngle As Double, ByVal inLine As sLine3D) Implements iGeomEntity3D.Rotate
-
+            Pt1.Rotate(inAngle, inLine)
+            Pt2.Rotate(inAngle, inLine)
+            Pt3.Rotate(inAngle, inLine)
+            ' The normals turn about the same direction through the origin.
+            Dim tDir As New sLine3D(New sPoint3D(0, 0, 0), New sPoint3D(inLine.Dx, inLine.Dy, inLine.Dz))
+            N1.Rotate(inAngle, tDir)
+            N2.Rotate(inAngle, tDir)
+            N3.Rotate(inAngle, tDir)
         End Sub
 
         Public Sub Scale(ByVal inSx As Double, ByVal inSy As Double, ByVal inSz As Double) Implements iGeomEntity3D.Scale
@@ -328,10 +340,11 @@ Namespace Gr3D
             Me.Pt1.Transform(inMat)
             Me.Pt2.Transform(inMat)
             Me.Pt3.Transform(inMat)
-            ' The normals take the same matrix as the vertices.
-            N1.Transform(inMat)
-            N2.Transform(inMat)
-            N3.Transform(inMat)
+            ' The normals take the matrix without its translation.
+            Dim tRot As New sMatrix(inMat.MatDx) With {.M41 = 0, .M42 = 0, .M43 = 0}
+            N1.Transform(tRot)
+            N2.Transform(tRot)
+            N3.Transform(tRot)
         End Sub
 
         Public Sub UpdateBounds(ByRef inBound As sBounds3D) Implements iGeomEntity3D.UpdateBounds

@@ -206,7 +206,12 @@ Namespace Gr3D
         End Property
 
         Public Sub MirrorAboutAxis(ByVal inAxis As eMirrorPlaneTypes) Implements iGeomEntity3D.MirrorAboutAxis
-
+            If Points IsNot Nothing Then
+                For i As Integer = 1 To Points.GetUpperBound(0)
+                    Me.Points(i).MirrorAboutAxis(inAxis)
+                    Me.Normals(i).MirrorAboutAxis(inAxis)
+                Next
+            End If
         End Sub
 
         Public Sub MirrorAboutPlane(ByVal inPlane As sPlane) Implements iGeomEntity3D.MirrorAboutPlane
@@ -254,7 +259,12 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inAngle As Double) Implements iGeomEntity3D.Rotate
-
+            If Points IsNot Nothing Then
+                For i As Integer = 1 To Points.GetUpperBound(0)
+                    Me.Points(i).Rotate(inAxis, inAngle)
+                    Me.Normals(i).Rotate(inAxis, inAngle)
+                Next
+            End If
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inCX As Double, ByVal inCY As Double) Implements iGeomEntity3D.Rotate
@@ -262,7 +272,14 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAngle As Double, ByVal inLine As sLine3D) Implements iGeomEntity3D.Rotate
-
+            ' The normals turn about the same direction through the origin.
+            Dim tDir As New sLine3D(New sPoint3D(0, 0, 0), New sPoint3D(inLine.Dx, inLine.Dy, inLine.Dz))
+            If Points IsNot Nothing Then
+                For i As Integer = 1 To Points.GetUpperBound(0)
+                    Me.Points(i).Rotate(inAngle, inLine)
+                    Me.Normals(i).Rotate(inAngle, tDir)
+                Next
+            End If
         End Sub
 
         Public Sub Scale(ByVal inSx As Double, ByVal inSy As Double, ByVal inSz As Double) Implements iGeomEntity3D.Scale
@@ -291,12 +308,14 @@ Namespace Gr3D
         End Function
 
         Public Sub Transform(ByVal inMat As sMatrix) Implements iGeomEntity3D.Transform
+            ' The normals take the matrix without its translation.
+            Dim tRot As New sMatrix(inMat.MatDx) With {.M41 = 0, .M42 = 0, .M43 = 0}
             If Points IsNot Nothing Then
                 For i As Integer = 1 To Points.GetUpperBound(0)
                     Me.Points(i).Transform(inMat)
                     ' Normals is indexed with the point index. It must hold at least as many
                     ' elements as Points, or this throws IndexOutOfRangeException.
-                    Me.Normals(i).Transform(inMat)
+                    Me.Normals(i).Transform(tRot)
                 Next
             End If
         End Sub

@@ -76,4 +76,18 @@ Public Class DXFReaderTests
         Assert.Null(New Gr3D.cDXFReader().GetGeometricMode().IDName)
     End Sub
 
+    <Fact>
+    Public Sub DxfWithoutTablesReadsItsLines()
+        StartupTests.StartApp()
+        Dim all As New List(Of String) From {"0", "SECTION", "2", "ENTITIES"}
+        all.AddRange(Line("0", 0, 0, 5, 0))
+        all.AddRange(Line("0", 5, 0, 5, 4))
+        all.AddRange({"0", "ENDSEC", "0", "EOF"})
+        Dim progress As Integer
+        Dim m As Gr3D.sGeomModel = Read(Dxf(all.ToArray()), progress).GetGeometricMode()
+        Assert.Equal(2, m.Entities.Count())
+        Dim l2 As Gr3D.sGMLine = m.Entities(2)
+        Assert.Equal(4.0, l2.Pt2.Y)
+    End Sub
+
 End Class

@@ -33,4 +33,16 @@ Public Class DXHelperTests
         Assert.False(DX.xTransform.FindTMatrix2(1, 1, 1, 1, 1, 1.0001, 0, t, 0.001))
     End Sub
 
+    <Fact>
+    Public Sub LevelMemberKeepsLocalZUp()
+        Dim t(3, 3) As Double
+        ' As for the axis-aligned members: Z = (0,0,1) and Y = Z x X.
+        For Each j As Double() In {New Double() {3, 4}, New Double() {5, 0.01}}
+            Assert.True(DX.xTransform.FindTMatrix2(0, 0, 0, j(0), j(1), 0, 0, t, 0.001))
+            Assert.Equal(1.0, t(3, 3), 9)
+            Assert.Equal(-t(2, 1), t(1, 2), 9)
+            Assert.Equal(t(1, 1), t(2, 2), 9)
+        Next
+    End Sub
+
 End Class

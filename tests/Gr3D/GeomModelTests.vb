@@ -93,4 +93,70 @@ Public Class GeomModelTests
         Assert.Equal(5.0, g2.GridSys(1).GridLines(1).Cord)
     End Sub
 
+    ''' <summary>Every entity of the model has all its points at (x, y, z).</summary>
+    Private Shared Sub AssertAllAt(ByVal m As Gr3D.sGeomModel, ByVal x As Double, ByVal y As Double, ByVal z As Double)
+        Dim b As Gr3D.sBounds3D = m.GetBounds()
+        For Each v As Double() In {New Double() {x, b.MinX, b.MaxX}, New Double() {y, b.MinY, b.MaxY}, New Double() {z, b.MinZ, b.MaxZ}}
+            Assert.Equal(v(0), v(1), 4)
+            Assert.Equal(v(0), v(2), 4)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RotateMirrorTransformAndColourReachEveryEntity()
+        StartupTests.StartApp()
+        Dim p As Gr3D.sPoint3D = Pt(1, 0, 1), n As Gr3D.sPoint3D = Pt(0, 0, 1)
+        Dim m As New Gr3D.sGeomModel("M")
+        m.Entities.Add(New Gr3D.sGMTriangleMesh({p, p}, {n, n}, New Integer(1, 3) {}))
+        m.Entities.Add(New Gr3D.sGMTriangle(p, p, p, n, n, n))
+        m.Entities.Add(New Gr3D.sGMLine(p, p, ""))
+        m.Entities.Add(New Gr3D.sGMPath(1) With {.Points = {p, p}})
+        m.Entities.Add(New Gr3D.sGMPolygon(p, p, p, p))
+        m.Rotate(Gr3D.eAxisDirections.Z, 90)
+        AssertAllAt(m, 0, -1, 1)
+        ' A quarter turn (degrees, right hand) about the line y = 5, z = 0 along +X.
+        m.Rotate(90, New Gr3D.sLine3D(Pt(0, 5, 0), Pt(1, 5, 0)))
+        AssertAllAt(m, 0, 4, -6)
+        m.MirrorAboutAxis(Gr3D.eMirrorPlaneTypes.GlobalYZ)
+        AssertAllAt(m, 0, -4, 6)
+        m.Transform(Gr3D.sMatrix.Translation(1, 2, 3))
+        AssertAllAt(m, 1, -2, 9)
+        ' The normals turned and mirrored with the points; the translation left them alone.
+        Dim t As Gr3D.sGMTriangle = m.Entities(2)
+        Dim mesh As Gr3D.sGMTriangleMesh = m.Entities(1)
+        For Each q As Gr3D.sPoint3D In {t.N3, mesh.Normals(1)}
+            Assert.Equal(0.0, q.X, 4)
+            Assert.Equal(1.0, q.Y, 4)
+            Assert.Equal(0.0, q.Z, 4)
+        Next
+        m.AssignColor(5)
+        Dim path As Gr3D.sGMPath = m.Entities(4)
+        Assert.Equal(5, path.Points(1).Color)
+    End Sub
+
+    <Fact>
+    Public Sub TextIsNotTakenForADimensionLine()
+        StartupTests.StartApp()
+        Dim m As New Gr3D.sGeomModel("M")
+        m.Entities.Add(New Gr3D.sGMDimLine("D", 0, 0, 3, 0))
+        m.Entities.Add(New Gr3D.sGMText("T"))
+        Assert.Equal(1, m.GetEntities(Gr3D.eGeomEntityTypes.DimLine).Count())
+        Assert.Equal(1, m.ToView2D(ViewPlanes.XZ).DimLines.Count())
+    End Sub
+
+    <Fact>
+    Public Sub ViewsProjectLinesAndWallsOntoTheirPlane()
+        StartupTests.StartApp()
+        Dim m As New Gr3D.sGeomModel("M")
+        m.Entities.Add(New Gr3D.sGMLine(Pt(1, 2, 3), Pt(4, 6, 8), "L"))
+        m.Entities.Add(New Gr3D.sGMPolygon(Pt(0, 2, 0), Pt(4, 2, 0), Pt(4, 2, 3), Pt(0, 2, 3)))
+        Dim xy As sView2D = m.ToView2D(ViewPlanes.XY)
+        Assert.Equal({1.0, 2.0, 4.0, 6.0}, {xy.Lines(1).Pt1.X, xy.Lines(1).Pt1.Y, xy.Lines(1).Pt2.X, xy.Lines(1).Pt2.Y})
+        Dim wall As cPolygon2D = m.ToView2D(ViewPlanes.XZ).Areas(1)
+        For i As Integer = 1 To 4
+            Assert.Equal({0.0, 4.0, 4.0, 0.0}(i - 1), wall.Points(i).X)
+            Assert.Equal({0.0, 0.0, 3.0, 3.0}(i - 1), wall.Points(i).Y)
+        Next
+    End Sub
+
 End Class

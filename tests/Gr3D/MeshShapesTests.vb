@@ -72,4 +72,22 @@ Public Class MeshShapesTests
         Assert.Equal(32, disp.MeshPrefs.NCurveDiv)
     End Sub
 
+    <Fact>
+    Public Sub ThickPipeEndRingsFaceOutOfTheSolid()
+        StartupTests.StartApp()
+        Dim ents As Gr3D.sGMEntities = New Gr3D.sThickPipe(3, 3, 4, 4, Pt(0, 0, 0), Pt(0, 0, 10)).GetLocalMesh(New Gr3D.cMeshPreferences())
+        Dim ends As Integer = 0
+        For i As Integer = 1 To ents.Count()
+            Dim t As Gr3D.sGMTriangle = ents(i)
+            ' The ring at z = 0 faces -Z, the one at z = 10 faces +Z.
+            For Each z As Double In {0.0, 10.0}
+                If t.Pt1.Z = z AndAlso t.Pt2.Z = z AndAlso t.Pt3.Z = z Then
+                    ends += 1
+                    Assert.Equal(If(z = 0, -1.0, 1.0), t.N1.Z, 6)
+                End If
+            Next
+        Next
+        Assert.True(ends >= 6)
+    End Sub
+
 End Class
