@@ -72,6 +72,11 @@ Public Class MainForm
         If Not myTB.Focused Then myViewer.OnKeyUp(Me, e)
     End Sub
 
+    ' The menus' letters need Alt: under Mono a plain letter would open them and keep it from the viewer.
+    Protected Overrides Function ProcessMnemonic(charCode As Char) As Boolean
+        Return (ModifierKeys And Keys.Alt) = Keys.Alt AndAlso MyBase.ProcessMnemonic(charCode)
+    End Function
+
     ''' <summary>
     ''' A double-click or Enter on one selected text opens the viewer's in-place editor over it: the
     ''' host hands the text to EditTextBox just before the viewer's own double-click or Enter runs.

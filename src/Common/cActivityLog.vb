@@ -53,7 +53,7 @@ Public Class cActivityLog
     Public Function ActivityStart(ByVal inCap As String) As cActivity
         myCurrAct = myActs.AddNew(inCap)
         myCurrAct.LevelID = 0
-        AddRow(myCurrAct)
+        myCurrAct.RowID = AddRow(myCurrAct)
         If Not (myMessageLabel Is Nothing) Then
             myMessageLabel.Text = "Detailing: " + inCap
             myMessageLabel.Refresh()
@@ -141,6 +141,7 @@ Public Class cActivityLog
     End Sub
     Public Function UpdateGridDisplay() As FunctionResponse
         Dim I As Integer
+        If Not (myGrid Is Nothing) Then myGrid.Rows.Clear()
         For I = 0 To myActs.Count - 1
             myActs(I).UpdateGridDisplay()
         Next
@@ -156,6 +157,7 @@ Public Class cActivityLog
     ''' For example, current "Beams" with "Stirrups" shows "Detailing: Beams - Stirrups".
     ''' </summary>
     Public Sub UpdateActivityStatusDisplay(ByVal inAct As cActivity)
+        If Not (myGrid Is Nothing) Then myGrid.ItemVal(inAct.RowID, 1) = inAct.Status.ToString
         If Not (xApp.ActivityLog.MessageLabel Is Nothing) Then
             Dim lString As String
             If Not (xApp.ActivityLog.CurrentActivity Is Nothing) Then

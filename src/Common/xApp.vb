@@ -4062,13 +4062,13 @@ Public Class xApp
         For j = 1 To length
             search = Mid$(expression, j, 1)
             ' Every '*' and '/' is resolved, left to right, before any '+' or '-' is looked at.
-            ' Each operand runs back and forward to the nearest operator character. Example:
+            ' Each operand runs back and forward to the nearest operator that is not a sign. Example:
             ' "2+3*4" becomes "2+ 12", then " 14", which Val reads as 14.
             If search = "/" Or search = "*" Then
                 '...get multiplier before *
                 For lBegSub = j - 1 To 1 Step -1
                     ch = Mid$(expression, lBegSub, 1)
-                    If ch = "/" Or ch = "*" Or ch = "+" Or ch = "-" Then
+                    If ch = "/" Or ch = "*" Or ch = "+" Or (ch = "-" AndAlso lBegSub > 1 AndAlso InStr("/*+-", Mid$(expression, lBegSub - 1, 1)) = 0) Then
                         Exit For
                     Else
                         '...get length of the substring
@@ -4082,7 +4082,7 @@ Public Class xApp
                 For lEndSub = j + 1 To length
                     ch = Mid$(expression, lEndSub, 1)
                     'Get last end of string
-                    If ch = "/" Or ch = "*" Or ch = "+" Or ch = "-" Then
+                    If (ch = "/" Or ch = "*" Or ch = "+" Or ch = "-") And lEndSub > j + 1 Then
                         Exit For
                     Else
                         'get length of the substring
@@ -4130,7 +4130,7 @@ Public Class xApp
                 '...get addend before + or -
                 For lBegSub = j - 1 To 1 Step -1
                     ch = Mid$(expression, lBegSub, 1)
-                    If ch = "/" Or ch = "*" Or ch = "+" Or ch = "-" Then
+                    If ch = "/" Or ch = "*" Or ch = "+" Or (ch = "-" AndAlso lBegSub > 1 AndAlso InStr("/*+-", Mid$(expression, lBegSub - 1, 1)) = 0) Then
                         Exit For
                     Else
                         '...get length of the string
@@ -4142,7 +4142,7 @@ Public Class xApp
                 '...now get addend after + or -
                 For lEndSub = j + 1 To length
                     ch = Mid$(expression, lEndSub, 1)
-                    If ch = "/" Or ch = "*" Or ch = "+" Or ch = "-" Then
+                    If (ch = "/" Or ch = "*" Or ch = "+" Or ch = "-") And lEndSub > j + 1 Then
                         Exit For
                     Else
                         'get length of substring

@@ -173,6 +173,7 @@ Partial Public Class cGraphicViewerGDI
                 End If
 
             Case Keys.Escape
+                myKeySeq = "" ' Esc also drops what was typed, so a point typed next is read
                 Select Case GetBasicDrawMode()
                     Case BasicDrawModes.DrawPoly
                         J = myMouseTrack.Count
@@ -508,7 +509,8 @@ Partial Public Class cGraphicViewerGDI
             Dim myProjectedBounds As sBounds2D
             myProjectedBounds = myModel.ProjectedBounds
             If myProjectedBounds.IsValid = True Then
-
+                ' The height is made the width's share of the area inside the margins, so the width sets the scale.
+                myProjectedBounds.Inflate(0, myProjectedBounds.Width * myPic.Height * (1 - myCurrWin.MarTop - myCurrWin.MarBot) / (myPic.Width * (1 - myCurrWin.MarLeft - myCurrWin.MarRight)) - myProjectedBounds.Height, False)
                 myViewBounds = myProjectedBounds
 
                 RefreshDisplay()

@@ -42,7 +42,7 @@ Public Class ActivityLogTests
 
         Assert.Equal("Beams", grid.ItemVal(0, 0))
         Assert.Equal("  Stirrups", grid.ItemVal(1, 0))
-        Assert.Equal("None", grid.ItemVal(1, 1))
+        Assert.Equal("OK", grid.ItemVal(1, 1))
         Assert.Equal(4, leg.RowID)
         Assert.Equal("    Leg", grid.ItemVal(4, 0))
 
@@ -56,6 +56,27 @@ Public Class ActivityLogTests
         Assert.Equal("    Leg", grid2.ItemVal(2, 0))
         Assert.Equal("OK", grid2.ItemVal(1, 1))
         Assert.Equal(2, leg.RowID)
+    End Sub
+
+    ''' <summary>Issue 24: ChangeStatus shows in the activity's own grid row; UpdateGridDisplay adds no rows twice.</summary>
+    <Fact>
+    Public Sub GridRowsShowTheStatusOnce()
+        StartupTests.StartApp()
+        xApp.ActivityLog = New cActivityLog()
+        Dim grid As New UI.ZENLELIXGridEditor()
+        grid.AllowUserToAddRows = False
+        grid.AddColumns("Activity", "Status")
+        xApp.ActivityLog.DisplayControl = grid
+        xApp.ActivityLog.ActivityStart("Beams")
+        Dim bars As cActivity = xApp.ActivityLog.AddToCurrent("Bars")
+        Dim cols As cActivity = xApp.ActivityLog.ActivityStart("Columns")
+        bars.ChangeStatus(FunctionResponse.OK)
+        cols.ChangeStatus(FunctionResponse.NotOK)
+        xApp.ActivityLog.UpdateGridDisplay()
+        Assert.Equal(3, grid.Rows.Count)
+        Assert.Equal("None", grid.ItemVal(0, 1))
+        Assert.Equal("OK", grid.ItemVal(1, 1))
+        Assert.Equal("NotOK", grid.ItemVal(2, 1))
     End Sub
 
 End Class

@@ -61,4 +61,15 @@ Public Class MathsTests
         Assert.Equal(0.0, xApp.ConvertExpressionToValue(B, H, X, Y, "2)+1"))   ' unbalanced bracket
     End Sub
 
+    ''' <summary>Issue 24: a variable's negative value keeps its sign before and after an operator.</summary>
+    <Fact>
+    Public Sub ExpressionsWithANegativeVariable()
+        StartupTests.StartApp()
+        Dim B() As Double = {0}, H() As Double = {0}, X() As Double = {0, 3.5, -2}, Y() As Double = {0}
+        Assert.Equal(4.0, xApp.ConvertExpressionToValue(B, H, X, Y, "X2*3+10"))
+        Assert.Equal(8.0, xApp.ConvertExpressionToValue(B, H, X, Y, "10+X2"))
+        Assert.Equal(5.5, xApp.ConvertExpressionToValue(B, H, X, Y, "X1-X2"))
+        Assert.Equal(16.0, xApp.ConvertExpressionToValue(B, H, X, Y, "10-(X2*3)"))
+    End Sub
+
 End Class

@@ -215,6 +215,33 @@ Public Class ViewerDrawTests
         Next
     End Sub
 
+    ''' <summary>Issue 24: Esc drops what was typed before it (a constraint letter, the Esc), so typed points are read.</summary>
+    <Fact>
+    Public Sub TypedPointsAfterEscAreRead()
+        NewViewer()
+        myViewer.DrawMode = GrViewerModes.DrawArbPolyline
+        TypeText("x" & ChrW(27))
+        Key(Keys.Escape)
+        TypeText("P20,30") : Key(Keys.Enter)
+        TypeText("P40,10") : Key(Keys.Enter)
+        Key(Keys.Enter)
+        Assert.Equal(1, myPaths.Count)
+        AssertPoint(20, 30, myPaths(0)(1), 2)
+        AssertPoint(40, 10, myPaths(0)(2), 2)
+    End Sub
+
+    ''' <summary>Issue 24: the example host's menus take no plain letter, so S, D and the rest go on to the viewer.</summary>
+    <Fact>
+    Public Sub HostMenusLeavePlainLettersToTheViewer()
+        StartupTests.StartApp()
+        Using aForm As New LorvoLixExample.MainForm()
+            aForm.Show()
+            For Each aChar As Char In "sdvef"
+                Assert.False(aForm.PreProcessMessage(Message.Create(aForm.Handle, &H102, New IntPtr(AscW(aChar)), IntPtr.Zero)), aChar)
+            Next
+        End Using
+    End Sub
+
     ''' <summary>Sets one value in the draw-controls grid the way a user edit does.</summary>
     Private Sub EditCell(inForm As UI.frmGRDrawControls, inName As String, inText As String)
         Dim aGrid As DataGridView = CType(inForm.Controls(0), DataGridView)

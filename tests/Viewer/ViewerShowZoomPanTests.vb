@@ -151,6 +151,18 @@ Public Class ViewerShowZoomPanTests
         AssertShown(aFit, Extent(Screen(aPic), EntColor))
     End Sub
 
+    ''' <summary>Issue 24: ZoomWidth fits the width where the model's height would limit the fit.</summary>
+    <Fact>
+    Public Sub ZoomWidthFitsTheWidthOfATallModel()
+        Dim aPic As PictureBox = Nothing, aRect As cGrEntRectangle = Nothing
+        Dim aViewer As cGraphicViewerGDI = NewViewer(aPic, aRect)
+        ' stood on end the rectangle is 5 wide and 10 high: its width fills the 320 px inside the margins
+        aViewer.RotateZ(90)
+        aViewer.ZoomWidth()
+        Dim aExt As Rectangle = Extent(Screen(aPic), EntColor)
+        AssertNear(40, aExt.Left) : AssertNear(360, aExt.Right)
+    End Sub
+
     <Fact>
     Public Sub ZoomWindowBoxAndWheelByMouse()
         Dim aPic As PictureBox = Nothing, aRect As cGrEntRectangle = Nothing
