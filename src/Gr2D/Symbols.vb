@@ -536,9 +536,9 @@ Public Structure sPoint2D : Implements iGraphicEntity2D : Implements IComparable
   Public Sub FlipAboutLine(ByVal inLine As cLine2D) Implements iGraphicEntity2D.FlipAboutLine
     Dim A As Double = inLine.AngleDeg
     Me.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
-    Me.Rotate(-A)
-    Me.Y = -Me.Y
     Me.Rotate(A)
+    Me.Y = -Me.Y
+    Me.Rotate(-A)
     Me.Move(inLine.Pt1.X, inLine.Pt1.Y)
   End Sub
   Private Property iGraphicEntity2D_Tag As String Implements iGraphicEntity2D.Tag

@@ -30,7 +30,7 @@ Namespace Gr2D
     Public Alive As Boolean = True
 
     'Components-------------------------------------------------------------
-    Public CLine As cLine2D
+    Public CLine As New cLine2D
     Public CLLocal As New cLine2D
     Public CLGlobal As New cLine2D
 
@@ -74,8 +74,7 @@ Namespace Gr2D
       Return True
     End Function
     ''' <summary>
-    ''' Draw2D and WriteToGraphicFile dereference CLine without a check, and no constructor creates
-    ''' it, so it must be assigned before either call.
+    ''' CLine is an empty line at the origin until a grid system sets it.
     ''' </summary>
     Public Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
       Dim MyPen As Pen = myDrawProps.GetPen
@@ -227,7 +226,7 @@ Namespace Gr2D
 
     ''' <summary>
     ''' A grid line has one coordinate, so only the offset along its own axis moves it. An X line
-    ''' takes inDx and every other direction takes inDy.
+    ''' takes inDx and every other direction takes inDy. The line it draws, CLine, moves by both.
     ''' </summary>
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
       If Me.Direction = GridLineDirections.X Then
@@ -235,6 +234,7 @@ Namespace Gr2D
       Else
         Me.Cord = Me.Cord + inDy
       End If
+      CLine.Move(inDx, inDy)
 
     End Sub
 

@@ -603,12 +603,13 @@ Public Class cLines2D : Implements iGraphicEntities2D
                     ReDim Preserve conLists(newPaths)
                     conLists(newPaths) = Str(ID)
                     GetClosedPathConnectivityList(conLists(newPaths), i, iNLines, flags, iPts)
+                    If conLists(newPaths) = "" Then newPaths -= 1
                     Exit For
                 End If
             Next
         Next
         If newPaths > 0 Then
-            newPaths = UBound(conLists)
+            ReDim Preserve conLists(newPaths)
             ReDim iRes.Polygons(newPaths)
             For i = 1 To newPaths
                 ' Path lists hold unique point indices, so the polygon vertices are taken from
@@ -645,6 +646,7 @@ Public Class cLines2D : Implements iGraphicEntities2D
             End If
         End If
         If inLineId = 0 Then
+            inStartList = ""
             Return inStartList
         End If
         inFlag(inLineId) = True

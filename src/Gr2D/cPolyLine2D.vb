@@ -980,10 +980,10 @@ Partial Public Class cPolyLine2D
 
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
-                        ' Parallel here means the two segments run straight on. With equal widths,
+                        ' Intersect: the offset rays cross at the corner. With equal widths,
                         ' the vertex goes where the corner's bisector ray meets the offset line,
                         ' so one point is added.
-                        Case LineLineChecks.Parallel ' special check
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect ' special check
                             Dim mBisectLine As cLine2D = GetBisectorRay(mLine1P.Pt1, mLine1P.Pt2, mLine2P.Pt2)
                             If xApp.IsEqual(inWidthL(mI), inWidthL(mI + 1), xApp.App.Tol.PointMerge * 100) Then
 
@@ -1050,7 +1050,7 @@ Partial Public Class cPolyLine2D
                     End If
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
-                        Case LineLineChecks.Parallel
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect
                             Dim mBisectLine As cLine2D = GetBisectorRay(mLine1P.Pt1, mLine1P.Pt2, mLine2P.Pt2)
                             If xApp.IsEqual(inWidthR(mI - 1), inWidthR(mI - 2), xApp.App.Tol.PointMerge * 100) Then
 
@@ -1106,7 +1106,7 @@ Partial Public Class cPolyLine2D
                     mLine2 = mLine2.GetOffsetLine(inWidthR(1))
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
-                        Case LineLineChecks.Parallel
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect
                             GetDoubleOffsetPLine.Points(1) = mInt
                             GetDoubleOffsetPLine.Points(mPLUppre) = mInt
                         Case LineLineChecks.NoIntersect, LineLineChecks.OnLine
@@ -1121,7 +1121,7 @@ Partial Public Class cPolyLine2D
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
 
                     Select Case mCaseNo
-                        Case LineLineChecks.Parallel
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect
                             GetDoubleOffsetPLine.Points(mPLUppre + 1) = mInt
                             GetDoubleOffsetPLine.Points(mPLU) = mInt
                             GetDoubleOffsetPLine.Points(mPLU - 1) = mInt
@@ -1190,7 +1190,7 @@ Partial Public Class cPolyLine2D
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
                         ' Same corner rules as the two-array overload, using the half widths.
-                        Case LineLineChecks.Parallel ' special check
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect ' special check
                             Dim mBisectLine As cLine2D = GetBisectorRay(mLine1P.Pt1, mLine1P.Pt2, mLine2P.Pt2)
                             If xApp.IsEqual(inWidth(mI), inWidth(mI + 1), xApp.App.Tol.PointMerge * 100) Then
 
@@ -1249,7 +1249,7 @@ Partial Public Class cPolyLine2D
                     End If
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
-                        Case LineLineChecks.Parallel
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect
                             Dim mBisectLine As cLine2D = GetBisectorRay(mLine1P.Pt1, mLine1P.Pt2, mLine2P.Pt2)
                             If xApp.IsEqual(inWidth(mI - 1), inWidth(mI - 2), xApp.App.Tol.PointMerge * 100) Then
 
@@ -1300,7 +1300,7 @@ Partial Public Class cPolyLine2D
                     mLine2 = mLine2.GetOffsetLine(inWidth(1) / 2)
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
-                        Case LineLineChecks.Parallel
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect
                             GetDoubleOffsetPLine.Points(1) = mInt
                             GetDoubleOffsetPLine.Points(mPLUppre) = mInt
                         Case LineLineChecks.NoIntersect, LineLineChecks.OnLine
@@ -1315,7 +1315,7 @@ Partial Public Class cPolyLine2D
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
 
                     Select Case mCaseNo
-                        Case LineLineChecks.Parallel
+                        Case LineLineChecks.Parallel, LineLineChecks.Intersect
                             GetDoubleOffsetPLine.Points(mPLUppre + 1) = mInt
                             GetDoubleOffsetPLine.Points(mPLU) = mInt
                             GetDoubleOffsetPLine.Points(mPLU - 1) = mInt

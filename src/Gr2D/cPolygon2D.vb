@@ -2716,7 +2716,7 @@ Namespace Gr2D
         '
         '------Add interior strip lines if size exceeds max strip height
         M = U.GetUpperBound(0)
-        J = CInt((U(M) - U(I)) / inMaxStripHeight)
+        J = CInt((U(M) - U(1)) / inMaxStripHeight)
         If J > 1 Then
           '
           '---Resize array for maximum potential additional ordinates

@@ -626,11 +626,12 @@ Public Class cRectangles2D
                 ' The column is full, so move right and restart at the bottom.
                 If tY + Items(i).Height + inDy >= tH1 Then
                     tY = 0
+                    tX = tGps(tGpCnt).ComputeSize().GetX2 + inDx
                     If tX + Items(i).Width <= inMaxWidth Then
-                        tX = tX + Items(i).Width + inDx
                         Items(i).X1 = tX
                         Items(i).Y1 = tY
                         tGps(tGpCnt).Add(Items(i))
+                        tY += Items(i).Height + inDy
                     Else
                         tGpCnt += 1
                         ReDim Preserve tGps(tGpCnt)
@@ -638,7 +639,7 @@ Public Class cRectangles2D
                         Items(i).X1 = 0
                         Items(i).Y1 = 0
                         tGps(tGpCnt).Add(Items(i))
-                        tX = 0
+                        tX = Items(i).Width + inDx
                         tH1 = Me.Item(i).Height
                     End If
                 Else

@@ -116,4 +116,50 @@ Public Class GeometryTests
         Assert.Equal(Math.PI / 2, arc.ArcPart(0.25, 0.75).GetLength(), 9)
     End Sub
 
+    ''' <summary>Issue 21 items 1-5: strips of a shape below zero, double offset corners, a loose line is no closed path, packing, flip about y = x.</summary>
+    <Fact>
+    Public Sub StripsDoubleOffsetPathsPackingAndFlip()
+        StartupTests.StartApp()
+        Dim L As New cPolygon2D(New sPoint2D() {P(0, 0), P(0, -20), P(4, -20), P(4, -18), P(2, -18), P(2, -14), P(0, -14)})
+        Dim st As cPolygons2D = L.GetStripMesh(1.5)
+        Assert.Equal(4, st.Count)
+        Assert.Equal(16.0, SumArea(st), 6)
+
+        Dim pl As New cPolyLine2D(3)
+        pl.Points(1) = P(0, 0) : pl.Points(2) = P(4, 0) : pl.Points(3) = P(4, 3)
+        Dim dpl As cPolyLine2D = pl.GetDoubleOffsetPLine(2.0)
+        Assert.Equal(14.0, Math.Abs(New cPolygon2D(dpl.Points.Points).ComputeArea()), 6)
+
+        Dim lins As New cLines2D()
+        lins.Add(New cLine2D(0, 0, 2, 0)) : lins.Add(New cLine2D(2, 0, 1, 2)) : lins.Add(New cLine2D(1, 2, 0, 0))
+        lins.Add(New cLine2D(5, 0, 7, 0)) : lins.Add(New cLine2D(7, 0, 7, 2))
+        lins.Add(New cLine2D(7, 2, 5, 2)) : lins.Add(New cLine2D(5, 2, 5, 0))
+        lins.Add(New cLine2D(10, 0, 12, 1))
+        Dim paths As cPolygons2D = lins.GetClosedLinePaths()
+        Assert.Equal(2, paths.Count)
+        Assert.Equal(6.0, SumArea(paths), 6)
+
+        ' The issue's set: a column past the first, and a new group; then a column started by a stacked item.
+        For Each whs As Double() In {New Double() {3, 2, 3, 2, 2, 5, 1, 1, 4, 1, 2, 2}, New Double() {2, 2, 1, 1, 1, 2, 1, 1}}
+            Dim rs As New cRectangles2D(0)
+            For j As Integer = 0 To whs.Length - 1 Step 2
+                rs.Add(New cRectangle2D(0, 0, whs(j), whs(j + 1)))
+            Next
+            rs.ArrangeCompact(0.5, 7, 0.5)
+            For i As Integer = 1 To rs.Count
+                Dim ri As cRectangle2D = rs.Items(i)
+                Assert.True(ri.X1 >= 0 And ri.X1 + ri.Width <= 7, "rect " & i & " x " & ri.X1)
+                For k As Integer = i + 1 To rs.Count
+                    Dim rk As cRectangle2D = rs.Items(k)
+                    Assert.False(ri.X1 < rk.X1 + rk.Width And rk.X1 < ri.X1 + ri.Width And ri.Y1 < rk.Y1 + rk.Height And rk.Y1 < ri.Y1 + ri.Height, "rects " & i & " and " & k & " overlap")
+                Next
+            Next
+        Next
+
+        Dim fl As New cLine2D(3, 4, 1, 0)
+        fl.FlipAboutLine(New cLine2D(0, 0, 1, 1))
+        Assert.Equal(4.0, fl.Pt1.X, 9) : Assert.Equal(3.0, fl.Pt1.Y, 9)
+        Assert.Equal(0.0, fl.Pt2.X, 9) : Assert.Equal(1.0, fl.Pt2.Y, 9)
+    End Sub
+
 End Class

@@ -80,4 +80,29 @@ Public Class LightEntityTests
         Next
     End Sub
 
+    ''' <summary>Issue 21 items 6-7: a callout made from points draws; a grid line draws, writes and moves before a grid system sets its line, and a model holding such a grid moves.</summary>
+    <Fact>
+    Public Sub PointsCallOutDrawsAndBareGridLineWorks()
+        StartupTests.StartApp()
+        Dim co As New cCallOut2D("A", New cPoints2D({P(0, 0), P(0, 0), P(2, 0), P(3, 1)}))
+        Assert.True(CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 2), Sub(g, v) co.Draw2D(g, v))) > 0, "callout drew nothing")
+
+        Dim gl As New cGridLine2D("A", GridLineDirections.X, 5)
+        DrawOnBitmap(New sBounds2D(-1, -1, 6, 6), Sub(g, v) gl.Draw2D(g, v))
+        Dim f As String = IO.Path.GetTempFileName()
+        Dim w As New cXMLFile(f, OpenMode.Output)
+        gl.WriteToXML(w, 0)
+        w.CloseFile()
+        IO.File.Delete(f)
+        Dim gs As New cGridSystem2D()
+        gs.GridLines.Add(gl)
+        Dim m As New Gr3D.sGeomModel("M")
+        m.GridSystems.Add(New Gr3D.sGridSystem3D(gs))
+        m.Move(1, 0, 0)
+        gl.CLine = New cLine2D(5, 0, 5, 4)
+        gl.Move(2, 3)
+        Assert.Equal(7.0, gl.Cord)
+        Assert.Equal("7,3,7,7", String.Format("{0},{1},{2},{3}", gl.CLine.Pt1.X, gl.CLine.Pt1.Y, gl.CLine.Pt2.X, gl.CLine.Pt2.Y))
+    End Sub
+
 End Class
