@@ -559,8 +559,6 @@ Public Class cGrEntCurveGeneral
         myX0 = cx.X
         myY0 = cx.Y
 
-        ' SelectAtPoint uses this viewer to convert between projected and device coordinates, so
-        ' the curve must be drawn once before its path can be picked.
         myViewer = inViewer
     End Sub
 
@@ -570,7 +568,6 @@ Public Class cGrEntCurveGeneral
         Dim gpath As System.Drawing.Drawing2D.GraphicsPath
         Dim pl As cPolyLine2D
         Dim pts() As System.Drawing.PointF
-        Dim ptsg() As sPoint2D
 
         'nominal select test so arc can be selected 
         If SizingHandles(0).Visible Then
@@ -584,21 +581,16 @@ Public Class cGrEntCurveGeneral
 
         Else
             dpts = myPL.Points.Count
-            ' The path is built in device units, so Flatten splits the curve into segments as fine
-            ' as the screen at the current zoom. The points are then mapped back to projected
-            ' coordinates for the test.
+            ' The path is built in projected units scaled by GDIShapeFactor, as the ellipse builds
+            ' its own, so no viewer is needed; the polyline flattens it and scales it back.
             ReDim pts(dpts - 1)
-            'load the points in device coordinates
             For i As Integer = 1 To dpts
-                pts(i - 1) = myViewer.ProjectedToDevice(myPL.Points(i))
+                pts(i - 1) = New System.Drawing.PointF(CSng(myPL.Points(i).X * xApp.App.Tol.GDIShapeFactor), CSng(myPL.Points(i).Y * xApp.App.Tol.GDIShapeFactor))
             Next
             gpath = New System.Drawing.Drawing2D.GraphicsPath
             ' AddCurve makes a GDI+ cardinal spline through every point.
             gpath.AddCurve(pts)
-            gpath.Flatten()
-            pts = gpath.PathPoints
-            ptsg = myViewer.GetProjectedPoints(pts)
-            pl = New cPolyLine2D(ptsg)
+            pl = New cPolyLine2D(gpath, xApp.App.Tol.GDIShapeFactor)
             'if the selection box cuts into the curve at all then the select is true
             If pl.SelectAtPoint(inX, inY) Then
                 Selected = True

@@ -38,6 +38,7 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
     Public Sub New(ByVal value As cGrEntCircleInRect)
         MyBase.New(value)
         myRect = CType(value.myRect.Clone, cGrEntRectangle) : myR = value.myR : myShowRect = value.myShowRect
+        SizingHandles = myRect.SizingHandles
     End Sub
 
     ''' <summary>
@@ -63,6 +64,8 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
         myRect.SelectedDrawProps = New sDrawProperties(System.Drawing.Color.Green, 1)
         myRect.DrawProperties = New sDrawProperties(System.Drawing.Color.Blue, 1)
         myRect.LineStyle = System.Drawing.Drawing2D.DashStyle.Dash
+        ' The rectangle's sizing handles are this entity's, so the viewer finds and drags them.
+        SizingHandles = myRect.SizingHandles
     End Sub
 
     Overrides Function Clone() As cModelBase
@@ -268,6 +271,11 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
         ' on the next draw.
         myRect.Scale(Sx, Sy, Sz)
         MyBase.Scale(Sx, Sy, Sz)
+    End Sub
+    Public Overrides Sub MirrorXGlobal()
+        ' The rectangle holds the centre, so it is mirrored too and both centres go across the x axis.
+        myRect.MirrorXGlobal() : myRect.Y0 = -myRect.Y0 : myY0 = -myY0
+        MyBase.MirrorXGlobal()
     End Sub
 
 #Region "Category Property Sorting Classes"

@@ -138,6 +138,19 @@ Public Class cGrEntDimLine
       End If
    End Sub
 
+   ''' <summary>
+   ''' Besides the measured line and its handles, the dimension line drawn beside it picks: it lies
+   ''' at Pt3's offset, parallel to the measured line, as cDimLine2D draws it.
+   ''' </summary>
+   Public Overrides Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+      If MyBase.SelectAtPoint(inX, inY) Then Return True
+      Dim aOff As sPoint2D = myDL.Pt3
+      aOff.AlignFromLineToOrigin(myLin)
+      If Not myLin.GetOffsetLine(-aOff.Y).SelectAtPoint(inX, inY) Then Return False
+      Selected = True
+      Return True
+   End Function
+
    Public Function GetDimLine2D() As cDimLine2D
       Return (myDL)
    End Function

@@ -51,6 +51,8 @@ Public Class cGrEntEllipseInRect : Inherits cGraphicEntity
     myRect.SelectedDrawProps = New sDrawProperties(Color.Green, 1, Color.Gray, True, False)
     myRect.DrawProperties = New sDrawProperties(Color.Blue, 1, Color.Gray, True, False)
     myRect.LineStyle = DashStyle.Dash
+    ' The rectangle's sizing handles are this entity's, so the viewer finds and drags them.
+    SizingHandles = myRect.SizingHandles
   End Sub
 
   Public Overrides Function Clone() As ZENLELIX.ZENLELIXCommon.cModelBase

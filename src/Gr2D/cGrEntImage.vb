@@ -831,6 +831,13 @@ Namespace Gr2D
         ''' </summary>
         Public Overrides Sub Draw2D(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI)
             If myShowTB Then myTxt.Draw2D(inPaper, inViewer)
+            ' While selected the rotation grip shows straight above the reference point at angle 0,
+            ' turned with the text, where OnMouseMove reads the angle back.
+            Dim aGrip As New sPoint2D(0, 3 * xApp.SizingHandleSize)
+            aGrip.Rotate(-myTxt.Angle) : aGrip.Move(myTxt.RefPoint.X, myTxt.RefPoint.Y)
+            SizingHandles(0).SetPosition(aGrip.X, aGrip.Y)
+            SizingHandles.SetVisible(Selected)
+            If Selected Then SizingHandles.Draw2D(inPaper, inViewer)
         End Sub
 
         Public Overrides Sub Move(Dx As Double, Dy As Double, Dz As Double)

@@ -125,8 +125,8 @@ Public Class cGrEntPolygon
         If Selected Then
             If ShowNodes Then
                 Dim numPts As Integer = MyPgs.Polygons(1).Points.Count
-                ' Handle i - 1 is placed on point i, for points 1 to Count - 1.
-                For i As Integer = 1 To numPts - 1
+                ' Handle i - 1 is placed on point i, for every point: an open point list has a last corner too.
+                For i As Integer = 1 To numPts
                     Me.SizingHandles(i - 1).SetPosition(MyPgs.Polygons(1).Points(i).X, MyPgs.Polygons(1).Points(i).Y)
                     SizingHandles(i - 1).Visible = True
                 Next

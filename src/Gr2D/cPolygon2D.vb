@@ -71,7 +71,7 @@ Namespace Gr2D
     Public Sub New(ByVal inCirc As cCircle2D, Optional ByVal inNPt As Integer = 15)
 
       Me.New(True)
-      Points = inCirc.GetPoints(inNPt, True, False)
+      Points = inCirc.GetPoints(0, 360 - 360 / inNPt, inNPt)
 
     End Sub
     '

@@ -1,5 +1,6 @@
 ''' <summary>Issue 14 job 3: the interactive cGrEnt… objects: sizing, handles, transforms, selection, snap points, drawing.</summary>
 Public Class InteractiveEntityTests
+    Inherits ViewerKit
 
     Private Function Bnd(ByVal inE As cGraphicEntity) As String
         Dim b As New sBounds2D(0.0)
@@ -82,6 +83,93 @@ Public Class InteractiveEntityTests
         Dim inside As Integer = CountInk(bm.Clone(New Rectangle(50, 100, 100, 50), bm.PixelFormat))
         Assert.True(inside > 0)
         Assert.Equal(inside, CountInk(bm))
+    End Sub
+
+    ''' <summary>A viewer over the given entities showing -20,-20 to 60,40, drawn once.</summary>
+    Private Sub Show(ParamArray inEnts() As cGraphicEntity)
+        For Each aEnt As cGraphicEntity In inEnts
+            If aEnt.DrawProperties.LineColor.IsEmpty Then aEnt.DrawProperties = New sDrawProperties(Color.Black, 1)
+        Next
+        OpenViewer(400, 300, inEnts)
+        myViewer.GraphicModel.UseFixedBounds = True
+        myViewer.GraphicModel.ProjectedBounds = New sBounds2D(-20, -20, 60, 40)
+        myViewer.ResetView()
+        myViewer.RefreshDisplay()
+    End Sub
+
+    ''' <summary>Issue 22 item 1: picked in the viewer, each entity shows the handles its code makes, and a
+    ''' Shift-drag of its last handle resizes it (the text's one handle turns it).</summary>
+    <Fact>
+    Public Sub EachEntityShowsItsHandlesAndResizesByThemInTheViewer()
+        StartupTests.StartApp()
+        Dim pg As New cGrEntPolygon({P(0, 0), P(0, 0), P(8, 0), P(8, 4), P(0, 4)})
+        Dim pl As New cGrEntPolyLine({P(0, 0), P(0, 0), P(8, 0), P(8, 4)})
+        pg.ShowNodes = True : pl.ShowNodes = True                 ' the default shows the bounding box instead
+        Dim c As New cGrEntCircleInRect(0, 0, 0)
+        c.SizeByRefLine(0, 0, 8, 4)
+        Dim el As New cGrEntEllipseInRect(0, 0)
+        el.SizeByRefLine(0, 0, 8, 4)
+        Dim t As New cGrEntTextInRect(0, 0, 8, 4, "Text")
+        Dim ents() As cGraphicEntity = {pg, pl, New cGrEntCircleByLine(4, 2, 6, 2), c, el, New cGrEntDimLine(P(0, 0), P(8, 0), P(4, 2), "8"), t}
+        Dim picks() As sPoint2D = {P(4, 0), P(4, 0), P(4, 2), P(4, 2), P(0, 2), P(4, 0), P(4, 2)}
+        For i As Integer = 0 To ents.Length - 1
+            Dim e As cGraphicEntity = ents(i)
+            Show(e)
+            ClickAt(picks(i).X, picks(i).Y)
+            myViewer.RefreshDisplay()
+            Dim h As cGRSizingHandle = e.SizingHandles(e.SizingHandles.Count - 1)
+            Assert.True(h.Visible, e.GetType.Name)
+            Dim before As String = Bnd(e) & t.Angle
+            myViewer.OnKeyDown(myPic, New KeyEventArgs(Keys.ShiftKey Or Keys.Shift))
+            Raise(myPic, "OnMouseDown", Args(MouseButtons.Left, 1, h.X0, h.Y0))
+            Raise(myPic, "OnMouseMove", Args(MouseButtons.Left, 1, h.X0 + 2, h.Y0 + 1))
+            Raise(myPic, "OnMouseUp", Args(MouseButtons.Left, 1, h.X0, h.Y0))
+            myViewer.OnKeyUp(myPic, New KeyEventArgs(Keys.ShiftKey))
+            myViewer.RefreshDisplay()
+            Assert.True(e.Selected, e.GetType.Name)
+            Assert.NotEqual(before, Bnd(e) & t.Angle)
+        Next
+        Assert.Equal(8, New cPolygon2D(New cCircle2D(1), 8).Points.Count)   ' round handles are drawn from it
+    End Sub
+
+    ''' <summary>Issue 22 item 2: a cGrEntCircleInRect mirrored about the x axis goes across it.</summary>
+    <Fact>
+    Public Sub CircleInRectMirrorsAboutX()
+        StartupTests.StartApp()
+        Dim c As New cGrEntCircleInRect(0, 0, 0)
+        c.SizeByRefLine(1, 1, 5, 5)
+        Show(c)
+        Assert.Equal("1,1,5,5", Bnd(c))
+        c.MirrorXGlobal()
+        myViewer.RefreshDisplay()
+        Assert.Equal("1,-5,5,-1", Bnd(c))
+        Assert.True(c.SelectAtPoint(3, -3))
+    End Sub
+
+    ''' <summary>Issue 22 item 3: a cGrEntCurveGeneral is picked on its curve, drawn or not.</summary>
+    <Fact>
+    Public Sub CurveIsPickedOnItsCurve()
+        StartupTests.StartApp()
+        Dim cv As New cGrEntCurveGeneral({P(0, 0), P(1, -0.5), P(2, -1.8), P(3, -0.5), P(4, -1.8)}, CurveTypes.Cardinal)
+        Assert.True(cv.SelectAtPoint(2, -1.8))
+        Assert.False(cv.SelectAtPoint(2, 0))
+        Show(cv)
+        cv.Selected = False
+        ClickAt(3, -0.5)
+        Assert.True(cv.Selected)
+    End Sub
+
+    ''' <summary>Issue 22 item 4: a cGrEntDimLine from 3 points, as the host's Draw > Dimension line makes it, is
+    ''' picked on the dimension line drawn at its offset.</summary>
+    <Fact>
+    Public Sub DimLineIsPickedOnItsDrawnLine()
+        StartupTests.StartApp()
+        Dim d As New cGrEntDimLine(P(0, 0), P(6, 0), P(3, 2), "6")
+        Show(d)
+        ClickAt(5, 2)
+        Assert.Same(d, myViewer.GraphicModel.SelectedObjects(0))
+        d.Selected = False
+        Assert.False(d.SelectAtPoint(5, 1))
     End Sub
 
 End Class
