@@ -125,7 +125,6 @@ Namespace Gr2D
 
             End If
 
-          ' Only the first child is placed under the root.
           Case "<msqrt>"
 
             If mContent.Count <> 0 Then
@@ -133,6 +132,10 @@ Namespace Gr2D
               Dim Equation As cReportDrawEquation = New cReportDrawEquation(mContent(0).Equation, 0, 0)
 
               Equation.Container = EnumEquationContainer.SquareRoot
+
+              For i = 1 To mContent.Count - 1
+                Equation.Add(mContent(i).Equation)
+              Next
 
               mEquation.Add(Equation)
 
@@ -1803,6 +1806,35 @@ Namespace Gr2D
 
 
       End Sub
+
+      ''' <summary>
+      ''' The base text (or wrapped item) and the wider script beside it; the row places the next
+      ''' piece after this width.
+      ''' </summary>
+      Public Overrides Sub MeasureString(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI)
+        If mTextItem Is Nothing Then
+          mBaseSize = MeasureStringExact(inPaper, inViewer, mText, TextProperty)
+        Else
+          mTextItem.TextProperty = TextProperty
+          mTextItem.MeasureString(inPaper, inViewer)
+          mBaseSize = New SizeF(mTextItem.Width, mTextItem.Height)
+        End If
+        mTextWidth = mBaseSize.Width : mTextHeight = mBaseSize.Height
+        mSuperscriptSize = MeasureScript(inPaper, inViewer, mSuperScriptItem, mSuperScript)
+        mSubscriptSize = MeasureScript(inPaper, inViewer, mSubScriptItem, mSubscript)
+        mWidth = mTextWidth + Math.Max(mSuperscriptSize.Width, mSubscriptSize.Width)
+        mHeight = mTextHeight
+      End Sub
+
+      Private Function MeasureScript(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI, inItem As cReportDrawEquationBase, inText As String) As SizeF
+        If inItem Is Nothing Then
+          If inText Is Nothing OrElse inText = "" Then Return New SizeF(0, 0)
+          Return MeasureStringExact(inPaper, inViewer, inText, ScriptProperty)
+        End If
+        inItem.TextProperty = ScriptProperty
+        inItem.MeasureString(inPaper, inViewer)
+        Return New SizeF(inItem.Width, inItem.Height)
+      End Function
 
       Public Overrides Sub ComputeNumberofLines()
         ' A text item is one line, and a wrapped item takes the lines of what it wraps.

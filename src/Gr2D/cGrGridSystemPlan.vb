@@ -30,11 +30,12 @@ Public Class cGrGridSystemPlan
     '************************************************
 
     Public Function GenerateView2D() As sView2D
-        Dim v As New sView2D
+        Dim v As New sView2D("")
         '
         ComputeBounds()
         v.Lines = GenerateLines()
         v.DimLines = GenerateDimLines()
+        v.UpdateEntitiesList()
         Return v
     End Function
     ''' <summary>
@@ -178,6 +179,7 @@ Public Class cGrGridSystemPlan
     End Function
 
     Public Overrides Sub Draw2D(inPaper As Graphics, inViewer As cGraphicViewerGDI)
+        GenerateView2D().Draw2D(inPaper, inViewer)
     End Sub
 
     ''' <summary>

@@ -366,8 +366,9 @@ Partial Public Class cTextBox
                 ' counterclockwise.
                 iTransform.Translate(iRefPtD.X, iRefPtD.Y)
                 iTransform.Rotate(-iAngle)
-                'Assign the transformation matrix to the device context (paper)
-                inPaper.Transform = iTransform
+                'Apply the transformation matrix on top of the paper's own (a printer moves the page to its margin)
+                Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+                inPaper.MultiplyTransform(iTransform)
 
                 ' Set text pen/font/etc. and print text
                 Dim iTxt As String = Me.Text
@@ -493,8 +494,8 @@ Partial Public Class cTextBox
                     inPaper.DrawLine(New Drawing.Pen(Me.TextProps.LineColor, inViewer.ProjectedToDeviceW(0.005)), iP1, iP2)
                 End If
 
-                'Tidy up by restoring transformation to normal.
-                inPaper.ResetTransform()
+                'Tidy up by restoring the paper's own transformation.
+                inPaper.Restore(iPaperState)
                 iPen.Dispose()
                 iBrush.Dispose()
                 iFont.Dispose()

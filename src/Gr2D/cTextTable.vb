@@ -606,7 +606,8 @@ Namespace Gr2D
                 .SelectAll()
                 .ClearSelection()
                 ' The grid gets one row per table row, including row 0. Grid column LC - 1 shows
-                ' table column LC.
+                ' table column LC. The grid is for display only, so it has no new-row line.
+                .AllowUserToAddRows = False
                 .RowCount = lastrowID + 1
                 .ColumnCount = lastcolumnID
                 .Columns(0).DefaultCellStyle.Alignment = System.Windows.Forms.DataGridViewContentAlignment.BottomRight
@@ -622,6 +623,9 @@ Namespace Gr2D
             Dim gridFactor As Double = inGrid.Width / lWidth
             For LC = 1 To lastcolumnID
                 inGrid.Columns(LC - 1).Width = CInt(Cols(LC).Width * gridFactor)
+                For LR As Integer = 0 To lastrowID
+                    inGrid(LC - 1, LR).Value = Cells(LR, LC).Text
+                Next
             Next
         End Sub
 
@@ -700,8 +704,8 @@ Namespace Gr2D
             lHeight = Me.Border.Height
             If lHeight > inHeight Then
                 ' Parts are numbered from 1, and Tables(0) stays unused. With six rows of height
-                ' 1, a Border.Height of 12 and an inHeight of 5, compfact is 2 and three parts are
-                ' made, holding rows 1-3, 3-5 and 5-6.
+                ' 1, a Border.Height of 12 and an inHeight of 5, compfact is 2 and two parts are
+                ' made, holding rows 1-3 and 4-6; the third slot is dropped when the rows run out.
                 Dim NewTabCount As Integer = CInt(Math.Ceiling(lHeight / inHeight))
                 ReDim LRet.Tables(NewTabCount)
                 Dim StartRow As Integer = 1
@@ -716,6 +720,10 @@ Namespace Gr2D
                 Dim compfact As Double = Border.Height / totalrowht
                 Dim LNew As Integer
                 For LNew = 1 To NewTabCount
+                    If StartRow > NRows Then
+                        ReDim Preserve LRet.Tables(LNew - 1)
+                        Exit For
+                    End If
                     'Get the last row for the table by height
                     hactual = 0
                     For LR As Integer = StartRow To NRows
@@ -727,7 +735,7 @@ Namespace Gr2D
                         End If
                     Next
                     'and generate the table
-                    If LastRow <= StartRow Then LastRow = Me.NRows
+                    If LastRow < StartRow Then LastRow = Me.NRows
                     ' Each part's height is the scaled height of its own rows, including the
                     ' crossing row.
                     Dim LNewTable As New cTextTable(0, 0, Me.Border.Width, hactual, LastRow - StartRow + 1, Me.NCols, Me.BorderFmt.Outlined, True, True, "1111")
@@ -739,9 +747,8 @@ Namespace Gr2D
                         Next
                         LNewTable.Rows(LNewRow) = Rows(LR)
                     Next
-                    ' The next part starts at LastRow, so the boundary row ends one part and
-                    ' begins the next.
-                    StartRow = LastRow
+                    ' The next part starts after LastRow, so the boundary row is in this part only.
+                    StartRow = LastRow + 1
                     For LC As Integer = 1 To NCols
                         LNewTable.Cols(LC) = Me.Cols(LC)
                     Next
