@@ -1,7 +1,7 @@
 ''' <summary>Issue 14 jobs 6 and 7: grid systems, colour scales and contours; drawing styles.</summary>
 Public Class GridColourStyleTests
 
-    ''' <summary>An orthogonal plan grid and its 2D view; a colour scale by value, index and ID; contour bands over a triangle.</summary>
+    ''' <summary>An orthogonal plan grid and its 2D view, both drawn; a colour scale by value, index and ID; contour bands over a triangle.</summary>
     <Fact>
     Public Sub GridViewColourScaleAndContours()
         StartupTests.StartApp()
@@ -15,6 +15,10 @@ Public Class GridColourStyleTests
             Assert.NotNull(v.Lines(i))
         Next
         Assert.Equal(2 + 1 + 1 + 1, v.DimLines.Count)              ' spans plus one overall dimension per direction
+        ' the plan draws as its view draws
+        Dim drawn As Bitmap = DrawOnBitmap(New sBounds2D(-5, -10, 25, 15), Sub(g, vw) plan.Draw2D(g, vw))
+        Assert.NotEqual(0, CountInk(drawn))
+        Assert.Equal(CountInk(drawn), CountInk(DrawOnBitmap(New sBounds2D(-5, -10, 25, 15), Sub(g, vw) v.Draw2D(g, vw))))
 
         Dim cs As New cColorScaleSet(2)
         Assert.Equal(23, cs.Count())

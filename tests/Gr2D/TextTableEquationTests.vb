@@ -1,7 +1,18 @@
 ''' <summary>Issue 14 job 5: text boxes, text tables and equation boxes.</summary>
 Public Class TextTableEquationTests
 
-    ''' <summary>cTextBox wraps to its width, replaces Greek entities and draws sub/superscripts; cEquationBox lays out and draws an equation.</summary>
+    ''' <summary>Bounds of the ink on a bitmap.</summary>
+    Private Function InkBox(ByVal inBm As Bitmap) As Rectangle
+        Dim x0 As Integer = inBm.Width, y0 As Integer = inBm.Height, x1 As Integer = -1, y1 As Integer = -1
+        For x As Integer = 0 To inBm.Width - 1
+            For y As Integer = 0 To inBm.Height - 1
+                If inBm.GetPixel(x, y).ToArgb <> Color.White.ToArgb Then x0 = Math.Min(x0, x) : y0 = Math.Min(y0, y) : x1 = Math.Max(x1, x) : y1 = Math.Max(y1, y)
+            Next
+        Next
+        Return New Rectangle(x0, y0, x1 - x0 + 1, y1 - y0 + 1)
+    End Function
+
+    ''' <summary>cTextBox wraps to its width, replaces Greek entities, draws sub/superscripts and fits text in its rectangle; cEquationBox lays out its pieces side by side and draws a square root.</summary>
     <Fact>
     Public Sub TextBoxWrapsAndEquationDraws()
         StartupTests.StartApp()
@@ -27,9 +38,20 @@ Public Class TextTableEquationTests
         Assert.True(CountInk(eq) > 0)
         Dim blank As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eq2.Draw2D(g, v))
         Assert.Equal(0, CountInk(blank))
+        Dim eqX As New cEquationBox("x", P(1, 1), 0.0), eqLong As New cEquationBox("x^2 + y_1 = z", P(1, 1), 0.0), eqRoot As New cEquationBox("sqrt(x+1)", P(1, 1), 0.0)
+        eqX.TextProps = tb1.TextProps : eqLong.TextProps = tb1.TextProps : eqRoot.TextProps = tb1.TextProps
+        Dim wX As Integer = InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eqX.Draw2D(g, v))).Width
+        Assert.True(InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eqLong.Draw2D(g, v))).Width > 3 * wX)
+        Assert.True(InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eqRoot.Draw2D(g, v))).Width > 3 * wX)
+
+        ' the rectangle (1, 0.5, 1.5 x 1.5) is pixels 50 to 125 each way
+        Dim fit As New cTextBox("Fit me", P(0, 0), 0.0)
+        fit.TextProps = tb1.TextProps : fit.FitInRect = True : fit.Rectangle = New cRectangle2D(1, 0.5, 1.5, 1.5)
+        Dim fitInk As Rectangle = InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) fit.Draw2D(g, v)))
+        Assert.True(fitInk.Width > 0 And New Rectangle(50, 50, 76, 76).Contains(fitInk), fitInk.ToString)
     End Sub
 
-    ''' <summary>cTextTable: columns, cell text, merged cells, split by height, text and CSV output, a DataGridView and drawing.</summary>
+    ''' <summary>cTextTable: columns, cell text, merged cells, split by height, text and CSV output, a DataGridView with the cells' text and drawing.</summary>
     <Fact>
     Public Sub TextTableFillsMergesSplitsAndWrites()
         StartupTests.StartApp()
@@ -48,6 +70,8 @@ Public Class TextTableEquationTests
 
         Dim parts As cTextTables = t.SplitByHeight(2.5)
         Assert.Equal(2, parts.Count)
+        Assert.Equal(1, parts.Tables(2).NRows)                         ' the boundary row is in the first part only
+        Assert.Equal("R4", parts.Tables(2).CellText(1, 1))
         Assert.Equal(1, t.SplitByHeight(10).Count)
 
         Dim f As String = IO.Path.GetTempFileName()
@@ -68,6 +92,8 @@ Public Class TextTableEquationTests
         Assert.Equal(5, grid.RowCount)
         Assert.Equal(3, grid.ColumnCount)
         Assert.Equal(300, grid.Columns(0).Width)                        ' 2 of 4 units
+        Assert.Equal("R1", grid(0, 1).Value)
+        Assert.Equal("40", grid(1, 4).Value)
 
         Dim bm As Bitmap = DrawOnBitmap(New sBounds2D(-1, -1, 7, 5), Sub(g, v) t.Draw2D(g, v))
         Assert.True(CountInk(bm) > 0)

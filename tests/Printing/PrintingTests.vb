@@ -31,6 +31,17 @@ Public Class PrintingTests
         Return CType(inImage, Bitmap).GetPixel(inX, inY).ToArgb = Color.Blue.ToArgb
     End Function
 
+    Private Function RedIn(inImage As Image, inRect As Rectangle) As Integer
+        Dim n As Integer = 0
+        For x As Integer = inRect.Left To inRect.Right - 1
+            For y As Integer = inRect.Top To inRect.Bottom - 1
+                Dim c As Color = CType(inImage, Bitmap).GetPixel(x, y)
+                If c.R > 150 And c.G < 100 And c.B < 100 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
     Private Function Differences(inA As Image, inB As Image) As Integer
         Dim aA As Bitmap = CType(inA, Bitmap), aB As Bitmap = CType(inB, Bitmap)
         Dim n As Integer = 0
@@ -62,6 +73,11 @@ Public Class PrintingTests
         Dim aMidY As Integer = (aPage.Margins.Top + aPage.PaperSize.Height - aPage.Margins.Bottom) \ 2
         Assert.True(IsBlue(aPages(0).Image, aLeft + 5, aMidY) And IsBlue(aPages(0).Image, aRight - 5, aMidY))
         Assert.False(IsBlue(aPages(0).Image, aLeft - 5, aMidY) Or IsBlue(aPages(0).Image, aRight + 5, aMidY) Or IsBlue(aPages(0).Image, (aLeft + aRight) \ 2, aPage.Margins.Top + 5))
+        ' header and footer stand above-right of their points inside the margins, not an inch up and left
+        For Each aText As cTextBox In {aPrinter.Header, aPrinter.Footer}
+            Dim aAt As PointF = aPrinter.ProjectedToDevice(aText.RefPoint)
+            Assert.True(RedIn(aPages(0).Image, New Rectangle(CInt(aAt.X) + aLeft, CInt(aAt.Y) + aPage.Margins.Top - 40, 150, 45)) > 100)
+        Next
 
         Dim aDrawing As New cGrPrinterDrawing(PreviewDoc())
         aDrawing.GraphicModel = RectangleModel()
