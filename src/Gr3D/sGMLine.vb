@@ -240,7 +240,8 @@ Public Structure sGMLine
     End Sub
 
     Public Sub Rotate(inAxis As eAxisDirections, inCX As Double, inCY As Double) Implements iGeomEntity3D.Rotate
-        'little difficult. need to assume a plane in which this is being rotated
+        Pt1.Rotate(inAxis, inCX, inCY)
+        Pt2.Rotate(inAxis, inCX, inCY)
     End Sub
 
     Public Sub Rotate(inAngle As Double, inLine As sLine3D) Implements iGeomEntity3D.Rotate

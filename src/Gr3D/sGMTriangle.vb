@@ -299,7 +299,12 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inCX As Double, ByVal inCY As Double) Implements iGeomEntity3D.Rotate
-
+            Pt1.Rotate(inAxis, inCX, inCY)
+            Pt2.Rotate(inAxis, inCX, inCY)
+            Pt3.Rotate(inAxis, inCX, inCY)
+            N1.Rotate(inAxis, inCX, inCY)
+            N2.Rotate(inAxis, inCX, inCY)
+            N3.Rotate(inAxis, inCX, inCY)
         End Sub
 
         Public Sub Rotate(ByVal inAngle As Double, ByVal inLine As sLine3D) Implements iGeomEntity3D.Rotate

@@ -268,7 +268,12 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inCX As Double, ByVal inCY As Double) Implements iGeomEntity3D.Rotate
-
+            If Points IsNot Nothing Then
+                For i As Integer = 1 To Points.GetUpperBound(0)
+                    Me.Points(i).Rotate(inAxis, inCX, inCY)
+                    Me.Normals(i).Rotate(inAxis, inCX, inCY)
+                Next
+            End If
         End Sub
 
         Public Sub Rotate(ByVal inAngle As Double, ByVal inLine As sLine3D) Implements iGeomEntity3D.Rotate

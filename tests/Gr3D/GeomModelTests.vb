@@ -112,7 +112,9 @@ Public Class GeomModelTests
         m.Entities.Add(New Gr3D.sGMLine(p, p, ""))
         m.Entities.Add(New Gr3D.sGMPath(1) With {.Points = {p, p}})
         m.Entities.Add(New Gr3D.sGMPolygon(p, p, p, p))
-        m.Rotate(Gr3D.eAxisDirections.Z, 90)
+        ' A quarter turn about Z: half in degrees, half as its cosine and sine.
+        m.Rotate(Gr3D.eAxisDirections.Z, 45)
+        m.Rotate(Gr3D.eAxisDirections.Z, Math.Sqrt(0.5), Math.Sqrt(0.5))
         AssertAllAt(m, 0, -1, 1)
         ' A quarter turn (degrees, right hand) about the line y = 5, z = 0 along +X.
         m.Rotate(90, New Gr3D.sLine3D(Pt(0, 5, 0), Pt(1, 5, 0)))
