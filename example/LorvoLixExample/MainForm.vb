@@ -312,11 +312,13 @@ Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Most new entities have no pen or text colour of their own (empty colour, width 0): the host gives them one.
+    ''' Most new entities have no pen, selected pen or text colour of their own (empty colour, width 0): the host gives them one.
     ''' </summary>
     Private Sub AddToModel(ByVal inEnt As cGraphicObject)
         If inEnt.DrawProperties.LineColor.IsEmpty Then inEnt.DrawProperties = New sDrawProperties(Color.Black, 1)
         If inEnt.TextProperties.Color.IsEmpty Then inEnt.TextProperties = New sTextProperties(Color.Black, "Arial", 0)
+        Dim aEnt As cGraphicEntity = TryCast(inEnt, cGraphicEntity)
+        If aEnt IsNot Nothing AndAlso aEnt.SelectedDrawProps.LineColor.IsEmpty Then aEnt.SelectedDrawProps = New sDrawProperties(Color.Green, 1)
         myViewer.GraphicModel.GrObjects.Add(inEnt)
     End Sub
 

@@ -185,6 +185,7 @@ Partial Public Class cGraphicViewerGDI
                             myMouseTrack.Clear()
                             RaiseEvent DrawCancelled(Me, DrawMode)
                         Else
+                            myMouseTrack.Clear()
                             RaiseEvent DrawCancelled(Me, DrawMode)
                         End If
                         myContDrawActive = False

@@ -215,17 +215,22 @@ Public Class ViewerDrawTests
         Next
     End Sub
 
-    ''' <summary>Issue 24: Esc drops what was typed before it (a constraint letter, the Esc), so typed points are read.</summary>
+    ''' <summary>
+    ''' Issues 24 and 29: Esc drops what was typed before it (a constraint letter, the Esc) and a
+    ''' lone clicked point, so the typed points are read as a path of their own.
+    ''' </summary>
     <Fact>
     Public Sub TypedPointsAfterEscAreRead()
         NewViewer()
         myViewer.DrawMode = GrViewerModes.DrawArbPolyline
+        ClickAt(5, 5)
         TypeText("x" & ChrW(27))
         Key(Keys.Escape)
         TypeText("P20,30") : Key(Keys.Enter)
         TypeText("P40,10") : Key(Keys.Enter)
         Key(Keys.Enter)
         Assert.Equal(1, myPaths.Count)
+        Assert.Equal(2, myPaths(0).Count)
         AssertPoint(20, 30, myPaths(0)(1), 2)
         AssertPoint(40, 10, myPaths(0)(2), 2)
     End Sub
@@ -238,6 +243,35 @@ Public Class ViewerDrawTests
             aForm.Show()
             For Each aChar As Char In "sdvef"
                 Assert.False(aForm.PreProcessMessage(Message.Create(aForm.Handle, &H102, New IntPtr(AscW(aChar)), IntPtr.Zero)), aChar)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Issue 29: a polyline drawn in the example host and then selected still puts ink on its line.</summary>
+    <Fact>
+    Public Sub HostKeepsASelectedPolylineOnScreen()
+        StartupTests.StartApp()
+        Using aForm As New LorvoLixExample.MainForm()
+            aForm.Show()
+            Dim aFlags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            myViewer = CType(GetType(LorvoLixExample.MainForm).GetField("_myViewer", aFlags).GetValue(aForm), cGraphicViewerGDI)
+            myPic = CType(GetType(LorvoLixExample.MainForm).GetField("_myPic", aFlags).GetValue(aForm), PictureBox)
+            myViewer.DrawMode = GrViewerModes.DrawArbPolyline
+            ClickAt(1, 1) : ClickAt(3, 1) : ClickAt(3.5, -1.5)
+            Key(Keys.Escape)
+            myViewer.DrawMode = GrViewerModes.ObjectEdit
+            ClickAt(3.25, -0.25)
+            Assert.True(myViewer.GraphicModel.GrObjects(2).Selected)
+            ' Samples along the second leg, clear of the box's edges and handles.
+            For Each f As Double In {0.2, 0.35, 0.65, 0.8}
+                Dim x As Integer = CInt(myViewer.ProjectedToDeviceX(3 + 0.5 * f)), y As Integer = CInt(myViewer.ProjectedToDeviceY(1 - 2.5 * f))
+                Dim aInk As Boolean = False
+                For dx As Integer = -1 To 1
+                    For dy As Integer = -1 To 1
+                        aInk = aInk OrElse myViewer.DrawnImage.GetPixel(x + dx, y + dy).ToArgb <> Color.White.ToArgb
+                    Next
+                Next
+                Assert.True(aInk, f.ToString())
             Next
         End Using
     End Sub
