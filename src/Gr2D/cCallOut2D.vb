@@ -286,7 +286,8 @@ Namespace Gr2D
                 Dim myTx As System.Drawing.Drawing2D.Matrix = New System.Drawing.Drawing2D.Matrix()
                 myTx.Translate(CSng(dMyLine.Pt1.X), CSng(dMyLine.Pt1.Y))
                 myTx.Rotate(CSng(ang))
-                inPaper.Transform = myTx
+                Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+                inPaper.MultiplyTransform(myTx)
                 ' now draw the characteristic lines
                 lp = Me.DrawProps.GetPen()
                 inPaper.DrawLine(lp, 0, 0, CSng(lLen), 0)
@@ -308,7 +309,7 @@ Namespace Gr2D
                 End If
                 ' Arrow heads and text are placed from model points through the viewer, so the
                 ' rotation must be cleared before them.
-                inPaper.ResetTransform()
+                inPaper.Restore(iPaperState)
                 ' now apply the arrow heads
                 Dim lb As System.Drawing.Brush
                 Dim as1 As sArrowHead
@@ -348,10 +349,11 @@ Namespace Gr2D
                 Dim myTx As System.Drawing.Drawing2D.Matrix = New System.Drawing.Drawing2D.Matrix()
                 myTx.Translate(CSng(dMyLine.Pt1.X), CSng(dMyLine.Pt1.Y))
                 myTx.Rotate(CSng(ang))
-                inPaper.Transform = myTx
+                Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+                inPaper.MultiplyTransform(myTx)
                 lp = Me.DrawProps.GetPen()
                 inPaper.DrawLine(lp, 0, 0, CSng(len), 0)
-                inPaper.ResetTransform()
+                inPaper.Restore(iPaperState)
                 ' now draw the text
                 Call DrawTextWithLeader(inPaper, inViewer, myLine)
                 ' now apply the arrow heads

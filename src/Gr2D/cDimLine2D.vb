@@ -351,7 +351,8 @@ Namespace Gr2D
         ' to P1's device position.
         txMat.Translate(CSng(TransDimLine.Pt1.X), CSng(TransDimLine.Pt1.Y))
         txMat.Rotate(CSng(LineAngle))
-        inPaper.Transform = txMat
+        Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+        inPaper.MultiplyTransform(txMat)
 
         Pen = DrawProps.GetPen()
         For I = 1 To K
@@ -389,7 +390,7 @@ Namespace Gr2D
 
         ' Arrows take model points and an angle, so the rotated text frame has to be cleared
         ' first.
-        inPaper.ResetTransform()
+        inPaper.Restore(iPaperState)
 
         Brush = New SolidBrush(DrawProps.LineColor)
         ' When the arrows are outside, the direction flags are swapped so each head is reversed
@@ -411,7 +412,6 @@ Namespace Gr2D
           ArrowHead.Draw2D(inPaper, inViewer, Pt2, False, LineAngle, DrawProps.LineColor, Pen, Brush)
         End If
 
-        inPaper.ResetTransform()
         ' The pen, brush, font and matrix are created on every draw and released here.
         Pen.Dispose()
         Brush.Dispose()

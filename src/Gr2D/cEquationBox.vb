@@ -2351,9 +2351,9 @@ Namespace Gr2D
             Dim mMatrix As New Drawing2D.Matrix()
             mMatrix.Translate(startPoint.X, startPoint.Y)
             mMatrix.Rotate(-myRotateByHowMuch)
-            ' This replaces any transform already on the paper, and ResetTransform below clears it
-            ' rather than restoring it.
-            inPaper.Transform = mMatrix
+            ' This goes on top of the paper's own transform (a printer moves the page to its margin).
+            Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+            inPaper.MultiplyTransform(mMatrix)
 
             ' update ctrTxt for allcaps
             Dim ctrTxt As String = Me.Text
@@ -2422,8 +2422,8 @@ Namespace Gr2D
               .Height = inViewer.DeviceToProjectedH(measuredSz.Height)
             End With
 
-            ' reset the transformation of the paper object
-            inPaper.ResetTransform()
+            ' restore the paper's own transformation
+            inPaper.Restore(iPaperState)
             drawPen.Dispose()
             drawBrush.Dispose()
             drawFont.Dispose()

@@ -455,12 +455,12 @@ Partial Public Class cGraphicViewerGDI
       Dim m As Drawing2D.Matrix = New Drawing2D.Matrix
       m.Translate(CSng(lineX0), CSng(lineY0))
       m.Rotate(CSng(lineAng))
-      inPaper.Transform = m
+      Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+      inPaper.MultiplyTransform(m)
       p = inTProps.GetPen() : b = inTProps.GetBrush()
       Dim tp As PointF = New PointF(CSng(x), CSng(y))
       inPaper.DrawString(inText, f, b, tp)
-      inPaper.ResetTransform()
-      inPaper.ResetTransform()
+      inPaper.Restore(iPaperState)
       p.Dispose() : b.Dispose() : f.Dispose()
     End If
   End Sub

@@ -164,19 +164,21 @@ Namespace Gr2D
       Bubble2D.Translate(ptInDevice.X, ptInDevice.Y)
       Bubble2D.Rotate(CSng(-dx))
       Bubble2D.Translate(offset, 0)
-      inPaper.Transform = Bubble2D
+      Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+      inPaper.MultiplyTransform(Bubble2D)
       inPaper.DrawEllipse(myPen, locX, locY, Radius, Radius)
 
-      ' ResetTransform clears only the Graphics. Bubble2D keeps its translate and rotate, so the
+      ' Restore clears only the Graphics. Bubble2D keeps its translate and rotate, so the
       ' text rotation is added on top and the text stays centred on the bubble.
-      inPaper.ResetTransform()
+      inPaper.Restore(iPaperState)
       Bubble2D.Rotate(CSng(-90.0 * Flip))
-      inPaper.Transform = Bubble2D
+      iPaperState = inPaper.Save()
+      inPaper.MultiplyTransform(Bubble2D)
       locX = -stringSize.Width / 2
       locY = -stringSize.Height / 2
       inPaper.DrawString(CapText, myFont, MyBrush, locX, locY)
 
-      inPaper.ResetTransform()
+      inPaper.Restore(iPaperState)
 
       ' These objects are disposed here, so GetPen and GetFont must hand back instances that
       ' nothing else keeps using.

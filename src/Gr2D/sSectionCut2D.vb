@@ -139,13 +139,13 @@ Namespace Gr2D
                     strDisp = strDisp.ToUpper
                 End If
 
-                ' Setting Transform replaces any transform already on the Graphics rather than
-                ' composing with it. ResetTransform at the end leaves identity, not the earlier
-                ' transform.
+                ' The frame goes on top of the paper's own transform (a printer moves the page to
+                ' its margin), and Restore at the end brings that transform back.
                 tform = New System.Drawing.Drawing2D.Matrix()
                 tform.Translate(dev_L1.Pt1.X, dev_L1.Pt1.Y)
                 tform.Rotate(ang)
-                inPaper.Transform = tform
+                Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+                inPaper.MultiplyTransform(tform)
 
                 Dim ic As Integer
                 ' An empty MembTag selects mark set 0. A non-numeric MembTag makes CInt throw
@@ -260,12 +260,12 @@ Namespace Gr2D
 
                 End Select
 
-                ' Disposed only on this path. Reset so later entities drawn on the same Graphics
+                ' Disposed only on this path. Restored so later entities drawn on the same Graphics
                 ' are not rotated into this frame.
                 hFont.Dispose()
                 hPen.Dispose()
                 hBrush.Dispose()
-                inPaper.ResetTransform()
+                inPaper.Restore(iPaperState)
             End If 'visible
 
             '***********************************************************************

@@ -70,7 +70,8 @@ Namespace Gr2D
             Dim fMatrix As New Drawing2D.Matrix
             fMatrix.Translate(CLine1.Pt1.X, CLine1.Pt1.Y)
             fMatrix.Rotate(l)
-            inPaper.Transform = fMatrix
+            Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+            inPaper.MultiplyTransform(fMatrix)
             ' The rotation turns the local x axis along the line from Pt1, and negative local y is
             ' the side the ticks and marks are drawn on.
             Dim Shape As Integer
@@ -123,7 +124,7 @@ Namespace Gr2D
             TxtFont.Dispose()
             Pen.Dispose()
             TxtBrush.Dispose()
-            inPaper.ResetTransform()
+            inPaper.Restore(iPaperState)
 
         End Function
         Private Function DrawLevelSymbol(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
@@ -145,7 +146,8 @@ Namespace Gr2D
                 Dim fMatrix As New Drawing2D.Matrix
                 fMatrix.Translate(CLine1.Pt1.X, CLine1.Pt1.Y)
                 fMatrix.Rotate(Angle)
-                inPaper.Transform = fMatrix
+                Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+                inPaper.MultiplyTransform(fMatrix)
                 ' The circle diameter is twice the arrow size. For arrow size 8: Di 16, Rad 8,
                 ' bounding square from (-8,-8).
                 Dim Di As Single = CSng(BaseOffset * 2)
@@ -157,7 +159,7 @@ Namespace Gr2D
                 inPaper.DrawEllipse(Pen, -Rad, -Rad, Di, Di)
                 Pen.Dispose()
                 TxtBrush.Dispose()
-                inPaper.ResetTransform()
+                inPaper.Restore(iPaperState)
             End With
         End Function
 
@@ -180,7 +182,8 @@ Namespace Gr2D
             Dim fMatrix As New Drawing2D.Matrix
             fMatrix.Translate(CLine1.Pt1.X, CLine1.Pt1.Y)
             fMatrix.Rotate(Angle)
-            inPaper.Transform = fMatrix
+            Dim iPaperState As System.Drawing.Drawing2D.GraphicsState = inPaper.Save()
+            inPaper.MultiplyTransform(fMatrix)
             Dim Di As Single = CSng(BaseOffset * 2)
             Dim Rad As Single = CSng(0.5 * Di)
             inPaper.DrawEllipse(Pen, -Rad, -Rad, Di, Di)
@@ -198,7 +201,7 @@ Namespace Gr2D
             aFont.Dispose()
             Pen.Dispose()
             TxtBrush.Dispose()
-            inPaper.ResetTransform()
+            inPaper.Restore(iPaperState)
             Return True
         End Function
 

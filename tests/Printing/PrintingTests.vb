@@ -88,6 +88,38 @@ Public Class PrintingTests
         Assert.True(IsBlue(aPages(0).Image, 5, aMidY) And IsBlue(aPages(0).Image, aPage.PaperSize.Width - 5, aMidY))
     End Sub
 
+    ''' <summary>Issue 27: a dimension line and a grid plan drawn first leave the printer's margin for what follows.</summary>
+    <Fact>
+    Public Sub WhatPrintsAfterADimensionLineAndAGridPlanStaysInTheMargins()
+        StartupTests.StartApp()
+        Dim aModel As New cGraphicModel()
+        Dim aDim As New cGrEntDimLine(New sPoint2D(0, 6), New sPoint2D(20, 6), New sPoint2D(0, 7), "20")
+        aDim.DrawProperties = New sDrawProperties(Color.Black, 1)
+        aDim.TextProperties = New sTextProperties(Color.Black, "Arial", 0)
+        aModel.GrObjects.Add(aDim, "")
+        Dim aPlan As New cGrGridSystemPlan()
+        aPlan.GenerateOrtho(3, 2, 10, 7)
+        aModel.GrObjects.Add(aPlan, "")
+        Dim aRect As New cGrEntRectangle(10, 2, 20, 4)
+        aRect.DrawProperties = New sDrawProperties(Color.Black, 2, Color.Blue, True, True)
+        aModel.GrObjects.Add(aRect, "")
+        Dim aPrinter As New cGraphicsPrinter(PreviewDoc())
+        aPrinter.GraphicModel = aModel
+        aPrinter.ViewSettings = New cViewSettings("Print")
+        Assert.Equal(FunctionResponse.OK, aPrinter.Print())
+        Dim aImage As Bitmap = CType(PreviewPages(aPrinter.PrintDoc)(0).Image, Bitmap)
+        Dim aBox As Rectangle = Rectangle.Empty
+        For x As Integer = 0 To aImage.Width - 1
+            For y As Integer = 0 To aImage.Height - 1
+                If IsBlue(aImage, x, y) Then aBox = If(aBox.IsEmpty, New Rectangle(x, y, 1, 1), Rectangle.Union(aBox, New Rectangle(x, y, 1, 1)))
+            Next
+        Next
+        Dim aPage As PageSettings = aPrinter.PrintDoc.DefaultPageSettings
+        Assert.False(aBox.IsEmpty)
+        Assert.InRange(aBox.Left, aPage.Margins.Left, aPage.PaperSize.Width - aPage.Margins.Right)
+        Assert.InRange(aBox.Top, aPage.Margins.Top, aPage.PaperSize.Height - aPage.Margins.Bottom)
+    End Sub
+
     <Fact>
     Public Sub PrintReportNumbersPagesNofM()
         StartupTests.StartApp()
