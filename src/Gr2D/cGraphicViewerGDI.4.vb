@@ -180,14 +180,9 @@ Partial Public Class cGraphicViewerGDI
                         ' With more than one point, listeners get the finished path through
                         ' DrawEnded before the track is cleared and the cancel is raised. A path
                         ' of a single point is discarded.
-                        If J > 1 Then
-                            RaiseEvent DrawEnded(Me, myMouseTrack)
-                            myMouseTrack.Clear()
-                            RaiseEvent DrawCancelled(Me, DrawMode)
-                        Else
-                            myMouseTrack.Clear()
-                            RaiseEvent DrawCancelled(Me, DrawMode)
-                        End If
+                        If J > 1 Then RaiseEvent DrawEnded(Me, myMouseTrack)
+                        myMouseTrack.Clear()
+                        RaiseEvent DrawCancelled(Me, DrawMode)
                         myContDrawActive = False
 
                     Case BasicDrawModes.DrawInactive

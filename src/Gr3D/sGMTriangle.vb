@@ -289,19 +289,15 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inAngle As Double) Implements iGeomEntity3D.Rotate
-            Pt1.Rotate(inAxis, inAngle)
-            Pt2.Rotate(inAxis, inAngle)
-            Pt3.Rotate(inAxis, inAngle)
-            ' The normals turn with the vertices so they stay perpendicular to the face.
-            N1.Rotate(inAxis, inAngle)
-            N2.Rotate(inAxis, inAngle)
-            N3.Rotate(inAxis, inAngle)
+            Dim loRad As Double = Common.xApp.DegToRad(inAngle)
+            Rotate(inAxis, Math.Cos(loRad), Math.Sin(loRad))
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inCX As Double, ByVal inCY As Double) Implements iGeomEntity3D.Rotate
             Pt1.Rotate(inAxis, inCX, inCY)
             Pt2.Rotate(inAxis, inCX, inCY)
             Pt3.Rotate(inAxis, inCX, inCY)
+            ' The normals turn with the vertices so they stay perpendicular to the face.
             N1.Rotate(inAxis, inCX, inCY)
             N2.Rotate(inAxis, inCX, inCY)
             N3.Rotate(inAxis, inCX, inCY)

@@ -259,12 +259,8 @@ Namespace Gr3D
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inAngle As Double) Implements iGeomEntity3D.Rotate
-            If Points IsNot Nothing Then
-                For i As Integer = 1 To Points.GetUpperBound(0)
-                    Me.Points(i).Rotate(inAxis, inAngle)
-                    Me.Normals(i).Rotate(inAxis, inAngle)
-                Next
-            End If
+            Dim loRad As Double = Common.xApp.DegToRad(inAngle)
+            Rotate(inAxis, Math.Cos(loRad), Math.Sin(loRad))
         End Sub
 
         Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inCX As Double, ByVal inCY As Double) Implements iGeomEntity3D.Rotate
