@@ -107,13 +107,7 @@ Public Class PrintingTests
         aPrinter.GraphicModel = aModel
         aPrinter.ViewSettings = New cViewSettings("Print")
         Assert.Equal(FunctionResponse.OK, aPrinter.Print())
-        Dim aImage As Bitmap = CType(PreviewPages(aPrinter.PrintDoc)(0).Image, Bitmap)
-        Dim aBox As Rectangle = Rectangle.Empty
-        For x As Integer = 0 To aImage.Width - 1
-            For y As Integer = 0 To aImage.Height - 1
-                If IsBlue(aImage, x, y) Then aBox = If(aBox.IsEmpty, New Rectangle(x, y, 1, 1), Rectangle.Union(aBox, New Rectangle(x, y, 1, 1)))
-            Next
-        Next
+        Dim aBox As Rectangle = Extent(CType(PreviewPages(aPrinter.PrintDoc)(0).Image, Bitmap), Function(c) c.ToArgb = Color.Blue.ToArgb)
         Dim aPage As PageSettings = aPrinter.PrintDoc.DefaultPageSettings
         Assert.False(aBox.IsEmpty)
         Assert.InRange(aBox.Left, aPage.Margins.Left, aPage.PaperSize.Width - aPage.Margins.Right)

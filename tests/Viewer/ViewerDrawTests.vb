@@ -263,15 +263,10 @@ Public Class ViewerDrawTests
             ClickAt(3.25, -0.25)
             Assert.True(myViewer.GraphicModel.GrObjects(2).Selected)
             ' Samples along the second leg, clear of the box's edges and handles.
+            Dim aImage As Bitmap = myViewer.DrawnImage
             For Each f As Double In {0.2, 0.35, 0.65, 0.8}
-                Dim x As Integer = CInt(myViewer.ProjectedToDeviceX(3 + 0.5 * f)), y As Integer = CInt(myViewer.ProjectedToDeviceY(1 - 2.5 * f))
-                Dim aInk As Boolean = False
-                For dx As Integer = -1 To 1
-                    For dy As Integer = -1 To 1
-                        aInk = aInk OrElse myViewer.DrawnImage.GetPixel(x + dx, y + dy).ToArgb <> Color.White.ToArgb
-                    Next
-                Next
-                Assert.True(aInk, f.ToString())
+                Dim aAt As New Rectangle(CInt(myViewer.ProjectedToDeviceX(3 + 0.5 * f)) - 1, CInt(myViewer.ProjectedToDeviceY(1 - 2.5 * f)) - 1, 3, 3)
+                Assert.True(CountInk(aImage.Clone(aAt, aImage.PixelFormat)) > 0, f.ToString())
             Next
         End Using
     End Sub

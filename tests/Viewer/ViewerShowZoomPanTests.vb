@@ -20,24 +20,6 @@ Public Class ViewerShowZoomPanTests
         Return myViewer
     End Function
 
-    ''' <summary>The box around the pixels that are mostly the given colour (Empty if none).</summary>
-    Private Shared Function Extent(inBM As Bitmap, inColor As Color) As Rectangle
-        Return Extent(inBM, Function(c) Math.Abs(CInt(c.R) - inColor.R) < 100 And Math.Abs(CInt(c.G) - inColor.G) < 100 And Math.Abs(CInt(c.B) - inColor.B) < 100)
-    End Function
-
-    Private Shared Function Extent(inBM As Bitmap, inIs As Func(Of Color, Boolean)) As Rectangle
-        Dim x1 As Integer = Integer.MaxValue, y1 As Integer = Integer.MaxValue, x2 As Integer = -1, y2 As Integer = -1
-        For x As Integer = 0 To inBM.Width - 1
-            For y As Integer = 0 To inBM.Height - 1
-                If inIs(inBM.GetPixel(x, y)) Then
-                    x1 = Math.Min(x1, x) : y1 = Math.Min(y1, y) : x2 = Math.Max(x2, x) : y2 = Math.Max(y2, y)
-                End If
-            Next
-        Next
-        If x2 < 0 Then Return Rectangle.Empty
-        Return Rectangle.FromLTRB(x1, y1, x2 + 1, y2 + 1)
-    End Function
-
     ''' <summary>Grid lines are grey, darker than the white paper and the grey control colour.</summary>
     Private Shared Function IsGrid(c As Color) As Boolean
         Return c.R = c.G And c.G = c.B And c.R < 230
