@@ -229,6 +229,9 @@ Public Structure sSubParameterInTextSet
             .Write("Name", Name)
             .Write("myCount", myCount)
             .Write("myIncrement", myIncrement)
+            If (Items Is Nothing) Then
+                ReDim Items(myCount + myIncrement)
+            End If
             .Write("ItemsCount", Items.Length)
             ' Every slot is written, including the unused slot 0 and any spare capacity beyond
             ' myCount, and ReadSelf depends on that count.
