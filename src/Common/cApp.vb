@@ -118,7 +118,7 @@ Partial Public Class cApp
                 Call MyBase.ReadSelf(stream)
                 .Read("DatabaseUnitName", lDatabaseUnitName)
                 .Read("PresentUnitName", lUnits)
-                .Read("DesignCodeName", lDesignCodeName)
+                .Read("DesignCodeUnitName", lDesignCodeName)
 
 
                 Dim lReadInUnits As cUnits
