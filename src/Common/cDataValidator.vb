@@ -19,6 +19,8 @@ Public Class cDataValidator
 
     Private myTextBox As TextBox
 
+    Private myFont As Font
+
     ''' <summary>
     ''' Every control starts hidden. InitializeDisplay makes only the applicable ones visible.
     ''' </summary>
@@ -104,9 +106,20 @@ Public Class cDataValidator
         myTextBox = inTb
         myPrevVal = inPrevVal
         myDefVal = inDefVal
+        myLblPrevious.Visible = False
+        myLblDefault.Visible = False
+        myLblList.Visible = False
+        myCmbList.Visible = False
 
         ' The same font is applied to every option label.
         Dim boldFont As New Font(inTb.Font, FontStyle.Regular)
+        Dim oldFont As Font = myFont
+        myFont = boldFont
+        myLblPrevious.Font = boldFont
+        myLblDefault.Font = boldFont
+        myLblList.Font = boldFont
+        myLblCancel.Font = boldFont
+        If Not oldFont Is Nothing Then oldFont.Dispose()
         myTextBox.BackColor = System.Drawing.Color.LightSalmon
         With myLblMessage
             .Text = inMsg
