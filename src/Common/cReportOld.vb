@@ -67,8 +67,10 @@ Public Class cReportOld
         If myPageIndex < myPages.Count() - 1 Then
             myPageIndex += 1
             Return myPages(myPageIndex)
-        Else
+        ElseIf myPageIndex >= 0 And myPageIndex < myPages.Count Then
             Return myPages(myPageIndex)
+        Else
+            Return Nothing
         End If
     End Function
 
@@ -80,8 +82,10 @@ Public Class cReportOld
         If myPageIndex > 0 Then
             myPageIndex -= 1
             Return myPages(myPageIndex)
-        Else
+        ElseIf myPageIndex >= 0 And myPageIndex < myPages.Count Then
             Return myPages(myPageIndex)
+        Else
+            Return Nothing
         End If
     End Function
 
