@@ -85,7 +85,7 @@ Namespace Common
         ''' line ends in a comma, which ReadFromFile counts as one more column.
         ''' </summary>
         Public Sub WriteSheet(ByVal inFile As String)
-            Dim Printstream As New IO.StreamWriter(inFile)
+            Using Printstream As New IO.StreamWriter(inFile)
             For row_idx As Integer = 1 To NRows
                 Dim line As String = ""
                 For col_idx As Integer = 1 To NCols
@@ -93,7 +93,7 @@ Namespace Common
                 Next
                 Printstream.WriteLine(line)
             Next
-            Printstream.Close()
+            End Using
         End Sub
 
     End Class
