@@ -295,11 +295,11 @@ Namespace DX
                             NumberTriangles = NumberTriangles + 1
                             ' Vertex i2 forms a quad with vertex i2 of the next ring, split into
                             ' two triangles, and i2 + 1 wraps to 1 past ccc. Example: I = 1, i2 =
-                            ' 12 gives (24, 1, 12) and (1, 13, 24) in column order 1, 2, 3.
-                            Connectivity(NumberTriangles, 3) = i2 + (I - 1) * ccc
+                            ' 12 gives (12, 1, 24) and (1, 13, 24) in column order 1, 2, 3.
+                            Connectivity(NumberTriangles, 1) = i2 + (I - 1) * ccc
                             Connectivity(NumberTriangles, 2) = i2 + 1 + (I - 1) * ccc
                             If i2 + 1 > ccc Then Connectivity(NumberTriangles, 2) = 1 + (I - 1) * ccc
-                            Connectivity(NumberTriangles, 1) = i2 + I * ccc
+                            Connectivity(NumberTriangles, 3) = i2 + I * ccc
                             NumberTriangles = NumberTriangles + 1
                             Connectivity(NumberTriangles, 3) = i2 + I * ccc
                             Connectivity(NumberTriangles, 2) = i2 + 1 + I * ccc
@@ -418,6 +418,7 @@ Namespace DX
                 Else
                     v2 = New Vector3(0, 0, 1)
                 End If
+                If Vector3.Dot(v2, Inplane) < 0 Then v2 = -v2
 
                 Dim v3 As Vector3 = Vector3.Cross(v1, v2)
                 Dim L2 As Double = v3.Length()
