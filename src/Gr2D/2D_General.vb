@@ -159,7 +159,7 @@ Namespace Gr2D
     ''' </summary>
     Protected Overrides Sub ReadSelf(stream As ZENLELIX.ZENLELIXCommon.IStreamRead)
       If stream Is Nothing Then Throw New ZENLELIX.ZENLELIXCommon.cException(ZENLELIX.ZENLELIXCommon.cException.eType.NullStream)
-      ' Every exception, including the version check, is swallowed here. After a failed read,
+      ' Every exception, including the version check, is passed on to the caller. After a failed read,
       ' fields read so far hold the new values, the rest keep their old ones, and ReadEnd is not
       ' reached.
       Try
@@ -188,6 +188,7 @@ Namespace Gr2D
           .ReadEnd()
         End With
       Catch ex As Exception
+        Throw
       End Try
     End Sub
     Protected Overrides Sub WriteSelf(stream As ZENLELIX.ZENLELIXCommon.IStreamWrite)
@@ -342,7 +343,7 @@ Namespace Gr2D
         Call GetGridComponents(W1, W2, myDivX, myNDivX, nXPosS, nXPosB, nXNegS, nXNegB) 'vertical lines
         Call GetGridComponents(H1, H2, myDivY, myNDivY, nYPosS, nYPosB, nYNegS, nYNegB) '' horizontal lines
 
-        Dim myPen As System.Drawing.Pen = New Drawing.Pen(Color.Gray, 0.5)
+        Using myPen As System.Drawing.Pen = New Drawing.Pen(Color.Gray, 0.5)
         Dim Length As Double
 
         'Sub
@@ -351,8 +352,8 @@ Namespace Gr2D
           If nHDsub > 1 Then
             Length = myY22 - myY11
             ' Length runs from |myY11| up past the last major line. With myY11=-2, nYPosB=3,
-            ' myDivY=1, nHDsub=5 it is 2+15=17.
-            Length = Math.Abs(myY11) + nYPosB * myDivY * nHDsub
+            ' myDivY=1, nVDSub=5 it is 2+15=17.
+            Length = Math.Abs(myY11) + nYPosB * myDivY * nVDSub
 
             A_Pts2D = GridLine2DCords(W1, H1, "Y", nXPosS + nXNegS, myDivX, Length)
             A_PtsFLines = ConvertPoints2DToDevicePoints(A_Pts2D, inViewer)
@@ -363,7 +364,7 @@ Namespace Gr2D
         If nYPosS + nYNegS < myMaxNDivX Then
           myPen.Color = myClrX2
           If nVDSub > 1 Then
-            Length = Math.Abs(myX11) + nXPosB * myDivX * nVDSub
+            Length = Math.Abs(myX11) + nXPosB * myDivX * nHDsub
 
             A_Pts2D = GridLine2DCords(W1, H1, "X", nYPosS + nYNegS, myDivY, Length)
             A_PtsFLines = ConvertPoints2DToDevicePoints(A_Pts2D, inViewer)
@@ -379,7 +380,7 @@ Namespace Gr2D
         divSmaj = myDivX * nHDsub
         Dim X1 As Double = -nXNegB * divSmaj
         Length = myY22 - myY11
-        Length = Math.Abs(myY11) + nYPosB * myDivY * nHDsub
+        Length = Math.Abs(myY11) + nYPosB * myDivY * nVDSub
         A_Pts2D = GridLine2DCords(X1, H1, "Y", nXNegB + nXPosB, divSmaj, Length)
         A_PtsFLines = ConvertPoints2DToDevicePoints(A_Pts2D, inViewer)
         inPaper.DrawLines(myPen, A_PtsFLines)
@@ -388,7 +389,7 @@ Namespace Gr2D
         Dim Y1 As Double
         divSmaj = myDivY * nVDSub
         Y1 = -nYNegB * divSmaj
-        Length = Math.Abs(myX11) + nXPosB * myDivX * nVDSub
+        Length = Math.Abs(myX11) + nXPosB * myDivX * nHDsub
         A_Pts2D = GridLine2DCords(W1, Y1, "X", nYNegB + nYPosB, divSmaj, Length)
         A_PtsFLines = ConvertPoints2DToDevicePoints(A_Pts2D, inViewer)
         inPaper.DrawLines(myPen, A_PtsFLines)
@@ -405,6 +406,7 @@ Namespace Gr2D
         Y1 = inViewer.ProjectedToDeviceY(0.0)
         inPaper.DrawLine(myPen, CSng(X2), CSng(H1), CSng(X2), CSng(H2))
         inPaper.DrawLine(myPen, CSng(W1), CSng(Y1), CSng(W2), CSng(Y1))
+        End Using
 
       Catch ex As Exception
         ' In release builds the exception is dropped silently and whatever was drawn so far stays.
