@@ -235,6 +235,7 @@ Namespace Gr2D
                     .ReadEnd()
                 End With
             Catch ex As Exception
+                Throw
             End Try
         End Sub
         Protected Overrides Sub WriteSelf(ByVal stream As ZENLELIXCommon.IStreamWrite)
