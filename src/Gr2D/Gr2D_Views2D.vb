@@ -88,7 +88,7 @@ Namespace Gr2D
             myView.ComputeBounds()
 
             'move the view to the 0,0 origin
-            myView.Move(-myView.Bounds.MinX, -myView.Bounds.MinY)
+            Move(-myView.Bounds.MinX, -myView.Bounds.MinY, 0.0#)
             myView.ComputeBounds()
 
             Dim H As Double = myView.Bounds.Height
@@ -191,7 +191,7 @@ Namespace Gr2D
         Public Function UpdateCaption(inCap As String) As FunctionResponse
 
             Dim CP As String = myView.Caption.MainText
-            myView.Caption.MainText = myView.Caption.MainText.Replace(CP, inCap)
+            myView.Caption.MainText = inCap
 
         End Function
 
@@ -966,6 +966,7 @@ Namespace Gr2D
 
             Dim NewObj As New cGrView2D
             If inKey = "" Then inKey = NewObj.IDName
+            NewObj.IDName = inKey
 
             NewObj.Caption = inViewType
 
