@@ -61,7 +61,7 @@ Public Structure sCellView2D
                            ByVal inPaper As Graphics, _
                              ByVal inViewer As cGraphicViewerGDI, _
                           Optional ByVal KeepAspectRatio As Boolean = True) As Boolean
-        Dim Ima As Drawing.Image
+        Dim Ima As Drawing.Image = Nothing
         Dim dxim As Single, dyim As Single
         Dim wim As Double, him As Double
         Dim xim As Single, yim As Single, wscrim As Single, hscrim As Single
@@ -81,6 +81,7 @@ Public Structure sCellView2D
             ' The smaller ratio is used for both sides, so the whole picture fits and is centred
             ' along the other axis. For a 200x100 device rectangle and a 100x100 image, the ratio
             ' is 1 and dxim is 50.
+            dyim = hscrim
             If KeepAspectRatio Then 'get offset on x and y
                 rratiox = wscrim / wim
                 rratioy = hscrim / him
@@ -96,8 +97,8 @@ Public Structure sCellView2D
                 hscrim = him * ratio
             End If
 
-            ' Without KeepAspectRatio both offsets stay zero and the picture is stretched to the
-            ' full device size.
+            ' Without KeepAspectRatio dxim stays zero, dyim is the full device height and the
+            ' picture is stretched to the full device size.
             xim += dxim
             yim -= dyim
 
@@ -106,6 +107,8 @@ Public Structure sCellView2D
 
         Catch Excep As Exception
 
+        Finally
+            If Ima IsNot Nothing Then Ima.Dispose()
         End Try
 
     End Function
