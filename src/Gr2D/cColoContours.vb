@@ -561,8 +561,8 @@ Public Class cColoContours
       Next
       ' End corners are rounded to whole levels, e.g. 3.2 to 3, so they pair with level points by
       ' index.
-      inLine12(1).W = Math.Round(inLine12(1).W, 0)
-      inLine12(n).W = Math.Round(inLine12(n).W, 0)
+      inLine12(1).W = Math.Round(inLine12(1).W, 0, System.MidpointRounding.AwayFromZero)
+      inLine12(n).W = Math.Round(inLine12(n).W, 0, System.MidpointRounding.AwayFromZero)
 
     End If
   End Sub
