@@ -239,8 +239,8 @@ Namespace Gr2D
             GetMinVal = mMinVal
         End Function
         Public Function GetValueIncrement() As Double
-            ' Divides by Count - 1, so 23 colours over 0 to 22 give 1.
-            GetValueIncrement = (mMaxVal - mMinVal) / (Me.Count() - 1)
+            ' Divides by Count, matching SetScaleRange, so 23 colours over 0 to 23 give 1.
+            GetValueIncrement = (mMaxVal - mMinVal) / Me.Count()
         End Function
     End Class 'cColorScaleSet
 
