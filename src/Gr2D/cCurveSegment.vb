@@ -584,15 +584,15 @@ Public Class cCurveSegment
 
                             ' Point two is special in that we want an extra added point.
                             ' So we will base it on the second , third and fourth points
-                        Case -(CurveIndex = InTotalPoints - 1)
+                        Case InTotalPoints - 1
                             Xone = InX(CurveIndex - 1)
                             Yone = InY(CurveIndex - 1)
-                            Xtwo = InX(CurveIndex - 2)
-                            Ytwo = InY(CurveIndex - 2)
-                            Xthree = InX(CurveIndex)
-                            Ythree = InY(CurveIndex)
-                            Xfour = InX(CurveIndex)
-                            Yfour = InY(CurveIndex)
+                            Xtwo = InX(CurveIndex)
+                            Ytwo = InY(CurveIndex)
+                            Xthree = InX(CurveIndex + 1)
+                            Ythree = InY(CurveIndex + 1)
+                            Xfour = InX(CurveIndex + 1)
+                            Yfour = InY(CurveIndex + 1)
 
                             'point two == TotalPoints -1
                         Case -(CurveIndex = InTotalPoints - 2)
@@ -895,7 +895,7 @@ Public Class cCurveSegment
                 .ReadEnd()
             End With
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     Friend Sub WriteSelf(stream As ZENLELIX.ZENLELIXCommon.IStreamWrite) Implements ZENLELIX.ZENLELIXCommon.IFileIO.WriteSelf
