@@ -124,6 +124,7 @@ Namespace Gr2D
               lCount += 10
               ReDim Preserve Me.Items(lCount)
             End If
+            Me.Items(i) = New cCurveSegment
             Me.Items(i).ReadFromXML(inFile, inFile.TagTextEnd)
           Case (inEndTag)
             ' Trims to the last index read, so Count() equals the number of CurveSegment tags
@@ -160,11 +161,12 @@ Namespace Gr2D
 
           .Read("XMLTag", Me.XMLTag)
           .Read("ItemsCount", lItemsCount)
-          ' The array length becomes the ItemsCount read from the stream, and the loop fills
-          ' indices 0 to ItemsCount - 1.
+          ' The array upper bound becomes the ItemsCount read from the stream, and the loop fills
+          ' indices 1 to ItemsCount.
           ReDim Items(lItemsCount)
 
-          For i = 0 To lItemsCount - 1
+          For i = 1 To lItemsCount
+            Me.Items(i) = New cCurveSegment
             Me.Items(i).ReadSelf(stream)
           Next
         Else
@@ -186,11 +188,10 @@ Namespace Gr2D
         .WriteStart(Me.GetType.ToString)
         .Write("ClassVersion", 1)                              'initial version
         .Write("XMLTag", XMLTag)
-        .Write("ItemsCount", Items.Length)
+        .Write("ItemsCount", Count())
 
-        ' Writes every array slot, slot 0 included, so ItemsCount is Items.Length, one more than
-        ' Count().
-        For i = 0 To Me.Items.Length - 1
+        ' Writes the used slots from index 1, so ItemsCount is Count().
+        For i = 1 To Count()
           Me.Items(i).WriteSelf(stream)
         Next
         .WriteEnd()
