@@ -374,8 +374,8 @@ Namespace Gr2D
         ' and then into model coordinates, for DrawnRect.
         NewCenter = New sPoint2D
         With NewCenter
-          .X = TxtPos.X + SapTextSize.Width / 2
-          .Y = TxtPos.Y + SapTextSize.Height / 2
+          .X = TxtPos.X + tDevCapRect.Width / 2
+          .Y = TxtPos.Y + tDevCapRect.Height / 2
           .Rotate(-LineAngle)
           .Move(TransDimLine.Pt1.X, TransDimLine.Pt1.Y)
           .X = inViewer.DeviceToProjectedX(.X)
@@ -384,8 +384,8 @@ Namespace Gr2D
         With DrawnRect
           .X1 = NewCenter.X
           .Y1 = NewCenter.Y
-          .Width = inViewer.DeviceToProjectedW(SapTextSize.Width)
-          .Height = inViewer.DeviceToProjectedH(SapTextSize.Height)
+          .Width = inViewer.DeviceToProjectedW(tDevCapRect.Width)
+          .Height = inViewer.DeviceToProjectedH(tDevCapRect.Height)
         End With
 
         ' Arrows take model points and an angle, so the rotated text frame has to be cleared
