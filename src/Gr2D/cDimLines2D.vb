@@ -216,8 +216,9 @@ Namespace Gr2D
             Set(ByVal value As cDimLine2D)
                 If Index > 0 And Index <= Count() Then
                     DimLines(Index) = value
-                ElseIf Index >= 0 Then
+                ElseIf Index > Count() Then
                     ReDim Preserve DimLines(Index)
+                    DimLines(Index) = value
                 End If
             End Set
         End Property
