@@ -596,6 +596,7 @@ Namespace Gr2D
               If bNumber Then
                 mList.Add(bString)
                 bNumber = False
+                bMultiLetters = False
               ElseIf bMultiLetters Then
                 mList.Add(bString)
                 bMultiLetters = False
@@ -954,7 +955,9 @@ Namespace Gr2D
           ' This sizeF normalizes everything based off of units inside the viewer.
           Dim mySz As New Size(Int32.MaxValue, Int32.MaxValue)
           Dim mySzF As SizeF
-          mySzF = inPaper.MeasureString(inText, GetFont(inPaper, inViewer, inTextProperty, inText))
+          Using myFont As Font = GetFont(inPaper, inViewer, inTextProperty, inText)
+            mySzF = inPaper.MeasureString(inText, myFont)
+          End Using
           ' Sizes are converted from device to projected units and made positive, so the layout
           ' works in drawing units. Narrow glyphs are then trimmed: brackets and "+"/"-" to 70%,
           ' "⁄" to 68%, other single characters to 90% and two-character text to 95%. Numbers and
@@ -989,10 +992,11 @@ Namespace Gr2D
 
       ' Membuat font yang telah disesuaikan dengan konfigurasi text property
       Protected Function GetFont(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI, inTextProperty As sTextProperties, inText As String) As Font
+        Dim myFont As Font = Nothing
         Try
 
           ' Initialize Font to be modified based off of config of Font Property
-          Dim myFont As Font = inTextProperty.GetFont
+          myFont = inTextProperty.GetFont
           Dim myisMath As Boolean = False
 
           If IsNumeric(inText) Then
@@ -1019,13 +1023,17 @@ Namespace Gr2D
 
         Catch ex As Exception
           Return New Font("Arial", 12)
+        Finally
+          If myFont IsNot Nothing Then myFont.Dispose()
         End Try
       End Function
 
       ' untuk Draw.String
       Protected Sub DrawString(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI, inText As String, inTextProperty As sTextProperties, inPoint As Point2S)
         Dim myPtF As New PointF(inViewer.ProjectedToDeviceW(inPoint.X), inViewer.ProjectedToDeviceH(inPoint.Y))
-        inPaper.DrawString(inText, GetFont(inPaper, inViewer, inTextProperty, inText), inTextProperty.GetBrush, myPtF)
+        Using myFont As Font = GetFont(inPaper, inViewer, inTextProperty, inText), myBrush As Brush = inTextProperty.GetBrush
+          inPaper.DrawString(inText, myFont, myBrush, myPtF)
+        End Using
       End Sub
 
       Protected Function DrawAndMeasureString(inPaper As System.Drawing.Graphics, inViewer As cGraphicViewerGDI, inText As String, inTextProperty As sTextProperties, inPoint As sPoint2D) As SizeF
@@ -1438,7 +1446,7 @@ Namespace Gr2D
         Next
 
         pEquations(dStart).ParenthesisHeight = intParenthesisHeight
-        pEquations(i).ParenthesisHeight = intParenthesisHeight
+        If i < pEquations.Count Then pEquations(i).ParenthesisHeight = intParenthesisHeight
 
       End Sub
 
@@ -2045,14 +2053,18 @@ Namespace Gr2D
 
           ' The bar runs the full width at Location.Y plus mAHeight, with a pen 0.005 drawing
           ' units wide.
-          inPaper.DrawLine(New System.Drawing.Pen(System.Drawing.Brushes.Black, inViewer.ProjectedToDeviceW(0.005)), TopPointF, BottomPointF)
+          Using barPen As New System.Drawing.Pen(System.Drawing.Brushes.Black, inViewer.ProjectedToDeviceW(0.005))
+            inPaper.DrawLine(barPen, TopPointF, BottomPointF)
+          End Using
 
         Else
           Dim myY As Double = inViewer.ProjectedToDeviceH(Location.Y + mAHeight)
           Dim TopPointF As PointF = New PointF(inViewer.ProjectedToDeviceW(Location.X), myY)
           Dim BottomPointF As PointF = New PointF(inViewer.ProjectedToDeviceW(Location.X + mWidth), myY)
 
-          inPaper.DrawLine(New System.Drawing.Pen(System.Drawing.Brushes.Black, inViewer.ProjectedToDeviceW(0.005)), TopPointF, BottomPointF)
+          Using barPen As New System.Drawing.Pen(System.Drawing.Brushes.Black, inViewer.ProjectedToDeviceW(0.005))
+            inPaper.DrawLine(barPen, TopPointF, BottomPointF)
+          End Using
         End If
       End Sub
 
@@ -2376,17 +2388,18 @@ Namespace Gr2D
             mEquation.Draw2D(inPaper, inViewer)
             ' draw the outline <in rotated frame>
             If Me.Outline <> BasicShapeTypes.None Then
-              ' The box grows by a tenth of the height in both width and height, while its corner
+              ' The box grows by a tenth of the width and a tenth of the height, while its corner
               ' moves back by half a tenth of the width and of the height. Example: a 200 by 20
-              ' measure gives a box 202 by 22 starting at (-10, -1).
+              ' measure gives a box 220 by 22 starting at (-10, -1).
               Dim laW As Double = measuredSz.Width / 10
               Dim laH As Double = measuredSz.Height / 10
               achorPoint.X -= laW / 2
               achorPoint.Y -= laH / 2
-              measuredSz.Width += laH
+              measuredSz.Width += laW
               measuredSz.Height += laH
 
               ' set pen for outline properties
+              drawPen.Dispose()
               drawPen = Rectangle.DrawProps.GetPen()
               Select Case Me.Outline
                 Case BasicShapeTypes.None
@@ -2537,7 +2550,7 @@ Namespace Gr2D
         mEquation.TextProperty = TextProps
         mEquation.Location = New Point2S(Rectangle.X1, Rectangle.Y1)
         mEquation.Draw2D(inPaper, inViewer)
-        Me.Rectangle.Draw2D(inPaper, inViewer)
+        If Me.Outline <> BasicShapeTypes.None AndAlso Me.Outline <> BasicShapeTypes.Rectangle Then Me.Rectangle.Draw2D(inPaper, inViewer)
 
       Catch ex As Exception
 
@@ -2603,6 +2616,7 @@ Namespace Gr2D
         .TextPrev = Me.TextPrev
         .DrawnRect = Me.DrawnRect.Duplicate
         .myEdited = Me.myEdited
+        If Not String.IsNullOrEmpty(.Text) Then .ParseEquation(.Text)
       End With
 
       Return outbox
