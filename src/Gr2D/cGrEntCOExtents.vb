@@ -311,7 +311,10 @@ Namespace Gr2D
                 End If
             Next
             If SelHandle Then
-                If myAllowTextMove Then
+                If myAllowMarkMove And index <= myCO.Points.Count Then
+                    ' Mark handle index - 1 belongs to callout point index.
+                    myCO.Points(index) = SizingHandles(index - 1).GetPoint
+                ElseIf myAllowTextMove Then
                     ' Expresses the handle position in the frame of the line from Points(1) to
                     ' Points(2): it is shifted so Points(1) is the origin, rotated by the line
                     ' angle, then divided by the line length. With Points(1) = (0, 0), Points(2) =
