@@ -164,8 +164,8 @@ Public Class cGrEntCOTextPointer
         End If
     End Sub
     ''' <summary>
-    ''' Walks every callout point, so it relies on there being one handle per point, as when
-    ''' myAllowMarkMove is True.
+    ''' Walks the callout points that have a handle; with myAllowMarkMove False only the first
+    ''' two points have one.
     ''' </summary>
     Protected Overridable Function LocateHandles() As FunctionResponse
         'Locate the sizing handles
@@ -173,7 +173,7 @@ Public Class cGrEntCOTextPointer
         Dim myInd As Integer
         Dim myPt As sPoint2D
 
-        myCount = myCO.Points.Count
+        myCount = Math.Min(myCO.Points.Count, SizingHandles.Count)
         For myInd = 1 To myCount
             myPt = myCO.Points(myInd)
             SizingHandles(myInd - 1).SetPosition(myPt.X, myPt.Y)
