@@ -33,6 +33,7 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
     End Sub
     Public Sub New(ByVal DoInitialize As Boolean)
         MyBase.New()
+        myRect = New cGrEntRectangle(0, 0, 0, 0)
         If DoInitialize Then Initialize()
     End Sub
     Public Sub New(ByVal value As cGrEntCircleInRect)
@@ -47,7 +48,7 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
     ''' </summary>
     Public Sub New(ByVal inX As Double, ByVal inY As Double, ByVal inR As Double)
         MyBase.new()
-        myRect = New cGrEntRectangle(inX, inY, inR, inR)
+        myRect = New cGrEntRectangle(inX, inY, 2 * inR, 2 * inR)
         myX0 = inX : myY0 = inY
         Initialize()
         myR = inR
