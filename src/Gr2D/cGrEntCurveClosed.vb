@@ -57,7 +57,7 @@ Public Class cGrEntCurveClosed : Inherits cGrEntPolygon
     ClassName = "GrEntCurveClosed"
     XMLTag = "ClosedCurve"
     IDName = xApp.GenerateUniqueObjectID(Me)
-    InitializeSizingHandles()
+    If myPgs.Count > 0 Then InitializeSizingHandles()
   End Sub
 
   Public Overrides Function Clone() As ZENLELIX.ZENLELIXCommon.cModelBase
