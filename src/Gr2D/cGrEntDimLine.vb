@@ -63,9 +63,9 @@ Public Class cGrEntDimLine
    Private Sub Initialize()
       ClassCode = "DimLine"
       ClassName = "GrEntDimLine"
+      IDName = "DimLine"
       IDName = ZENLELIX.LorvoLix.Common.xApp.GenerateUniqueObjectID(Me)
       XMLTag = "DimensionLine"
-      IDName = "DimLine"
    End Sub
 
 #End Region
