@@ -27,6 +27,7 @@ Public Class cGrEntEllipseCutY : Inherits cGraphicEntity
   End Sub
   Public Sub New(ByVal DoInitialize As Boolean)
     MyBase.New()
+    myRect = New cGrEntRectangle(0, 0)
     If DoInitialize Then Initialize()
   End Sub
   Public Sub New(ByVal value As cGrEntEllipseCutY)
@@ -42,8 +43,7 @@ Public Class cGrEntEllipseCutY : Inherits cGraphicEntity
     ' GenerateMesh needs both.
     Initialize()
     GenerateMesh()
-    'position the entire entity so the origin is at the location of the cutrect
-    MyBase.Move(inX0, inY0, 0)
+    'the mesh is already positioned so the origin is at the location of the cutrect
   End Sub
   Public Sub Initialize()
     ClassCode = "Ellipse"
@@ -55,7 +55,7 @@ Public Class cGrEntEllipseCutY : Inherits cGraphicEntity
     myRect.LineStyle = DashStyle.Dash
   End Sub
   Public Overrides Function Clone() As ZENLELIX.ZENLELIXCommon.cModelBase
-    Dim value As cBaseObject = New cGrEntEllipseCutY
+    Dim value As cBaseObject = New cGrEntEllipseCutY(myRect.X0, myRect.Y0, myRect.Width, myRect.Height, myCutX * myRect.Width)
     Dim source As cBaseObject = Me
     xApp.CloneObject(source, value)
     Return value
@@ -106,6 +106,7 @@ Public Class cGrEntEllipseCutY : Inherits cGraphicEntity
     myY0 = myRect.Y0
     myX0 = myRect.X0
     Dim aPg As New cPolygon2D(aPath, Tol)
+    aPath.Dispose()
     ' Rotate before Move; in the other order the shape would turn about the drawing origin instead
     ' of its centre.
     aPg.Rotate(TransformsLocal.Rz)
