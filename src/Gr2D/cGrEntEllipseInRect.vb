@@ -28,7 +28,10 @@ Public Class cGrEntEllipseInRect : Inherits cGraphicEntity
   End Sub
   Public Sub New(ByVal DoInitialize As Boolean)
     MyBase.New()
-    If DoInitialize Then Initialize()
+    If DoInitialize Then
+      myRect = New cGrEntRectangle(0, 0)
+      Initialize()
+    End If
   End Sub
   Public Sub New(ByVal value As cGrEntEllipseInRect)
     MyBase.New(value)
@@ -75,6 +78,7 @@ Public Class cGrEntEllipseInRect : Inherits cGraphicEntity
     ' Values are scaled by Tol for GraphicsPath, and the polygon gets the same Tol.
     aPath.AddEllipse(CSng(X0 * Tol), CSng(Y0 * Tol), CSng(myRect.Width * Tol), CSng(myRect.Height * Tol))
     Dim aPg As New cPolygon2D(aPath, Tol)
+    aPath.Dispose()
     'that's just about the whole job
     'make the polygon, then add to myPgs
     myX0 = myRect.X0
