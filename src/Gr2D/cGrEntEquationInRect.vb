@@ -173,13 +173,16 @@ Namespace Gr2D
                 Return myEqnBox.Text
             End Get
             Set(ByVal Value As String)
-                ' Replaces the whole equation box rather than editing it. The new box sits at
-                ' myPoint with angle 0, so the old box's location, angle, script ratio and script
-                ' positions are lost. Only the base text properties are copied back in.
-                myEqnBox = New cEquationBox(Value, myPoint, 0.0)
+                ' Replaces the whole equation box rather than editing it. The new box takes the
+                ' old box's location and angle; with no old box it sits at myPoint with angle 0.
+                ' Script ratio and positions are shared by all boxes. The base text properties are
+                ' copied back in.
+                Dim oldBox As cEquationBox = myEqnBox
+                myEqnBox = New cEquationBox(Value, If(oldBox Is Nothing, myPoint, oldBox.RefPoint), 0.0)
                 ' The base text properties are the copy that survives a Text change. The Font
                 ' setter and the box constructor keep them in step for that reason.
                 myEqnBox.TextProps = MyBase.TextProperties
+                If oldBox IsNot Nothing Then myEqnBox.Angle = oldBox.Angle
             End Set
         End Property
         'EOC
