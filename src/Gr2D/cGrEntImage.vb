@@ -196,7 +196,7 @@ Namespace Gr2D
                 myImage = value
                 ' The size is taken from the first image only; once mySize.Width is nonzero it is
                 ' kept. The constructors set myImage directly and so leave mySize at zero.
-                If mySize.Width = 0 Then mySize = Image.Size
+                If mySize.Width = 0 AndAlso Image IsNot Nothing Then mySize = Image.Size
             End Set
         End Property
 
@@ -225,7 +225,7 @@ Namespace Gr2D
             If (myImage IsNot Nothing) Then
                 ' What is drawn through CreateGraphics is not retained; the control's next repaint
                 ' clears it.
-                Dim gr As Graphics = inCtrl.CreateGraphics
+                Using gr As Graphics = inCtrl.CreateGraphics
                 Dim h As Integer = CInt(myLocation.Y)
                 Dim w As Integer = CInt(myLocation.X)
                 Dim ImgWidth As Integer
@@ -234,6 +234,7 @@ Namespace Gr2D
                 ImgWidth = CInt(mySize.Width)
                 ImgHeight = CInt(mySize.Height)
                 gr.DrawImage(myImage, w, h, ImgWidth, ImgHeight)
+                End Using
             End If
             Return FR
         End Function
