@@ -305,8 +305,8 @@ Namespace Gr2D
 
                     myW = myW / strB
 
-                    myX0 = inRect.X1
-                    myY0 = inRect.Y1
+                    myX0 = inRect.X1 + inRect.Width / 2
+                    myY0 = inRect.Y1 + inRect.Height / 2
                 End With
 
             End If
