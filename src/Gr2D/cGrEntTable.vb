@@ -201,6 +201,7 @@ Namespace Gr2D
                                    Optional Filled As Boolean = False, Optional Transparency As Integer = 0)
             With Me.myTable
                 .BorderFmt.Filled = Filled
+                .BorderFmt.FillColor1 = FillColor
                 .BorderFmt.LineColor = LineColor
                 .BorderFmt.LineWidth = LineWidth
                 .BorderFmt.Outlined = Outlined
