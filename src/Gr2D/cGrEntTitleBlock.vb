@@ -556,25 +556,27 @@ Namespace Gr2D
     End Property
 
     ''' <summary>
-    ''' Reads and writes row 2, column 1 of the table with ID "DrgNo". In the drawing layouts this
-    ''' is the "Drawing No." cell. In the calculation page header and view title layouts, the same
+    ''' Reads and writes row 2, column 1 of the table with ID "DrgNo" (row 1 in the full right-hand
+    ''' drawing layout). In the drawing layouts this is the "Drawing No." cell. In the calculation
+    ''' page header and view title layouts, the same
     ''' cell is named "PageNo", so this property holds the page number there.
     ''' </summary>
     Public Property DrawingNo() As String
       Get
-        DrawingNo = Me.GetCellText("DrgNo", 2, 1)
+        DrawingNo = Me.GetCellText("DrgNo", If(myStyle = PageTitleBlockStyles.DrawingTitleRightFull, 1, 2), 1)
       End Get
       Set(ByVal Value As String)
-        Me.SetCellText("DrgNo", 2, 1, Value)
+        Dim aRow As Integer = If(myStyle = PageTitleBlockStyles.DrawingTitleRightFull, 1, 2)
+        Me.SetCellText("DrgNo", aRow, 1, Value)
         ' As with the caption, setting the number always resets the cell format.
-        Me.SetCellFormat("DrgNo", 2, 1, _
+        Me.SetCellFormat("DrgNo", aRow, 1, _
                          New sTextProperties(Color.Black, "Arial", 12.0, 0.0, VerAlignTypes.Mid, HorAlignTypes.Left, True, False, 20.0))
       End Set
     End Property
 
     Public ReadOnly Property Border() As cRectangle2D
       Get
-        Border = New cRectangle2D()
+        Border = myBorder
       End Get
     End Property
 
