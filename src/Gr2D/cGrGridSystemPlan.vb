@@ -122,10 +122,10 @@ Public Class cGrGridSystemPlan
         DLins.DimLines = New cDimLine2D(aTot) {}
         Dim aTxt As String
         Dim aL1, aL2 As Double
-        ' Bottom and Top both place the horizontal dimensions above the grid. The other locations
+        ' Top places the horizontal dimensions above the grid. The other locations
         ' place them below.
         Select Case myDimLocation
-            Case DimLocation.Bottom, DimLocation.Top
+            Case DimLocation.Top
                 dimY1 = Me.ProjectedBounds.MaxY + ProjectedBounds.Height() * myDimOffset.Top
                 dimY2 = dimY1 + aMarBreak
             Case Else
@@ -150,7 +150,7 @@ Public Class cGrGridSystemPlan
         '
         'generate Y-dims
         Select Case myDimLocation
-            Case DimLocation.Right, DimLocation.Left
+            Case DimLocation.Left
                 dimX1 = Me.ProjectedBounds.MinX - ProjectedBounds.Width * myDimOffset.Left
                 dimX2 = dimX1 - aMar
             Case Else
@@ -209,6 +209,7 @@ Public Class cGrGridSystemPlan
         '
         Me.mySysType = GridSystemTypes.Ortho
         '
+        Return Me
     End Function
     Public Property GridSystemType As GridSystemTypes
         Get
