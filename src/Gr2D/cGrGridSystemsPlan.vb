@@ -20,6 +20,7 @@ Public Class cGrGridSystemsPlan
     Public Function GenerateView2D(inZ0 As Double) As cGrView2D
         Dim aN As Integer = Me.Count()
         Dim aView As New cGrView2D
+        If aN = 0 Then Return aView
         aView.View2D = Me.Item(0).GenerateView2D()
         Return aView
     End Function
@@ -31,12 +32,12 @@ Public Class cGrGridSystemsPlan
     Function AddNew(Optional inKey As String = "") As cGrGridSystemPlan
         Dim aObj As New cGrGridSystemPlan
         If inKey = "" Then
-            inKey = aObj.IDName
+            inKey = CStr(Me.Count() + 1)
         End If
-        ' IDName becomes the count after adding. After a Remove, a new entry can repeat an
+        ' Without a key, IDName becomes the count after adding. After a Remove, a new entry can repeat an
         ' existing name: remove one of three, add, and "3" appears twice.
         MyBase.Add(aObj)
-        aObj.IDName = CStr(Me.Count())
+        aObj.IDName = inKey
         Return aObj
     End Function
     Public Overloads Sub Add(inObj As cGrGridSystemPlan)
