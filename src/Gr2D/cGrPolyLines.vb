@@ -427,9 +427,9 @@ Public Class cGrEntPolyLineDouble
             myShowCL = False
         End If
         If Selected Then
-            myPLins.SetDrawProps(DrawProperties)
-        Else
             myPLins.SetDrawProps(SelectedDrawProps)
+        Else
+            myPLins.SetDrawProps(DrawProperties)
         End If
         myPLins.Draw2D(inPaper, inViewer)
     End Sub
@@ -441,6 +441,7 @@ Public Class cGrEntPolyLineDouble
         End If
         If Not SizingHandles.SelectedHandle Is Nothing Then
             Selected = True
+            Return True
         Else
             Dim selPg As Boolean = False
             ' The centre line only counts as a hit while it is shown. Among the borders, the first
@@ -508,6 +509,7 @@ Public Class cGrEntPolyLineFillets
         Return temp
     End Function
     Public Overrides Sub Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI)
+        GenerateMesh()
         myGenPL.Draw2D(inPaper, inViewer)
     End Sub
     Private Function GenerateMesh() As Boolean
@@ -566,7 +568,9 @@ Public Class cGrEntPolyLineFillets
                         ' The arc is made only if its tangent length fits within both adjoining
                         ' segments.
                         If offVal < L1 And offVal < L2 Then
-                            myPts = MakeArc(x0, y0, radV, 270, 270 + halfA, cDiv)
+                            myPts = MakeArc(L1 - offVal, radV, radV, 270, 270 + halfA, cDiv)
+                            myPts.Rotate(-ang)
+                            myPts.Move(x0, y0)
                         Else
                         End If
                     ElseIf ang0 >= 190 And ang0 <= 350 Then
@@ -579,15 +583,16 @@ Public Class cGrEntPolyLineFillets
 
                 End If
 
-                ' Corners that produce no points add nothing to the generated line.
+                ' Corners that produce no points keep the corner as a single point.
                 If myPts.Count > 0 Then
-                    myPts.Rotate(-ang)
-                    myPts.Move(x0, y0)
                     myGenPL.Points.Add(myPts)
+                Else
+                    myGenPL.Points.Add(myPL.Points(pI))
                 End If
 
 
             Next
+            myGenPL.Points.Add(myPL.Points(numPts))
         End If
 
     End Function
