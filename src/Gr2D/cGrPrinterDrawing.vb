@@ -25,7 +25,7 @@ Public Class cGrPrinterDrawing
         Dim aPageHeight As Double
         Dim aPageWidth As Double
         '
-        If myDoc.PrinterSettings.DefaultPageSettings.Landscape Then
+        If myPageSettings.Landscape Then
             aPageHeight = myPageSettings.PaperSize.Width
             aPageWidth = myPageSettings.PaperSize.Height
         Else
