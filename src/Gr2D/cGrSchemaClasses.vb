@@ -174,7 +174,7 @@ Namespace Gr2D
                             Dim midP As sPoint2D = SizingHandles(i).GetPoint
                             midP.Y += xApp.SizingHandleSize
                             Dim [cStr] As String = "X=" & xApp.FormatValue(midP.X * myScaleFact, eDataTypes.Length)
-                            [cStr] &= ", Y=" & xApp.FormatValue(midP.Y * myScaleFact, eDataTypes.Length)
+                            [cStr] &= ", Y=" & xApp.FormatValue(SizingHandles(i).GetPoint.Y * myScaleFact, eDataTypes.Length)
                             inViewer.DrawTextAtPoint(inPaper, [cStr], textProps, midP, True, blackBorderDs)
                         Next
 
