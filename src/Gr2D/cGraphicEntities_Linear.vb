@@ -396,7 +396,7 @@ Namespace Gr2D
       IDName = xApp.GenerateUniqueObjectID(Me)
       XMLTag = "Polyline2D"
 
-      InitializeSizingHandles()
+      If myPLs.Count > 0 Then InitializeSizingHandles()
 
     End Sub
     Public Overrides Function Clone() As cModelBase
@@ -775,7 +775,7 @@ Namespace Gr2D
 
         Dim inDist As Double
 
-        For x As Integer = 1 To inCnt
+        For x As Integer = 1 To myPL.Points.Count
 
           inDist = inPt.DistanceFromPoint(myPL.Points(x))
 
