@@ -52,17 +52,19 @@ Partial Public Class cCircle2D
 
         With inViewer
             DrawnRect.X = .ProjectedToDeviceX(BX1)
-            DrawnRect.Y = .ProjectedToDeviceY(BY1)
+            DrawnRect.Y = .ProjectedToDeviceY(BY2)
             DrawnRect.Width = .ProjectedToDeviceX(BX2) - DrawnRect.X
-            DrawnRect.Height = .ProjectedToDeviceY(BY2) - DrawnRect.Y
+            DrawnRect.Height = .ProjectedToDeviceY(BY1) - DrawnRect.Y
         End With
         If DrawProps.Filled Then
             myGDIBrush = DrawProps.GetBrush
             inPaper.FillEllipse(myGDIBrush, DrawnRect)
+            myGDIBrush.Dispose()
         End If
         If DrawProps.Outlined Then
             inPaper.DrawEllipse(myGDIPen, DrawnRect)
         End If
+        myGDIPen.Dispose()
 
     End Sub
     Public Function Duplicate() As cCircle2D
@@ -569,7 +571,6 @@ Partial Public Class cCircularArc
 
         Dim MyPoints() As sPoint2D
 
-        inNDiv = 2
         ReDim MyPoints(inNDiv + 1)
 
         DA = inAngle / inNDiv
@@ -591,7 +592,6 @@ Partial Public Class cCircularArc
         Dim ArcL As Double
         Dim MyPoints() As sPoint2D
         Dim NP As Integer
-        inNDiv = 2
         NP = inNDiv + 1
         If inDL1 > 0 Then NP = NP + 1
         If inDL2 > 0 Then NP = NP + 1
