@@ -588,7 +588,7 @@ ErrLabel:
                     Case GrViewerModes.ZoomAll
 
                     Case GrViewerModes.ObjectEdit
-                        myModel.OnDoubleClick(myMouseMovement, myDrawMode)
+                        If myModel IsNot Nothing Then myModel.OnDoubleClick(myMouseMovement, myDrawMode)
                     Case GrViewerModes.ZoomIn, GrViewerModes.ZoomOut
 
                     Case GrViewerModes.DrawArbPoly, GrViewerModes.DrawRectangle, GrViewerModes.DrawArbPolyline, _
