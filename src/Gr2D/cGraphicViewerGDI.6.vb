@@ -209,6 +209,7 @@ Partial Public Class cGraphicViewerGDI
     Dim st As PointF = New PointF(5, -s.Height - 3)
     inPaper.DrawString(inText, f, br, st)
     inPaper.ResetTransform()
+    pn.Dispose() : br.Dispose() : f.Dispose()
     m.Dispose()
   End Sub
 
@@ -419,7 +420,7 @@ Partial Public Class cGraphicViewerGDI
       f = inTProps.GetFont() : s = inPaper.MeasureString(inText, f)
       textWd = s.Width : textHt = CDbl(s.Height)
       ' reverses line direction if it will read backwards
-      dln = inLine : lineAng = dln.AngleDeg() : curAng = Int(lineAng)
+      dln = inLine.Duplicate : lineAng = dln.AngleDeg() : curAng = Int(lineAng)
       ' Int floors the angle. Lines whose angle falls in these ranges are reversed so the text
       ' does not read upside down.
       If (curAng >= 120 And curAng <= 330) OrElse (curAng >= -250 And curAng <= -60) Then dln.Reverse()
@@ -491,8 +492,8 @@ Partial Public Class cGraphicViewerGDI
       If inDrawRect Then
         ' The backing rectangle matches the measured text box at the aligned start point.
         r = New Rectangle(CInt(sp.X), CInt(sp.Y), CInt(s.Width), CInt(s.Height))
-        If inDP.Filled Then rb = inDP.GetBrush : inPaper.FillRectangle(rb, r)
-        If inDP.Outlined Then rp = inDP.GetPen : inPaper.DrawRectangle(rp, r)
+        If inDP.Filled Then rb = inDP.GetBrush : inPaper.FillRectangle(rb, r) : rb.Dispose()
+        If inDP.Outlined Then rp = inDP.GetPen : inPaper.DrawRectangle(rp, r) : rp.Dispose()
       End If
       inPaper.DrawString(inText, f, b, sp)
       b.Dispose() : f.Dispose()
