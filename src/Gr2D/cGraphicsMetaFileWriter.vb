@@ -112,12 +112,16 @@ Public Class cGraphicsMetaFileWriter
             Dim oldHdc As IntPtr = grfx.GetHdc()
             ' The metafile takes the picture box's screen context as its reference device, so it
             ' must be created while the hdc is held.
-            Dim myMetaFile As Drawing.Imaging.Metafile = New Drawing.Imaging.Metafile(inFileName, oldHdc)
+            Dim myMetaFile As Drawing.Imaging.Metafile = Nothing
+            Try
+                myMetaFile = New Drawing.Imaging.Metafile(inFileName, oldHdc)
+            Finally
+                ' The handle is released before the Graphics is disposed.
+                grfx.ReleaseHdc(oldHdc)
+                grfx.Dispose()
+            End Try
 
-
-            ' The handle is released before the Graphics is disposed.
-            grfx.ReleaseHdc(oldHdc)
-            grfx.Dispose()
+            Try
 
             ' When a report is set, only its first page is written, and it replaces the current
             ' model.
@@ -138,10 +142,12 @@ Public Class cGraphicsMetaFileWriter
             End If
 
 
+            Finally
             ' The drawing Graphics is disposed before the metafile so its records are finished in
             ' the file.
-            grfx.Dispose()
-            myMetaFile.Dispose()
+                grfx.Dispose()
+                myMetaFile.Dispose()
+            End Try
 
             Return FunctionResponse.OK
         Catch ex As Exception
