@@ -91,6 +91,9 @@ Namespace Gr2D
           Case "Line2D"
 
             i += 1
+            If i > GridLines.GetUpperBound(0) Then
+              ReDim Preserve GridLines(i + 20)
+            End If
             PlotLine = New cLine2D
             PlotLine.ReadFromXML(inFile, "/Line2D")
             If PlotLine.Tag <> "" Then
@@ -285,13 +288,13 @@ Namespace Gr2D
         lngAllSwap = 0
 
         For i = 1 To lngLastSwap
-          TempGridLine = GridLines(i).Duplicate
+          TempGridLine = GridLines(i)
           CordI = TempGridLine.Cord
           CordI1 = GridLines(i + 1).Cord
           Swap = CordI > CordI1 Xor Descending
           If Swap Then
-            GridLines(i) = GridLines(i + 1).Duplicate
-            GridLines(i + 1) = TempGridLine.Duplicate
+            GridLines(i) = GridLines(i + 1)
+            GridLines(i + 1) = TempGridLine
             lngAllSwap = i
           End If
         Next
@@ -306,9 +309,9 @@ Namespace Gr2D
       For i = 1 To lngMaxItter
         If GridLines(i).Alive = True Then
           For j = (i + 1) To Count()
-            If GridLines(j).Alive = True Then
+            If GridLines(j).Alive = True AndAlso GridLines(j).Direction = GridLines(i).Direction Then
               ' The tolerance is ten times PointMerge. The earlier-indexed line is kept and later
-              ' ones within tolerance are marked dead.
+              ' ones of the same direction within tolerance are marked dead.
               If Math.Abs(GridLines(i).Cord - GridLines(j).Cord) < xApp.App.Tol.PointMerge * 10.0 Then
                 GridLines(j).Alive = False
               End If
