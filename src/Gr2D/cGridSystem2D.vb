@@ -157,7 +157,7 @@ Namespace Gr2D
                 End If
             Next
 
-            If rGL.Count = 1 Then ReDim rGL.GridLines(0)
+            If rGL.Count = 0 Then ReDim rGL.GridLines(0)
 
             Return rGL
 
@@ -489,6 +489,7 @@ Namespace Gr2D
                     ' so that numL counts only stored dimensions.
                     If tdl.Caption <> "" Then
                         numL += 1
+                        tdl.Scale(tScalX, tScalY)
 
                         If LocTheta <> 0 Then
                             tdl.Rotate(LocTheta)
@@ -513,6 +514,7 @@ Namespace Gr2D
                     tdl = GetDimensionLine(x1, y1, x2, y1)
                     If tdl.Caption <> "" Then
                         numL += 1
+                        tdl.Scale(tScalX, tScalY)
 
                         If LocTheta <> 0 Then
                             tdl.Rotate(LocTheta)
@@ -537,6 +539,7 @@ Namespace Gr2D
                     tdl = GetDimensionLine(x1, y1, x1, y2)
                     If tdl.Caption <> "" Then
                         numL += 1
+                        tdl.Scale(tScalX, tScalY)
 
 
                         If LocTheta <> 0 Then
@@ -560,6 +563,7 @@ Namespace Gr2D
                     tdl = GetDimensionLine(x1, y1, x1, y2)
                     If tdl.Caption <> "" Then
                         numL += 1
+                        tdl.Scale(tScalX, tScalY)
 
                         If LocTheta <> 0 Then
                             tdl.Rotate(LocTheta)
@@ -768,7 +772,7 @@ Namespace Gr2D
             TranX = myOrigin.Point.X
             TranY = myOrigin.Point.Y
             For i2 = 1 To numG
-                tL1 = myGLs.GridLines(i2).CLLocal
+                tL1 = myGLs.GridLines(i2).CLLocal.Duplicate
 
                 If locTheta <> 0 Then
                     tL1.Rotate(locTheta)
