@@ -224,7 +224,11 @@ Public Class cGridSystems2D
     Dim li_ct As Integer = Count()
 
     For lp As Integer = 1 To li_ct
-      GetPlanGridLinesAccrossLine.Add(GridSys(lp).GetPlanGridLinesAccrossLine(inLine))
+      If lp = 1 Then
+        GetPlanGridLinesAccrossLine = GridSys(lp).GetPlanGridLinesAccrossLine(inLine)
+      Else
+        GetPlanGridLinesAccrossLine.Add(GridSys(lp).GetPlanGridLinesAccrossLine(inLine))
+      End If
     Next
 
   End Function
