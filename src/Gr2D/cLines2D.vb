@@ -235,7 +235,7 @@ Public Class cLines2D : Implements iGraphicEntities2D
         Set(value As cLine2D)
             If Index > 0 And Index <= Count() Then
                 Lines(Index) = value
-            ElseIf Index >= 0 Then
+            ElseIf Index > Count() Then
                 ReDim Preserve Lines(Index)
                 Lines(Index) = value
             End If
