@@ -277,6 +277,7 @@ Namespace Gr2D
                     Me.Points(Index) = value
                 ElseIf Index >= 0 Then
                     ReDim Preserve Me.Points(Index)
+                    Me.Points(Index) = value
                 End If
             End Set
         End Property
@@ -595,7 +596,7 @@ Namespace Gr2D
                             o = p1.W : o1 = Me.Points(j + 1).W
                         Case Else
                     End Select
-                    If (o > o1) Xor Descending Then
+                    If o <> o1 AndAlso ((o > o1) Xor Descending) Then
                         Me.Points(j) = Me.Points(j + 1).Duplicate
                         Me.Points(j + 1) = p1.Duplicate : c = j
                     End If
