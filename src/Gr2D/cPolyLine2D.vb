@@ -131,10 +131,10 @@ Partial Public Class cPolyLine2D
                                 ' length first.
                                 ReDim Preserve mPts(mNPPL - 1)
                                 inPaper.DrawLines(mPen, mPts)
-                                mNPPL = 1
-                                ReDim mPts(mNP)
-                                mPts(mNPPL - 1) = inViewer.ProjectedToDevice(Points.Points(mI + 2))
                             End If
+                            mNPPL = 1
+                            ReDim mPts(mNP)
+                            mPts(mNPPL - 1) = inViewer.ProjectedToDevice(Points.Points(mI + 2))
                             ' The middle point, mI+1, is passed last.
                             mCA = New cCircularArc(Points.Points(mI), Points.Points(mI + 2), Points.Points(mI + 1))
                             mCA.GenerateArcData()
@@ -147,7 +147,7 @@ Partial Public Class cPolyLine2D
                             mPts(mNPPL - 1) = inViewer.ProjectedToDevice(Points.Points(mI))
                         End If
                     Next mI
-                    If mNPPL > 0 Then
+                    If mNPPL > 1 Then
                         ReDim Preserve mPts(mNPPL - 1)
                         inPaper.DrawLines(mPen, mPts)
                     End If
@@ -188,6 +188,8 @@ Partial Public Class cPolyLine2D
             mArrowHead.ScaleY = 1.5
             mLn = New cLine2D(Points(ii - 1), Points(ii))
             mArrowHead.Draw2D(inPaper, inViewer, mLn.GetPointAtXFraction(0.75), False, -mLn.AngleDeg, DrawProps.LineColor, mPen, mBrush)
+            mPen.Dispose()
+            mBrush.Dispose()
         End If
 
     End Sub
@@ -477,7 +479,11 @@ Partial Public Class cPolyLine2D
                 .Read("XMLTag", XMLTag)
                 .Read("Thickness", Thickness)
                 .Read("DummyLineIDCount", k)
-                ReDim DummyLineID(k)
+                If k > 0 Then
+                    ReDim DummyLineID(k - 1)
+                Else
+                    DummyLineID = Nothing
+                End If
                 For i1 As Integer = 0 To k - 1
                     .Read("DummyLineID(" + CStr(i1) + ")", DummyLineID(i1))
                 Next i1
@@ -915,6 +921,7 @@ Partial Public Class cPolyLine2D
                 mK = mK + 1
                 If mK > mRetLines.Count Then
                     ReDim Preserve mRetLines.Lines(mK)
+                    mRetLines.Lines(mK) = New cLine2D
                 End If
                 mRetLines.Lines(mK).Pt1 = Points(mN)
                 mRetLines.Lines(mK).Pt2 = mMidL.GetMidPoint
@@ -1058,13 +1065,13 @@ Partial Public Class cPolyLine2D
 
                                 mPLU = mPLU + 1
                                 GetDoubleOffsetPLine.Points(mPLU) = mInt
-                                Points.Points(mI - 1).Tag = mPLU.ToString
+                                Points.Points(mI - 1).Tag = Points(mI - 1).Tag + "|" + mPLU.ToString
                             Else
                                 RayIntersection2D(mLine1, mLine2, mInt)
 
                                 mPLU = mPLU + 1
                                 GetDoubleOffsetPLine.Points(mPLU) = mInt
-                                Points.Points(mI - 1).Tag = mPLU.ToString
+                                Points.Points(mI - 1).Tag = Points(mI - 1).Tag + "|" + mPLU.ToString
                             End If
                         Case LineLineChecks.NoIntersect, LineLineChecks.OnLine
                             If xApp.IsEqual(inWidthR(mI - 1), inWidthR(mI - 2), xApp.App.Tol.PointMerge * 100) Then
@@ -1102,8 +1109,8 @@ Partial Public Class cPolyLine2D
                 If Points(1).CheckOnPoint(Points(mN)) Then
                     mLine1 = New cLine2D(Points(mN - 1), Points(mN))
                     mLine2 = New cLine2D(Points(1), Points(2))
-                    mLine1 = mLine1.GetOffsetLine(inWidthR(mN - 1))
-                    mLine2 = mLine2.GetOffsetLine(inWidthR(1))
+                    mLine1 = mLine1.GetOffsetLine(inWidthL(mN - 1))
+                    mLine2 = mLine2.GetOffsetLine(inWidthL(1))
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
                     Select Case mCaseNo
                         Case LineLineChecks.Parallel, LineLineChecks.Intersect
@@ -1116,8 +1123,8 @@ Partial Public Class cPolyLine2D
 
                     mLine1 = New cLine2D(Points(2), Points(1))
                     mLine2 = New cLine2D(Points(mN), Points(mN - 1))
-                    mLine1 = mLine1.GetOffsetLine(inWidthL(1))
-                    mLine2 = mLine2.GetOffsetLine(inWidthL(mN - 1))
+                    mLine1 = mLine1.GetOffsetLine(inWidthR(1))
+                    mLine2 = mLine2.GetOffsetLine(inWidthR(mN - 1))
                     mCaseNo = RayIntersection2D(mLine1, mLine2, mInt)
 
                     Select Case mCaseNo
@@ -1258,13 +1265,13 @@ Partial Public Class cPolyLine2D
 
                                 mPLU = mPLU + 1
                                 GetDoubleOffsetPLine.Points(mPLU) = mInt
-                                Points.Points(mI - 1).Tag = mPLU.ToString
+                                Points.Points(mI - 1).Tag = Points(mI - 1).Tag + "|" + mPLU.ToString
                             Else
                                 RayIntersection2D(mLine1, mLine2, mInt)
 
                                 mPLU = mPLU + 1
                                 GetDoubleOffsetPLine.Points(mPLU) = mInt
-                                Points.Points(mI - 1).Tag = mPLU.ToString
+                                Points.Points(mI - 1).Tag = Points(mI - 1).Tag + "|" + mPLU.ToString
                             End If
                         Case LineLineChecks.NoIntersect, LineLineChecks.OnLine
                             If xApp.IsEqual(inWidth(mI - 1), inWidth(mI - 2), xApp.App.Tol.PointMerge * 100) Then
