@@ -240,8 +240,9 @@ Public Class cPolyLines2D
     Set(value As cPolyLine2D)
       If Index > 0 And Index <= Me.Count Then
         PLines(Index) = value
-      ElseIf Index >= 0 Then
+      ElseIf Index > 0 Then
         ReDim Preserve PLines(Index)
+        PLines(Index) = value
       End If
     End Set
   End Property
@@ -355,7 +356,7 @@ Public Class cPolyLines2D
       NTBC = UBound(TempArray)
       If NTBC > 0 Then
         NP = TempArray(1)
-        outPLs.PLines(I).Points = PLines(NP).Points 'copy the first PL
+        outPLs.PLines(I).Points = PLines(NP).Duplicate.Points 'copy the first PL
         For J = 2 To NTBC
           NP = TempArray(J)
           NC = PLines(NP).Points.Count
@@ -665,7 +666,7 @@ Public Class cPolyLines2D
     Dim Pt2 As sPoint2D = OL.Points(inK)
     Dim iEdge As Integer = Outline.GetLineIDContainingPoint(Pt2)
     ' iEdge must leave room for iEdge + 2 in the outline.
-    If iEdge = 0 Or iEdge > NOPts - 2 Then Exit Function 'Something wrong
+    If iEdge < 2 Or iEdge > NOPts - 2 Then Exit Function 'Something wrong
 
     'Draw Search lines (Lines A & B, mentioned as L2 & L3 just above
     L1 = New cLine2D(Outline.Points(iEdge), Outline.Points(iEdge + 1))
@@ -789,7 +790,7 @@ Public Class cPolyLines2D
     NOPtsI = OutI.Points.Count
     Dim Pt2 As sPoint2D = inPls(inJ).Points(inK)
     NOP1 = OutI.GetLineIDContainingPoint(Pt2)
-    If NOP1 = 0 Or NOP1 > NOPtsI - 2 Then Exit Function 'Something is wrong
+    If NOP1 < 2 Or NOP1 > NOPtsI - 2 Then Exit Function 'Something is wrong
 
     L1 = New cLine2D(OutI.Points(NOP1), OutI.Points(NOP1 + 1))
     L2 = New cLine2D(OutI.Points(NOP1), OutI.Points(NOP1 - 1))
