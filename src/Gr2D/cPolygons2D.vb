@@ -272,6 +272,7 @@ Namespace Gr2D
             Dim temp As New cPolygons2D(0)
             MergePolygonsByBounds(Me, temp)
             Polygons = temp.Polygons
+            Return True
         End Function
         ''' <summary>
         ''' Works on a duplicate, so inPgs keeps its polygons. Each pass takes the first alive
@@ -1158,7 +1159,7 @@ Namespace Gr2D
                     id = i
                 End If
             Next
-            If id > 0 Then
+            If id > 0 AndAlso id <= N Then
                 Return Polygons(id).Duplicate
             Else
                 Return Nothing
@@ -1436,7 +1437,7 @@ Namespace Gr2D
             Dim temp(0) As Double
             N = Count()
             For i As Integer = 1 To N
-                temp = Polygons(i).Points.GetUniqueOrdinates(App.Tol.PointMerge, "Y", True)
+                temp = Polygons(i).Points.GetUniqueOrdinates(App.Tol.PointMerge, inOrdinate, isSort)
                 outAll = Common.xApp.AddArrays(outAll, temp)
             Next
 
