@@ -517,6 +517,7 @@ Namespace Gr2D
         I = Nothing
 
       Catch ex As Exception
+        Throw
 
       End Try
 
