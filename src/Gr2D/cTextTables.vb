@@ -191,6 +191,7 @@ Public Class cTextTables : Implements iGraphicEntities2D
       lFileNum = FreeFile()
       ' Output mode replaces any existing file.
       FileOpen(lFileNum, inFile, OpenMode.Output)
+      Try
       ' The first table sets the column count and the header text. All of its rows are written,
       ' header rows included.
       lNCols = Tables(1).NCols
@@ -245,7 +246,10 @@ Public Class cTextTables : Implements iGraphicEntities2D
           End If
         End If
       Next
+      Finally
       FileClose(lFileNum)
+      End Try
+      Return True
     End If
   End Function
   '''<summary>
