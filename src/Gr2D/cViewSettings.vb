@@ -107,6 +107,7 @@ Namespace Gr2D
       Next
     End If
     inFile.WriteNodeEnd(XMLTag, inTabs)
+    Return True
 
   End Function
 
@@ -155,7 +156,7 @@ Namespace Gr2D
       End If
     End Get
     Set(ByVal Value As sViewOption)
-      If Index > 0 And Index <= Count() Then
+      If Index >= 0 And Index <= Count() Then
         Items(Index) = Value
       ElseIf Index >= 0 Then
         ReDim Preserve Items(Index)
