@@ -29,7 +29,7 @@ Namespace Gr2D
       If Math.Round(CalcVal, 5) = -1 Then
         CalcVal = Math.PI
       Else
-        CalcVal = Math.Acos(CalcVal)
+        CalcVal = Math.Acos(Math.Min(CalcVal, 1.0))
       End If
       ' With GetAcute the result is in 0..pi/2; otherwise it is in 0..pi.
       If GetAcute And CalcVal > (Math.PI / 2) Then
@@ -59,6 +59,7 @@ Namespace Gr2D
             ' Squared perpendicular distance. For point (1,1) and segment (0,0)-(2,0): c1=2 and
             ' c2=4, so 2 - 4/4 = 1, giving distance 1.
             Dist = Vector2.Dot(v3, v3) - (c1 * c1) / c2
+            Dist = Math.Abs(Dist)
             Dist = Math.Sqrt(Dist)
         Else
             Dist = Double.MaxValue
