@@ -234,8 +234,8 @@ Public Class sAnnotations2D : Implements iGraphicEntities2D
   Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
     Dim iItem As Int32
     For iItem = 1 To Count()
-      ' Dead items also widen the bounds, unlike in Draw2D.
-      Items(iItem).UpdateBounds(inBound)
+      ' Only live items widen the bounds, as in Draw2D.
+      If Items(iItem).IsAlive Then Items(iItem).UpdateBounds(inBound)
     Next
   End Sub
   '''<summary>
@@ -345,13 +345,12 @@ Public Class sAnnotations2D : Implements iGraphicEntities2D
   Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
     Dim NItems As Int32 = Count()
     Dim iItem As Int32 = Index
-    ' Applies the arrows to the item at Index and to every item after it, not only to that one
-    ' item.
-    While iItem <= NItems
+    ' Applies the arrows to the item at Index only.
+    If iItem <= NItems Then
       Items(iItem).ArrowStart = inAr1
       Items(iItem).ArrowEnd = inAr2
       iItem += 1
-    End While
+    End If
   End Sub
   '''<summary>
   ''' Clears the array of entities. Previous items are lost.
