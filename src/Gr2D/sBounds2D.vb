@@ -313,12 +313,12 @@ Public Structure sBounds2D
             MinX -= inMar.Left : MinY -= inMar.Bottom
             MaxX += inMar.Right : MaxY += inMar.Top
         Else
-            ' The right and top margins use Width() and Height() after the left and bottom margins
-            ' have already widened the box.
-            MinX -= inMar.Left * Width()
-            MinY -= inMar.Bottom * Height()
-            MaxX += inMar.Right * Width()
-            MaxY += inMar.Top * Height()
+            ' All margins use Width() and Height() taken before the box is widened.
+            Dim fx As Double = Width(), fy As Double = Height()
+            MinX -= inMar.Left * fx
+            MinY -= inMar.Bottom * fy
+            MaxX += inMar.Right * fx
+            MaxY += inMar.Top * fy
         End If
     End Sub
     Public Function WriteAttributesToXML(ByRef inFile As cXMLFile, _
