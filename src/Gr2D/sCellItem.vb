@@ -53,6 +53,7 @@ Partial Public Structure sCellItem
     ' These flags keep a Text or EqnText element from being overwritten by the Attributes line.
     Dim bText As Boolean = False
     Dim lEquation As Boolean = False
+    Dim bAttr As Boolean = False
     While Not inFile.EOF()
       inFile.ReadNextLine()
       Dim lAttries() As String
@@ -61,18 +62,18 @@ Partial Public Structure sCellItem
         Case Is = "Text"
           Text = inFile.ValString
           bText = True
-          ' Resets the spans to 1, so an Attributes line read before this element loses its ColID,
-          ' RowID, NCols and NRows.
-          ColID = 1 : RowID = 1 : NCols = 1 : NRows = 1
+          ' Resets the spans to 1 unless an Attributes line was already read before this element.
+          If Not bAttr Then ColID = 1 : RowID = 1 : NCols = 1 : NRows = 1
         Case Is = "EqnText"
           EquationScript = inFile.ValString
           lEquation = True
-          ColID = 1 : RowID = 1 : NCols = 1 : NRows = 1
+          If Not bAttr Then ColID = 1 : RowID = 1 : NCols = 1 : NRows = 1
         Case Is = "IDName"
           IDName = inFile.ValString
         Case Is = "ImageFile"
           ImageFile = inFile.ValString
         Case Is = "Attributes"
+          bAttr = True
           Try
             ' Any parse error is swallowed. Fields set before the failure keep their new values,
             ' and the rest keep their old ones.
