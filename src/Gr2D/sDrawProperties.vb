@@ -265,14 +265,13 @@ Public Structure sDrawProperties
     ''' </summary>
     Public Function GetBrush() As Brush
         Dim aBrush As Brush = New SolidBrush(Me.FillColor1)
-        If Me.FillGradient = -1 Then aBrush = New Drawing.Drawing2D.HatchBrush(Drawing.Drawing2D.HatchStyle.Horizontal, LineColor, Color.White)
+        If Me.FillGradient = -1 Then aBrush.Dispose() : aBrush = New Drawing.Drawing2D.HatchBrush(Drawing.Drawing2D.HatchStyle.Horizontal, LineColor, Color.White)
         Return aBrush
     End Function
 
     ''' <summary>
     ''' Returns Nothing when no file is named or the image cannot be loaded as a Bitmap. Errors are
-    ''' swallowed, so callers must check for Nothing. Image.FromFile keeps the file locked while the
-    ''' bitmap is alive.
+    ''' swallowed, so callers must check for Nothing.
     ''' </summary>
     Public Function GetTextureBrush() As TextureBrush
         If Me.TextureFile <> "" Then
@@ -280,6 +279,7 @@ Public Structure sDrawProperties
                 Dim aBitmap As Bitmap
                 aBitmap = Image.FromFile(Me.TextureFile, True)
                 Dim aTextureBrush As TextureBrush = New TextureBrush(aBitmap)
+                aBitmap.Dispose()
                 aTextureBrush.WrapMode = Drawing.Drawing2D.WrapMode.Tile
                 Return aTextureBrush
             Catch e As Exception
@@ -309,8 +309,8 @@ Public Structure sDrawProperties
 
     ''' <summary>
     ''' Only ClassVersion 1 is accepted, and fields are read in the order WriteSelf writes them. Any
-    ''' error inside the Try, including a bad version, is swallowed: fields read so far are kept and
-    ''' the rest stay unchanged. Only a Nothing stream reaches the caller.
+    ''' error inside the Try, including a bad version, is passed on to the caller, as is a Nothing
+    ''' stream.
     ''' </summary>
     Friend Sub ReadSelf(ByVal stream As IStreamRead) Implements ZENLELIXCommon.IFileIO.ReadSelf
 
@@ -350,7 +350,7 @@ Public Structure sDrawProperties
                 End If
             End With
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
