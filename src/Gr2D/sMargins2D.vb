@@ -95,6 +95,8 @@ Public Structure sMargins2D
 
         End With
 
+        Return True
+
     End Function
 
 End Structure
