@@ -93,11 +93,15 @@ Public Structure sPointPatternLine
         Dim aNumber As Integer
         Dim aCL As cLine2D
         Dim aLength As Double = inCL.Length
-        ' The point count always comes from Specing, whatever UseSpacing holds. Assigning to an
+        ' With UseSpacing set the point count comes from Specing, otherwise from TotalNumber. Assigning to an
         ' Integer rounds to nearest, ties to even: length 100 with spacing 30 gives 3, and with
         ' spacing 40 gives 2. A Specing of 0 makes the quotient infinite or NaN, and the
         ' conversion throws.
-        aNumber = aLength / Me.Specing
+        If Me.UseSpacing Then
+            aNumber = aLength / Me.Specing
+        Else
+            aNumber = Me.TotalNumber
+        End If
         aCL = inCL
         Dim oPoints As New cPoints2D(0)
 
