@@ -254,19 +254,19 @@ Public Structure sPointPatternPolyline
                     ' corner.
                     If Not IsEven(SPNTD) Then
                         K = K + 1
-                        Cap(K) = Corners(I).Caption
+                        SetCap(Cap, K, Corners(I).Caption)
                     End If
 
                     Dim tL As Double
                     tL = Lns(I).Length
-                    If tL > Edges(I).Specing Then
+                    If (Edges(I).UseSpacing AndAlso tL > Edges(I).Specing) OrElse (Not Edges(I).UseSpacing AndAlso Edges(I).TotalNumber > 0) Then
                         Dim NS As Integer
-                        NS = tL / Edges(I).Specing
+                        If Edges(I).UseSpacing Then NS = tL / Edges(I).Specing Else NS = Edges(I).TotalNumber
                         If NS > 0 Then
                             PtR = Lns(I).GetPointsAlongLength(NS, False)
                             For J = 1 To NS
                                 K = K + 1
-                                Cap(K) = Edges(I).Caption
+                                SetCap(Cap, K, Edges(I).Caption)
                             Next
                         End If
                         ' On an even pass the run starts at the first edge mark instead of the
@@ -281,30 +281,28 @@ Public Structure sPointPatternPolyline
 
 
                         ' Following segments on the same ray join the current run. Each one adds
-                        ' its corner, its edge marks and a closing corner.
+                        ' its corner and its edge marks.
                         For J = I + 1 To N1
                             If Lns(J).IsSameRayAsLine(Lns(I)) Then
                                 K = K + 1
-                                Cap(K) = Corners(J).Caption
+                                SetCap(Cap, K, Corners(J).Caption)
                                 Dim dL As Double
                                 dL = Lns(J).Length
-                                If dL > Edges(J).Specing Then
+                                If (Edges(J).UseSpacing AndAlso dL > Edges(J).Specing) OrElse (Not Edges(J).UseSpacing AndAlso Edges(J).TotalNumber > 0) Then
                                     Dim dN As Integer
-                                    dN = dL / Edges(J).Specing
+                                    If Edges(J).UseSpacing Then dN = dL / Edges(J).Specing Else dN = Edges(J).TotalNumber
                                     If dN > 0 Then
                                         PtR = Lns(J).GetPointsAlongLength(dN, False)
                                         For L = 1 To dN
                                             K = K + 1
-                                            Cap(K) = Edges(J).Caption
+                                            SetCap(Cap, K, Edges(J).Caption)
                                         Next
                                     End If
                                 End If
-                                K = K + 1
-                                Cap(K) = Corners(J).Caption
                             Else
                                 If Not IsEven(SPNTD) Then
                                     K = K + 1
-                                    Cap(K) = Corners(J + 1).Caption
+                                    SetCap(Cap, K, Corners(J + 1).Caption)
                                 End If
                                 ' The first segment not on the same ray ends the run at its start
                                 ' point. On an even pass the run ends at the last mark instead.
@@ -337,6 +335,24 @@ Public Structure sPointPatternPolyline
                                 Exit For
                             End If
                         Next J
+                        If Not tUseLast Then
+                            P2 = Lns(N1).Pt2
+                            If IsEven(SPNTD) And PtR.Count > 0 Then
+                                P2 = PtR(PtR.Count)
+                            End If
+                            If K > 1 Then
+                                Dim xL As New cLine2D(P1, P2)
+                                Dim xLOff As cLine2D
+                                xLOff = xL.GetOffsetLine(inDy)
+                                Dim tSL As String
+                                tSL = K.ToString & "-" & Edges(I).Caption
+                                Dim CL As New cCallOut2D(tSL)
+                                CL.MakeTwoDotCall(tSL, xL.Pt1, xL.Pt2, xLOff.Pt1, xLOff.Pt2)
+                                Anns.Add(CL)
+                            End If
+                            K = 0
+                            I = N1
+                        End If
                     Else
                         ' The last segment has no follower, so the run ends at its end point, or
                         ' at its last mark on an even pass.
@@ -364,6 +380,11 @@ Public Structure sPointPatternPolyline
         Return Anns
     End Function
 
+    Private Shared Sub SetCap(ByRef ioCap() As String, ByVal inK As Integer, ByVal inText As String)
+        If inK > ioCap.GetUpperBound(0) Then ReDim Preserve ioCap(inK * 2)
+        ioCap(inK) = inText
+    End Sub
+
 
     ''' <summary>
     ''' Only the defaults' caption, count and diameter, plus DiaScale and DrawProps, are written.
@@ -383,6 +404,7 @@ Public Structure sPointPatternPolyline
             DrawProps.WriteToXML(inFile, inTabs + 1)
             .WriteNodeEnd(inTag, inTabs)
         End With
+        Return True
 
     End Function
 
