@@ -35,7 +35,7 @@ Public Structure sSelectableList
         If inCheckDuplicate Then
             Dim tExists As Boolean
             tExists = False
-            For I = 0 To Count()
+            For I = 1 To Count()
                 If Items(I).Value = inVal Then
                     tExists = True
                     Exit For
@@ -69,7 +69,7 @@ Public Structure sSelectableList
             End If
             ' An index past Count grows the array to that index; the gap holds empty items.
             If Index >= 0 Then
-                ReDim Preserve Items(Index)
+                ReDim Preserve Items(Math.Max(Index, Count()))
                 Items(Index) = Value
             End If
         End Set
@@ -117,11 +117,13 @@ Public Structure sSelectableList
         Else
             SP = 1
         End If
-        For I = SP To Count() - 1
-            tVal = tVal & Item(I).Value & inSep
+        For I = SP To VV.GetUpperBound(0) - 1
+            tVal = tVal & VV(I) & inSep
         Next
         ' The last item gets no trailing separator: "a","b" with "," gives "a,b".
-        tVal = tVal & Item(Count()).Value
+        If VV.GetUpperBound(0) >= SP Then
+            tVal = tVal & VV(VV.GetUpperBound(0))
+        End If
         Return tVal
     End Function
 
