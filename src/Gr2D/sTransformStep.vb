@@ -17,8 +17,9 @@ Public Structure sTransformStep
         Ans.Value = Value.Clone
         Ans.CordSystem = Me.CordSystem
         Ans.CordOrigin = Me.CordOrigin
-        Ans.TransType = Me.TransType
-        Ans.TransType = Me.TransType
+        Ans.XMLTag = Me.XMLTag
+        Ans.Tag = Me.Tag
+        Ans.Params = Me.Params
         Return Ans
     End Function
 
