@@ -718,6 +718,7 @@ Partial Public Structure sView2D
                     If myStr = "" Then myStr = FormatDrawingScale(Me.ScaleX)
                     If myStr <> "" Then
                         If mySTP.AllCaps Then myStr = myStr.ToUpper
+                        myFont.Dispose()
                         myFont = mySTP.GetFont
                         mySize = inPaper.MeasureString(myStr, myFont)
                         myY1 = myY1 + (mySize.Height * 1.25)
