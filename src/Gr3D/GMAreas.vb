@@ -124,6 +124,13 @@ Namespace Gr3D
       xNew.Thickness = Thickness
       xNew.Loads = Loads.Clone
       xNew.Location = Location
+      xNew.Caption = Caption
+      xNew.ObjType = ObjType
+      xNew.DisplayTag = DisplayTag
+      xNew.Tag = Tag
+      xNew.ParentID = ParentID
+      xNew.ParentType = ParentType
+      xNew.IsAlive = IsAlive
       xNew.Ribs1 = Ribs1
       xNew.Ribs2 = Ribs2
       Return xNew
