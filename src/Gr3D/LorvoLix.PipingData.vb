@@ -320,7 +320,7 @@ Public Structure sHangerSpringConstant
         tP2 = Pt2
         ' Only Z is lowered. The rod length becomes the distance from Pt1 to this point, while its
         ' direction still comes from DirVector, Pt1 to Pt2.
-        tP2.Move(0, 0, -(tP.Z + PipeDia / 2 + RodDia / 4))
+        tP2.Move(0, 0, -(tP.Z - Pt1.Z + PipeDia / 2 + RodDia / 4))
         mRod = New sHangerRod(RodDia, Pt1, tP2, Pt3, 0)
 
         mEntC2 = mRod.GetLocalMesh(inMeshPref)
