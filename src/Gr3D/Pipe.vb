@@ -234,7 +234,7 @@ Partial Public Structure sPipeTeeUnEqual
             loMesh.Add(loCylR.GetGlobalMesh(inMeshPref, 0, 0))
         End If
         If inLT > 0 Then
-            loCylT = New sCylinder(PipeDia / 2, New sPoint3D(0, 0, 0), _
+            loCylT = New sCylinder(BranchDia / 2, New sPoint3D(0, 0, 0), _
                                    New sPoint3D(0, BendRadius + inLT, 0), BendRadius, 0)
             loMesh.Add(loCylT.GetGlobalMesh(inMeshPref, 0, 0))
         End If
