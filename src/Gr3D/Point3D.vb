@@ -226,7 +226,7 @@ Public Structure sPoints3D
         Set(ByVal value As sPoint3D)
             If Index > 0 And Index <= Count() Then
                 Points(Index) = value
-            ElseIf Index >= 0 Then
+            ElseIf Index > Count() OrElse (Index = 0 And Points Is Nothing) Then
                 ReDim Preserve Points(Index)
                 Points(Index) = value
             End If
