@@ -217,7 +217,7 @@ Public Structure sLines3D
                 ' Setting past Count grows the array to Index and keeps the existing lines. Any
                 ' slots in between stay zeroed.
                 If Index >= 0 Then
-                    ReDim Preserve Lines(Index)
+                    ReDim Preserve Lines(Math.Max(Index, Count()))
                     Lines(Index) = Value
                 End If
             End If
