@@ -49,7 +49,7 @@ Public Module mVectors3
             Return 0.0
         Else
             Dim d As Double = sVector3.Dot(s1, s2) / Math.Sqrt(p)
-            d = Math.Acos(d)
+            d = Math.Acos(Math.Max(-1.0, Math.Min(1.0, d)))
             ' GetAcute folds obtuse angles, so 2π/3 becomes π/3.
             If GetAcute And d > Math.PI / 2 Then Return Math.PI - d Else Return d
         End If
