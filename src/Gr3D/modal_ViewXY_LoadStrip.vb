@@ -391,11 +391,13 @@ Partial Public Structure sGMPolygon
     Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
         ' Points gets a new array, so resizing the copy's points or replacing one of them does not
         ' reach this polygon.
-        Return New sGMPolygon With {.IDName = Me.IDName, .Caption = Me.Caption, .Points = Me.Points.Clone, .Thickness = Me.Thickness,
+        Return New sGMPolygon With {.IDName = Me.IDName, .Caption = Me.Caption, .Points = Me.Points?.Clone, .Thickness = Me.Thickness,
         .Loads = Me.Loads.Clone, .Location = Me.Location, .ObjType = Me.ObjType, .DisplayTag = Me.DisplayTag, .Tag = Me.Tag, .Tag1 = Me.Tag1,
-        .Tag2 = Me.Tag2, .Tag3 = Me.Tag3, .Tag4 = Me.Tag4}
+        .Tag2 = Me.Tag2, .Tag3 = Me.Tag3, .Tag4 = Me.Tag4, .IsAlive = Me.IsAlive, .ParentID = Me.ParentID, .ParentType = Me.ParentType,
+        .ParamID = Me.ParamID}
     End Function
     Public Sub AssignColor(ByVal inClr As Integer) Implements iGeomEntity3D.AssignColor
+        If Me.Points Is Nothing Then Return
         For i As Integer = 0 To Me.Points.Count - 1
             Me.Points(i).Color = inClr
         Next i
