@@ -40,6 +40,11 @@ Public Structure sGMLine
         tmp.ObjType = ObjType
         tmp.DisplayTag = DisplayTag
         tmp.Location = Location
+        tmp.Caption = Caption
+        tmp.IDName = IDName
+        tmp.ParentID = ParentID
+        tmp.ParentType = ParentType
+        tmp.Params = Params
         Return tmp
 
     End Function
@@ -256,7 +261,7 @@ Public Structure sGMLine
         tScale = (inSx + inSy + inSz) / 3
         'update xsection width here
 
-        XSection.Scale(inSx)
+        XSection.Scale(tScale)
 
     End Sub
     Public Function SelectAtPoint(inX As Double, inY As Double) As Boolean Implements iGeomEntity3D.SelectAtPoint
