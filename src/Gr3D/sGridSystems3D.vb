@@ -29,7 +29,7 @@ Namespace Gr3D
             asReturn = New sGridSystems3D(myCount)
             ' Array.Clone copies each structure element by value, but any reference-typed fields
             ' inside an element are shared with the original.
-            asReturn.Items = Items.Clone
+            If Items IsNot Nothing Then asReturn.Items = Items.Clone
             Return asReturn
         End Function
 
