@@ -26,6 +26,7 @@ Public Class ZENLELIXComboBox
 #End Region
 #Region " Private Events And Functions "
     Private Sub ZENLELIXComboBox_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles Me.DrawItem
+        e.DrawBackground()
         ' An index of -1 means there is no item to draw.
         If (e.Index <> -1) And (Not (myIML Is Nothing)) Then
             Dim thefont As Font = e.Font
@@ -44,6 +45,7 @@ Public Class ZENLELIXComboBox
             Dim xpos As Integer = 1
             e.Graphics.DrawString(txt, thefont, Brushes.Black, xpos, e.Bounds.Top)
         End If
+        e.DrawFocusRectangle()
     End Sub
     Private Sub ZENLELIXComboBox_MeasureItem(ByVal sender As Object, ByVal e As System.Windows.Forms.MeasureItemEventArgs) Handles Me.MeasureItem
         If Not (myIML Is Nothing) Then
