@@ -26,6 +26,7 @@ Namespace UI
         Private myPrevVal As Object
         Private myDefVal As Object
         Private myGridCell As DataGridViewCell
+        Private myFont As Font
 
         Public Sub New()
             ' Only the initial form width; InitializeDisplay resets the size using DPI-scaled
@@ -114,7 +115,8 @@ Namespace UI
             Dim width As Integer = CInt(200 * xApp.CurrDpiScaleX)
             Dim top As Integer = boarder
             Dim height As Integer = CInt(18 * xApp.CurrDpiScaleY)
-            Dim fnt As New Font("Arial", 8)
+            If myFont Is Nothing Then myFont = New Font("Arial", 8)
+            Dim fnt As Font = myFont
             Dim pt As Point
             Dim bounds As Rectangle
 
@@ -122,6 +124,10 @@ Namespace UI
             myGridCell = inCell
             myPrevVal = inPrevVal
             myDefVal = inDefVal
+            myLblPrevious.Visible = False
+            myLblDefault.Visible = False
+            myLblList.Visible = False
+            myCmbList.Visible = False
 
             With myLblMessage
                 .Text = inMsg
