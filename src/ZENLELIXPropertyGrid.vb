@@ -10,6 +10,7 @@ Partial Public Class ZENLELIXPropertyGrid
             ' Only the key code is checked, so Shift+Tab also moves forward.
             If m.WParam = VK_TAB Then
                 Dim itm As GridItem = Me.SelectedGridItem
+                If itm Is Nothing OrElse itm.Parent Is Nothing Then Return MyBase.ProcessKeyPreview(m)
                 Dim parItm As GridItem = itm.Parent
                 Dim i As Integer
                 For i = 0 To parItm.GridItems.Count - 1
