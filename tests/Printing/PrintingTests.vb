@@ -234,4 +234,12 @@ Public Class PrintingTests
         Assert.Equal(aArea.Y1 + aArea.Height / 2, (aLow.MinY + aHigh.MaxY) / 2, 6)
     End Sub
 
+    <Fact>
+    Public Sub ReportWithNoPagesTurnsToNoPage()
+        StartupTests.StartApp()
+        Dim aReport As New cReportOld()
+        Assert.Null(aReport.NextPage())
+        Assert.Null(aReport.PreviousPage())
+    End Sub
+
 End Class
