@@ -88,4 +88,17 @@ Public Class TextFileTests
         Assert.Equal(0, xApp.SubToPara(xApp.ParaToSub(empty)).Count)
     End Sub
 
+    <Fact>
+    Public Sub SubParameterSetNeverFilledWritesAndReadsBack()
+        Dim subSet As sSubParameterInTextSet
+        subSet.Name = "Pars"
+        Dim stream As New cTagStream()
+        CType(subSet, IFileIO).WriteSelf(stream)
+        stream.Rewind()
+        Dim boxed As IFileIO = New sSubParameterInTextSet()
+        boxed.ReadSelf(stream)
+        Assert.Equal("Pars", CType(boxed, sSubParameterInTextSet).Name)
+        Assert.Equal(0, CType(boxed, sSubParameterInTextSet).Count)
+    End Sub
+
 End Class
