@@ -71,9 +71,9 @@ Public Structure sHangerRigid
         midPt.Move(Pt1.X, Pt1.Y, Pt1.Z)
         GetLocalMesh.Add(clampLM)
         Dim Pt2Save As sPoint3D = Pt2
-        ' Lowers Pt2 by midPt.Z plus the pipe radius plus a quarter of the rod diameter before the
-        ' rod is built.
-        Pt2.Move(0, 0, -(midPt.Z + PipeDia / 2 + RodDia / 4))
+        ' Lowers Pt2 by midPt's height above Pt1 plus the pipe radius plus a quarter of the rod
+        ' diameter before the rod is built.
+        Pt2.Move(0, 0, -(midPt.Z - Pt1.Z + PipeDia / 2 + RodDia / 4))
         Dim hanger1 As New sHangerRod(RodDia, Pt1, Pt2, Pt3, 0)
         Dim hangerLM As sGMEntities = hanger1.GetLocalMesh(inMeshPref)
         ' The order matters: undo the plan angle, then align local Z with Pt1 to Pt2, and only
