@@ -1648,6 +1648,7 @@ Namespace Gr2D
                                     End Select
 
                                     inPaper.DrawImage(lImage, lXDraw, lYDraw, lWDraw, lHDraw)
+                                    If Cells(LR, LC).Image Is Nothing Then lImage.Dispose()
                                 End If
                             End If
                         Next
