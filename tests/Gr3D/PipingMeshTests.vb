@@ -45,6 +45,19 @@ Public Class PipingMeshTests
     End Sub
 
     <Fact>
+    Public Sub HangersRaisedBy1000MeshAsHighAgain()
+        StartupTests.StartApp()
+        Dim pref As New Gr3D.cMeshPreferences()
+        ' The rod runs up to Pt2 whatever the pipe's elevation.
+        Dim lowC As Gr3D.sBounds3D = Bounds(New Gr3D.sHangerSpringConstant(10, 100, 120, 10, 300, 40, 5, Pt(0, 0, 0), Pt(0, 0, 800), Pt(100, 0, 0), Pt(100, 0, 50)).GetGlobalMesh(pref))
+        Dim highC As Gr3D.sBounds3D = Bounds(New Gr3D.sHangerSpringConstant(10, 100, 120, 10, 300, 40, 5, Pt(0, 0, 1000), Pt(0, 0, 1800), Pt(100, 0, 1000), Pt(100, 0, 1050)).GetGlobalMesh(pref))
+        Assert.Equal(CDbl(lowC.MaxZ) + 1000, CDbl(highC.MaxZ), 3)
+        Dim lowR As Gr3D.sBounds3D = Bounds(New Gr3D.sHangerRigid(10, 100, 40, 5, Pt(0, 0, 0), Pt(0, 0, 600), Pt(100, 0, 0)).GetGlobalMesh(pref))
+        Dim highR As Gr3D.sBounds3D = Bounds(New Gr3D.sHangerRigid(10, 100, 40, 5, Pt(0, 0, 1000), Pt(0, 0, 1600), Pt(100, 0, 1000)).GetGlobalMesh(pref))
+        Assert.Equal(CDbl(lowR.MaxZ) + 1000, CDbl(highR.MaxZ), 3)
+    End Sub
+
+    <Fact>
     Public Sub PipeAlongPolyLineWithArcFollowsEveryLeg()
         StartupTests.StartApp()
         Dim ds As New Gr3D.cDisplaySettings()
