@@ -93,4 +93,23 @@ Public Class CollectionViewTests
         Assert.Equal(10.0, lins2(2).Pt2.Y, 9)
     End Sub
 
+    ''' <summary>A polygon with a curve segment reads its curve back from XML.</summary>
+    <Fact>
+    Public Sub CurvedPolygonRoundTripsThroughXML()
+        StartupTests.StartApp()
+        Dim pg As New cPolygon2D(New cRectangle2D(0, 0, 2, 2))
+        pg.CurveSegments.Add(New cCurveSegment(P(0, 0), P(1, 1), P(2, 0)))
+        Dim f As String = IO.Path.GetTempFileName()
+        Dim w As New cXMLFile(f, OpenMode.Output)
+        pg.WriteToXML(w, 0)
+        w.CloseFile()
+        Dim r As New cXMLFile(f, OpenMode.Input)
+        Dim pg2 As New cPolygon2D(New cRectangle2D(5, 5, 1, 1))
+        pg2.ReadFromXML(r, "")
+        r.CloseFile()
+        IO.File.Delete(f)
+        Assert.Equal(1, pg2.CurveSegments.Count)
+        Assert.Equal(CurveTypes.Circular, pg2.CurveSegments.Items(1).CurveType)
+    End Sub
+
 End Class
