@@ -99,4 +99,16 @@ Public Class TextTableEquationTests
         Assert.True(CountInk(bm) > 0)
     End Sub
 
+    ''' <summary>A copy of an equation box draws the same equation.</summary>
+    <Fact>
+    Public Sub EquationCopyDrawsTheEquation()
+        StartupTests.StartApp()
+        Dim eq As New cEquationBox("a = b/c", P(1, 1), 0.0)
+        eq.TextProps = New sTextProperties(Color.Black, "Arial", 10)
+        Dim copy As cEquationBox = eq.Duplicate()
+        Dim ink As Integer = CountInk(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) eq.Draw2D(g, v)))
+        Assert.True(ink > 0)
+        Assert.Equal(ink, CountInk(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) copy.Draw2D(g, v))))
+    End Sub
+
 End Class
