@@ -345,6 +345,7 @@ Namespace Gr2D
         Public Sub SetBorderFormat(ByVal LineColor As Color, ByVal FillColor As Color, Optional ByVal Outlined As Boolean = True,
                                    Optional ByVal LineWidth As Double = 1.0, Optional ByVal Filled As Boolean = False, Optional ByVal Transparency As Integer = 0)
             BorderFmt.Filled = Filled
+            BorderFmt.FillColor1 = FillColor
             BorderFmt.LineColor = LineColor
             BorderFmt.LineWidth = LineWidth
             BorderFmt.Outlined = Outlined
