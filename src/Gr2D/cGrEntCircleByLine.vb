@@ -591,6 +591,7 @@ Public Class cGrEntCurveGeneral
             ' AddCurve makes a GDI+ cardinal spline through every point.
             gpath.AddCurve(pts)
             pl = New cPolyLine2D(gpath, xApp.App.Tol.GDIShapeFactor)
+            gpath.Dispose()
             'if the selection box cuts into the curve at all then the select is true
             If pl.SelectAtPoint(inX, inY) Then
                 Selected = True
@@ -752,6 +753,7 @@ Public Class cGrEntCurveBezier4
 
                 'convert to curve
                 pts = gpath.PathPoints
+                gpath.Dispose()
                 ptsg = myViewer.GetProjectedPoints(pts)
 
 
@@ -843,6 +845,7 @@ Public Class cGrEntCurveBezier4
 
         gpath.Flatten()
         pts = gpath.PathPoints
+        gpath.Dispose()
         ptsg = myViewer.GetProjectedPoints(pts)
 
         Dim outVal As New cPolyLines2D(1)
