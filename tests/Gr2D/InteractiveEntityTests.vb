@@ -172,4 +172,14 @@ Public Class InteractiveEntityTests
         Assert.False(d.SelectAtPoint(5, 1))
     End Sub
 
+    ''' <summary>A cGrEntCircleInRect made from a centre and a radius keeps that radius when drawn.</summary>
+    <Fact>
+    Public Sub CircleInRectKeepsItsRadiusWhenDrawn()
+        StartupTests.StartApp()
+        Dim c As New cGrEntCircleInRect(1, 2, 3)
+        c.DrawProperties = New sDrawProperties(Color.Black, 1)
+        DrawOnBitmap(New sBounds2D(-3, -2, 5, 6), Sub(g, v) c.Draw2D(g, v))
+        Assert.Equal("-2,-1,4,5", Bnd(c))
+    End Sub
+
 End Class
