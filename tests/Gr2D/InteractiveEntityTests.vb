@@ -182,4 +182,15 @@ Public Class InteractiveEntityTests
         Assert.Equal("-2,-1,4,5", Bnd(c))
     End Sub
 
+    ''' <summary>A cGrEntEllipseCutY sits on the rectangle it is made from.</summary>
+    <Fact>
+    Public Sub EllipseCutYSitsOnItsRectangle()
+        StartupTests.StartApp()
+        Dim e As New cGrEntEllipseCutY(10, 5, 4, 2, 0)
+        Dim b As New sBounds2D(0.0)
+        e.UpdateBounds(b)
+        Assert.Equal(10.0, b.MinX, 2)
+        Assert.Equal(5.0, (b.MinY + b.MaxY) / 2, 2)
+    End Sub
+
 End Class
