@@ -146,6 +146,18 @@ Public Class InteractiveEntityTests
         Assert.True(c.SelectAtPoint(3, -3))
     End Sub
 
+    ''' <summary>A line drawn right to left with its caption shown keeps its end points.</summary>
+    <Fact>
+    Public Sub LineCaptionLeavesTheLineDirection()
+        StartupTests.StartApp()
+        Dim ln As New cGrEntLine(4, 0, 0, 0)
+        ln.Caption = "A" : ln.ShowCaption = True
+        ln.TextProperties = New sTextProperties(Color.Black, "Arial", 0)
+        DrawOnBitmap(New sBounds2D(-1, -3, 5, 3), Sub(g, v) ln.Draw2D(g, v))
+        Assert.Equal(4.0, ln.Line.Pt1.X)
+        Assert.Equal(0.0, ln.Line.Pt2.X)
+    End Sub
+
     ''' <summary>Issue 22 item 3: a cGrEntCurveGeneral is picked on its curve, drawn or not.</summary>
     <Fact>
     Public Sub CurveIsPickedOnItsCurve()
