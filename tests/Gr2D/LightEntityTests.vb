@@ -105,4 +105,17 @@ Public Class LightEntityTests
         Assert.Equal("7,3,7,7", String.Format("{0},{1},{2},{3}", gl.CLine.Pt1.X, gl.CLine.Pt1.Y, gl.CLine.Pt2.X, gl.CLine.Pt2.Y))
     End Sub
 
+    ''' <summary>Grid lines crossed by a line are gathered from a set of grid systems.</summary>
+    <Fact>
+    Public Sub GridSystemsGiveTheLinesAcrossALine()
+        StartupTests.StartApp()
+        Dim gss As New cGridSystems2D(1)
+        gss.GridSys(1).GridLines.Add(New cGridLine2D("A", GridLineDirections.X, 0))
+        gss.GridSys(1).GridLines.Add(New cGridLine2D("B", GridLineDirections.X, 10))
+        gss.GridSys(1).GenerateLinesForGridLines()
+        Dim gls As cGridLines2D = gss.GetPlanGridLinesAccrossLine(New cLine2D(-5, 0, 15, 0))
+        Assert.Equal(3, gls.Count())                                    ' the two crossed lines and a guide line
+        Assert.Equal(15.0, gls.GridLines(2).Cord, 6)
+    End Sub
+
 End Class
