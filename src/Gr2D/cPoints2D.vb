@@ -275,7 +275,7 @@ Namespace Gr2D
             Set(ByVal value As sPoint2D)
                 If Index > 0 And Index <= Count() Then
                     Me.Points(Index) = value
-                ElseIf Index >= 0 Then
+                ElseIf Index > Count() Then
                     ReDim Preserve Me.Points(Index)
                     Me.Points(Index) = value
                 End If
