@@ -403,7 +403,7 @@ Public Class cRectangles2D
 
                 Items(Index) = value
 
-            ElseIf Index >= 0 Then
+            ElseIf Index > Me.Count Then
                 ' An index past Count grows the array, leaving any skipped slots as Nothing.
                 ' Negative indexes are ignored.
                 ReDim Preserve Items(Index)
