@@ -222,6 +222,7 @@ Public Class cGrEntCircleByLine
             If (tdrp.Filled) Then
                 Dim mybrush As System.Drawing.Brush = tdrp.GetBrush
                 inPaper.FillEllipse(mybrush, bounds)
+                mybrush.Dispose()
             End If
 
             If (tdrp.Outlined) Then
@@ -239,10 +240,12 @@ Public Class cGrEntCircleByLine
             If (myMakePolygon) Then
                 tdrp.Filled = False
                 tdrp.LineStyle = System.Drawing.Drawing2D.DashStyle.Dash
+                mypen.Dispose()
                 mypen = tdrp.GetPen
                 inPaper.DrawEllipse(mypen, bounds)
             End If
         End If
+        mypen.Dispose()
 
         'draw the pattern
         If myPointPattern.Alive Then
