@@ -602,6 +602,8 @@ Namespace Gr2D
         ' The arrow sits three quarters of the way along the last edge, from point N - 1 to point
         ' N, and points along it.
         Arrow.Draw2D(inPaper, inViewer, L.GetPointAtXFraction(0.75), False, -L.AngleDeg, DrawProps.LineColor, Pen, Brush)
+        Pen.Dispose()
+        Brush.Dispose()
       End If
     End Sub
     '
