@@ -137,6 +137,8 @@ Namespace Gr2D
             ' The arrow sits three quarters of the way from Pt1, at 1.5 times scale, turned by the
             ' negative line angle.
             arrowUp.Draw2D(inPaper, inViewer, GetPointAtXFraction(0.75), False, -AngleDeg, DrawProps.LineColor, cPen, cBrush)
+            cPen.Dispose()
+            cBrush.Dispose()
         End Sub
 
 #End Region
