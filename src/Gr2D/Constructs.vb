@@ -342,9 +342,8 @@ Public Structure sTextProperties
                     Params.UpdateTextString(strVal)
 
                     .Read("TabWidthsCount", intVal)
-                    ' ReDim takes an upper bound, so the array gets intVal + 1 slots and the last
-                    ' one stays 0.
-                    ReDim TabWidths(intVal)
+                    ' ReDim takes an upper bound, so intVal - 1 gives the intVal slots WriteSelf wrote.
+                    ReDim TabWidths(intVal - 1)
 
                     For i = 0 To intVal - 1
                         .Read("TabWidths(" & i & ")", TabWidths(i))
