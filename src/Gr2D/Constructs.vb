@@ -305,8 +305,7 @@ Public Structure sTextProperties
 
         If stream Is Nothing Then Throw New cException(cException.eType.InvalidStream)
 
-        ' Any failure below, including a bad class version or an unknown enum name, is swallowed.
-        ' Fields read before the failure keep their new values.
+        ' Any failure below, including a bad class version or an unknown enum name, is passed on.
         Try
             With stream
                 .Read("ClassVersion", classVersion)
@@ -354,6 +353,7 @@ Public Structure sTextProperties
                 End If
             End With
         Catch e As Exception
+            Throw
         End Try
 
     End Sub
