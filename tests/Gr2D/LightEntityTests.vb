@@ -118,4 +118,14 @@ Public Class LightEntityTests
         Assert.Equal(15.0, gls.GridLines(2).Cord, 6)
     End Sub
 
+    ''' <summary>A path of a line and then an arc (start, middle, end) draws.</summary>
+    <Fact>
+    Public Sub PathEndingInAnArcDraws()
+        StartupTests.StartApp()
+        Dim pl As New cPolyLine2D(4)
+        pl.Points(1) = P(0, 0) : pl.Points(2) = P(1, 0) : pl.Points(3) = P(2, 1) : pl.Points(4) = P(1, 2)
+        pl.Points.Points(2).OnArc = True
+        Assert.True(CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 3, 3), Sub(g, v) pl.Draw2D(g, v))) > 0, "path drew nothing")
+    End Sub
+
 End Class
