@@ -162,4 +162,14 @@ Public Class GeometryTests
         Assert.Equal(0.0, fl.Pt2.X, 9) : Assert.Equal(1.0, fl.Pt2.Y, 9)
     End Sub
 
+    ''' <summary>Relative margins are fractions of the box before it grows, on every side.</summary>
+    <Fact>
+    Public Sub RelativeMarginsGrowTheBoxEvenly()
+        StartupTests.StartApp()
+        Dim b As New sBounds2D(0, 0, 10, 10)
+        b.AdjustByMargins(New sMargins2D(0.1, 0.1, 0.1, 0.1, False))
+        Assert.Equal(-1.0, b.MinX, 9) : Assert.Equal(-1.0, b.MinY, 9)
+        Assert.Equal(11.0, b.MaxX, 9) : Assert.Equal(11.0, b.MaxY, 9)
+    End Sub
+
 End Class
