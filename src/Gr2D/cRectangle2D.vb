@@ -116,6 +116,7 @@ Partial Public Class cRectangle2D
                                      "Y1", DblToStr(Y1), _
                                      "W", DblToStr(Width), _
                                      "H", DblToStr(Height))
+        Return True
 
     End Function
 
