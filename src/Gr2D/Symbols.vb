@@ -431,6 +431,7 @@ Public Structure sPoint2D : Implements iGraphicEntity2D : Implements IComparable
     With inFile
       .WriteAttributeLine(inTag, inTabs, "X", xApp.DblToStr(X), "Y", xApp.DblToStr(Y))
     End With
+    Return True
   End Function
   Public Property DisplayTag As String Implements iGraphicEntity2D.DisplayTag
     Get
