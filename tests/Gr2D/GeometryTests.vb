@@ -172,4 +172,12 @@ Public Class GeometryTests
         Assert.Equal(11.0, b.MaxX, 9) : Assert.Equal(11.0, b.MaxY, 9)
     End Sub
 
+    ''' <summary>A point pattern line set by count puts that many points on the line.</summary>
+    <Fact>
+    Public Sub PointPatternLineByCountGivesItsPoints()
+        StartupTests.StartApp()
+        Dim pp As New sPointPatternLine(3, 1.0)
+        Assert.Equal(3, pp.GetPoints(New cLine2D(0, 0, 10, 0)).Count)
+    End Sub
+
 End Class
