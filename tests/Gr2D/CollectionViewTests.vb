@@ -112,4 +112,14 @@ Public Class CollectionViewTests
         Assert.Equal(CurveTypes.Circular, pg2.CurveSegments.Items(1).CurveType)
     End Sub
 
+    ''' <summary>sSelectableList: Add with the duplicate check on a new list adds a value once.</summary>
+    <Fact>
+    Public Sub SelectableListAddsAValueOnceWithDuplicateCheck()
+        StartupTests.StartApp()
+        Dim lst As New sSelectableList
+        lst.Add("a", True, "", True)
+        lst.Add("a", True, "", True)
+        Assert.Equal(1, lst.Count())
+    End Sub
+
 End Class
