@@ -1329,7 +1329,7 @@ Public Class cLines2D : Implements iGraphicEntities2D
     ''' </summary>
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
         For i As Integer = 1 To Count()
-            Me.Lines(i).UpdateBounds(inBound)
+            If Me.Lines(i).Alive Then Me.Lines(i).UpdateBounds(inBound)
         Next
     End Sub
 
