@@ -450,7 +450,7 @@ Public Class cPolyLines2D
     Dim Lim As Integer
     Lim = Me.Count
     For I As Integer = 1 To Lim
-      PLines(I).UpdateBounds(inBound)
+      If PLines(I).Alive Then PLines(I).UpdateBounds(inBound)
     Next
   End Sub
   Public Function Count() As Integer
