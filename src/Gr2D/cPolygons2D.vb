@@ -1372,7 +1372,7 @@ Namespace Gr2D
         End Sub
         Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
             For i As Integer = 1 To Count()
-                Polygons(i).UpdateBounds(inBound)
+                If Polygons(i).Alive Then Polygons(i).UpdateBounds(inBound)
             Next
         End Sub
         ''' <summary>
