@@ -316,7 +316,7 @@ Namespace Gr2D
         End Sub
         Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
             For nL As Integer = 1 To Count()
-                Items(nL).UpdateBounds(inBound)
+                If Items(nL).Alive Then Items(nL).UpdateBounds(inBound)
             Next nL
         End Sub
         Public Function Count() As Integer Implements iGraphicEntities2D.Count
