@@ -130,10 +130,10 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
         myX0 = myRect.X0 : myY0 = myRect.Y0
         With inViewer
             myEllipseDevice.X = .ProjectedToDeviceX(myX1)
-            myEllipseDevice.Y = .ProjectedToDeviceY(myY1)
+            myEllipseDevice.Y = .ProjectedToDeviceY(myY2)
             ' Device size is the difference between the two projected corners.
             myEllipseDevice.Width = .ProjectedToDeviceX(myX2) - myEllipseDevice.X
-            myEllipseDevice.Height = .ProjectedToDeviceY(myY2) - myEllipseDevice.Y
+            myEllipseDevice.Height = .ProjectedToDeviceY(myY1) - myEllipseDevice.Y
         End With
 
         myDrawProps = Me.DrawProperties
@@ -143,10 +143,12 @@ Public Class cGrEntCircleInRect : Inherits cGraphicEntity
         If myDrawProps.Filled Then
             myBrush = myDrawProps.GetBrush
             inPaper.FillEllipse(myBrush, myEllipseDevice)
+            myBrush.Dispose()
         End If
         If myDrawProps.Outlined Then
             inPaper.DrawEllipse(myPen, myEllipseDevice)
         End If
+        myPen.Dispose()
         'Draw rect outline if value is set to true
         myRect.Selected = Selected
         ' The rectangle is shown while selected or once after a resize. The flag is cleared here,
