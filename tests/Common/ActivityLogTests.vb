@@ -1,4 +1,4 @@
-''' <summary>Job 7: the activity log on a message label, a tree and a grid.</summary>
+''' <summary>The activity log on a message label, a tree and a grid.</summary>
 Public Class ActivityLogTests
 
     <Fact>
@@ -58,7 +58,7 @@ Public Class ActivityLogTests
         Assert.Equal(2, leg.RowID)
     End Sub
 
-    ''' <summary>Issue 24: ChangeStatus shows in the activity's own grid row; UpdateGridDisplay adds no rows twice.</summary>
+    ''' <summary>ChangeStatus shows in the activity's own grid row; UpdateGridDisplay adds no rows twice.</summary>
     <Fact>
     Public Sub GridRowsShowTheStatusOnce()
         StartupTests.StartApp()

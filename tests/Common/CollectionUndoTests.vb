@@ -1,4 +1,4 @@
-''' <summary>Job 10: object collections and the undo and redo lists.</summary>
+''' <summary>Object collections and the undo and redo lists.</summary>
 Public Class CollectionUndoTests
 
     Private Shared Function Obj(ByVal inCap As String) As cBaseObject

@@ -1,4 +1,4 @@
-''' <summary>Job 3: tolerant comparisons, angles, rounding, 1-based lists and equations.</summary>
+''' <summary>Tolerant comparisons, angles, rounding, 1-based lists and equations.</summary>
 Public Class MathsTests
 
     <Fact>
@@ -61,7 +61,7 @@ Public Class MathsTests
         Assert.Equal(0.0, xApp.ConvertExpressionToValue(B, H, X, Y, "2)+1"))   ' unbalanced bracket
     End Sub
 
-    ''' <summary>Issue 24: a variable's negative value keeps its sign before and after an operator.</summary>
+    ''' <summary>A variable's negative value keeps its sign before and after an operator.</summary>
     <Fact>
     Public Sub ExpressionsWithANegativeVariable()
         StartupTests.StartApp()

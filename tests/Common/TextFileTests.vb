@@ -1,4 +1,4 @@
-''' <summary>Job 6: comma text sheets and items held as text.</summary>
+''' <summary>Comma text sheets and items held as text.</summary>
 Public Class TextFileTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Job 4: Greek names, sequence numbers, decimal marks, enum descriptions and colour text.</summary>
+''' <summary>Greek names, sequence numbers, decimal marks, enum descriptions and colour text.</summary>
 Public Class TextTests
 
     Public Enum Shapes

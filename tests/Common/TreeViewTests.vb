@@ -1,4 +1,4 @@
-''' <summary>Job 8: tree nodes for objects and for general tree items with sub-items and references.</summary>
+''' <summary>Tree nodes for objects and for general tree items with sub-items and references.</summary>
 Public Class TreeViewTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Job 2: units, formatting and unit factors on the kip-inch database of StartApp.</summary>
+''' <summary>Units, formatting and unit factors on the kip-inch database of StartApp.</summary>
 Public Class UnitsTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Job 9: validating entered text, and the validator pop-up on a text box.</summary>
+''' <summary>Validating entered text, and the validator pop-up on a text box.</summary>
 Public Class ValidationTests
 
     <Fact>

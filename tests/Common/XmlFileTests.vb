@@ -1,4 +1,4 @@
-''' <summary>Job 5: cXMLFile write and read back, cXMLArray in memory and on disk, CloneObject.</summary>
+''' <summary>cXMLFile write and read back, cXMLArray in memory and on disk, CloneObject.</summary>
 Public Class XmlFileTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Issue 14 job 2: the 1-based collections and the sView2D scene.</summary>
+''' <summary>The 1-based collections and the sView2D scene.</summary>
 Public Class CollectionViewTests
 
     ''' <summary>A view holding each kind of entity: move, bounds, snap points, a copy through XML, layers switched by display tag and type, and drawing.</summary>

@@ -1,7 +1,7 @@
-''' <summary>Issue 14 job 4 (geometry) and the issue 4 drawing test.</summary>
+''' <summary>Geometry, and an L-shaped polygon drawn.</summary>
 Public Class GeometryTests
 
-    ''' <summary>Issue 4: an L-shaped cPolygon2D: area, centroid and section properties, then drawn onto a Bitmap.</summary>
+    ''' <summary>An L-shaped cPolygon2D: area, centroid and section properties, then drawn onto a Bitmap.</summary>
     <Fact>
     Public Sub PolygonAreaCentroidPropsAndDraw()
         StartupTests.StartApp()
@@ -116,7 +116,7 @@ Public Class GeometryTests
         Assert.Equal(Math.PI / 2, arc.ArcPart(0.25, 0.75).GetLength(), 9)
     End Sub
 
-    ''' <summary>Issue 21 items 1-5: strips of a shape below zero, double offset corners, a loose line is no closed path, packing, flip about y = x.</summary>
+    ''' <summary>Strips of a shape below zero, double offset corners, a loose line is no closed path, packing, flip about y = x.</summary>
     <Fact>
     Public Sub StripsDoubleOffsetPathsPackingAndFlip()
         StartupTests.StartApp()
@@ -139,7 +139,7 @@ Public Class GeometryTests
         Assert.Equal(2, paths.Count)
         Assert.Equal(6.0, SumArea(paths), 6)
 
-        ' The issue's set: a column past the first, and a new group; then a column started by a stacked item.
+        ' A column past the first, and a new group; then a column started by a stacked item.
         For Each whs As Double() In {New Double() {3, 2, 3, 2, 2, 5, 1, 1, 4, 1, 2, 2}, New Double() {2, 2, 1, 1, 1, 2, 1, 1}}
             Dim rs As New cRectangles2D(0)
             For j As Integer = 0 To whs.Length - 1 Step 2

@@ -1,4 +1,4 @@
-''' <summary>Issue 14 jobs 6 and 7: grid systems, colour scales and contours; drawing styles.</summary>
+''' <summary>Grid systems, colour scales and contours; drawing styles.</summary>
 Public Class GridColourStyleTests
 
     ''' <summary>An orthogonal plan grid and its 2D view, both drawn; a colour scale by value, index and ID; contour bands over a triangle.</summary>

@@ -1,4 +1,4 @@
-''' <summary>Issue 14 job 3: the interactive cGrEnt… objects: sizing, handles, transforms, selection, snap points, drawing.</summary>
+''' <summary>The interactive cGrEnt… objects: sizing, handles, transforms, selection, snap points, drawing.</summary>
 Public Class InteractiveEntityTests
     Inherits ViewerKit
 
@@ -97,7 +97,7 @@ Public Class InteractiveEntityTests
         myViewer.RefreshDisplay()
     End Sub
 
-    ''' <summary>Issue 22 item 1: picked in the viewer, each entity shows the handles its code makes, and a
+    ''' <summary>Picked in the viewer, each entity shows the handles its code makes, and a
     ''' Shift-drag of its last handle resizes it (the text's one handle turns it).</summary>
     <Fact>
     Public Sub EachEntityShowsItsHandlesAndResizesByThemInTheViewer()
@@ -132,7 +132,7 @@ Public Class InteractiveEntityTests
         Assert.Equal(8, New cPolygon2D(New cCircle2D(1), 8).Points.Count)   ' round handles are drawn from it
     End Sub
 
-    ''' <summary>Issue 22 item 2: a cGrEntCircleInRect mirrored about the x axis goes across it.</summary>
+    ''' <summary>A cGrEntCircleInRect mirrored about the x axis goes across it.</summary>
     <Fact>
     Public Sub CircleInRectMirrorsAboutX()
         StartupTests.StartApp()
@@ -158,7 +158,7 @@ Public Class InteractiveEntityTests
         Assert.Equal(0.0, ln.Line.Pt2.X)
     End Sub
 
-    ''' <summary>Issue 22 item 3: a cGrEntCurveGeneral is picked on its curve, drawn or not.</summary>
+    ''' <summary>A cGrEntCurveGeneral is picked on its curve, drawn or not.</summary>
     <Fact>
     Public Sub CurveIsPickedOnItsCurve()
         StartupTests.StartApp()
@@ -171,7 +171,7 @@ Public Class InteractiveEntityTests
         Assert.True(cv.Selected)
     End Sub
 
-    ''' <summary>Issue 22 item 4: a cGrEntDimLine from 3 points, as the host's Draw > Dimension line makes it, is
+    ''' <summary>A cGrEntDimLine from 3 points, as the host's Draw > Dimension line makes it, is
     ''' picked on the dimension line drawn at its offset.</summary>
     <Fact>
     Public Sub DimLineIsPickedOnItsDrawnLine()

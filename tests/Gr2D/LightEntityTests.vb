@@ -1,4 +1,4 @@
-''' <summary>Issue 14 job 1: lightweight entities draw, select, bound, transform and round-trip through XML.</summary>
+''' <summary>Lightweight entities draw, select, bound, transform and round-trip through XML.</summary>
 Public Class LightEntityTests
 
     Private Function Square() As cPolygon2D
@@ -80,7 +80,7 @@ Public Class LightEntityTests
         Next
     End Sub
 
-    ''' <summary>Issue 21 items 6-7: a callout made from points draws; a grid line draws, writes and moves before a grid system sets its line, and a model holding such a grid moves.</summary>
+    ''' <summary>A callout made from points draws; a grid line draws, writes and moves before a grid system sets its line, and a model holding such a grid moves.</summary>
     <Fact>
     Public Sub PointsCallOutDrawsAndBareGridLineWorks()
         StartupTests.StartApp()

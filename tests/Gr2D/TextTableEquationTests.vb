@@ -1,4 +1,4 @@
-''' <summary>Issue 14 job 5: text boxes, text tables and equation boxes.</summary>
+''' <summary>Text boxes, text tables and equation boxes.</summary>
 Public Class TextTableEquationTests
 
     ''' <summary>Bounds of the ink on a bitmap.</summary>

@@ -1,4 +1,4 @@
-''' <summary>Job 6 of the 3D issue: reading an ASCII DXF as CAD programs write it (group codes
+''' <summary>Reading an ASCII DXF as CAD programs write it (group codes
 ''' right-justified to three places).</summary>
 Public Class DXFReaderTests
 

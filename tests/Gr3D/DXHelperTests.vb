@@ -1,4 +1,4 @@
-''' <summary>Job 8 of the 3D issue: the DX helpers compiled in with USE_DX_STUFF.</summary>
+''' <summary>The DX helpers compiled in with USE_DX_STUFF.</summary>
 Public Class DXHelperTests
 
     <Fact>

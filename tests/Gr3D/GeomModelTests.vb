@@ -1,4 +1,4 @@
-''' <summary>Jobs 2 and 3 of the 3D issue: the entity model and its 2D views.</summary>
+''' <summary>The entity model and its 2D views.</summary>
 Public Class GeomModelTests
 
     Private Shared Function Pt(ByVal x As Double, ByVal y As Double, ByVal z As Double) As Gr3D.sPoint3D

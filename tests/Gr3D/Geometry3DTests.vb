@@ -1,4 +1,4 @@
-''' <summary>Job 1 of the 3D issue: points, lines, matrices, bounds and the vector helpers.</summary>
+''' <summary>Points, lines, matrices, bounds and the vector helpers.</summary>
 Public Class Geometry3DTests
 
     Private Shared Sub AssertPoint(ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal p As Gr3D.sPoint3D)

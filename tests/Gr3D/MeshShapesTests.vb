@@ -1,4 +1,4 @@
-''' <summary>Job 4 of the 3D issue (and the test of issue 6): every shape meshes into triangles or
+''' <summary>Every shape meshes into triangles or
 ''' quads whose normals have length 1, and finer mesh levels give more triangles.</summary>
 Public Class MeshShapesTests
 

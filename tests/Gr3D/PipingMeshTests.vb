@@ -1,4 +1,4 @@
-''' <summary>Job 5 of the 3D issue: pipe bends, clamps, hangers, crosses and tees, and a pipe along a
+''' <summary>Pipe bends, clamps, hangers, crosses and tees, and a pipe along a
 ''' 2D polyline with an arc.</summary>
 Public Class PipingMeshTests
 

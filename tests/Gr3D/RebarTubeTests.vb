@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>Job 7 of the 3D issue: the rebar tube (DX.modStrRebar.strDXRebar, Friend, so reached by
+''' <summary>The rebar tube (DX.modStrRebar.strDXRebar, Friend, so reached by
 ''' reflection).</summary>
 Public Class RebarTubeTests
 

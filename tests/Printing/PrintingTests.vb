@@ -1,7 +1,7 @@
 Imports System.Drawing.Printing
 
 ''' <summary>
-''' Printing, metafile, table viewer and report pages (issue 13). Printing goes to Mono's print
+''' Printing, metafile, table viewer and report pages. Printing goes to Mono's print
 ''' preview: a PrintDocument whose PrintController is a PreviewPrintController. Mono reads paper and
 ''' margins from an installed (CUPS) printer even for a preview, so one must be installed.
 ''' </summary>
@@ -88,7 +88,7 @@ Public Class PrintingTests
         Assert.True(IsBlue(aPages(0).Image, 5, aMidY) And IsBlue(aPages(0).Image, aPage.PaperSize.Width - 5, aMidY))
     End Sub
 
-    ''' <summary>Issue 27: a dimension line and a grid plan drawn first leave the printer's margin for what follows.</summary>
+    ''' <summary>A dimension line and a grid plan drawn first leave the printer's margin for what follows.</summary>
     <Fact>
     Public Sub WhatPrintsAfterADimensionLineAndAGridPlanStaysInTheMargins()
         StartupTests.StartApp()

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Draw by mouse and by keyboard, constraints and the draw-controls form (issue 10): through the
+''' Draw by mouse and by keyboard, constraints and the draw-controls form: through the
 ''' viewer on a PictureBox with clicks raised on it.
 ''' </summary>
 Public Class ViewerDrawTests
@@ -216,7 +216,7 @@ Public Class ViewerDrawTests
     End Sub
 
     ''' <summary>
-    ''' Issues 24 and 29: Esc drops what was typed before it (a constraint letter, the Esc) and a
+    ''' Esc drops what was typed before it (a constraint letter, the Esc) and a
     ''' lone clicked point, so the typed points are read as a path of their own.
     ''' </summary>
     <Fact>
@@ -235,7 +235,7 @@ Public Class ViewerDrawTests
         AssertPoint(40, 10, myPaths(0)(2), 2)
     End Sub
 
-    ''' <summary>Issue 24: the example host's menus take no plain letter, so S, D and the rest go on to the viewer.</summary>
+    ''' <summary>The example host's menus take no plain letter, so S, D and the rest go on to the viewer.</summary>
     <Fact>
     Public Sub HostMenusLeavePlainLettersToTheViewer()
         StartupTests.StartApp()
@@ -247,7 +247,7 @@ Public Class ViewerDrawTests
         End Using
     End Sub
 
-    ''' <summary>Issue 29: a polyline drawn in the example host and then selected still puts ink on its line.</summary>
+    ''' <summary>A polyline drawn in the example host and then selected still puts ink on its line.</summary>
     <Fact>
     Public Sub HostKeepsASelectedPolylineOnScreen()
         StartupTests.StartApp()

@@ -1,4 +1,4 @@
-''' <summary>Issue 12: select, move, delete, clipboard, rotate, align, stack, in-place text, undo and redo,
+''' <summary>Select, move, delete, clipboard, rotate, align, stack, in-place text, undo and redo,
 ''' through the viewer on a PictureBox with clicks and keys raised on it.</summary>
 Public Class ViewerEditTests
     Inherits ViewerKit

@@ -42,7 +42,7 @@ Public Class ViewerShowZoomPanTests
         Return aBM
     End Function
 
-    ''' <summary>Issue 5: a model with one first-commit entity, ResetView, and its pixels in DrawnImage.</summary>
+    ''' <summary>A model with one of the library's entities, ResetView, and its pixels in DrawnImage.</summary>
     <Fact>
     Public Sub ResetViewDrawsTheModelEntityIntoDrawnImage()
         Dim aViewer As cGraphicViewerGDI = OpenViewer(100, 50)   ' a new PictureBox's own size
@@ -133,7 +133,7 @@ Public Class ViewerShowZoomPanTests
         AssertShown(aFit, Extent(Screen(aPic), EntColor))
     End Sub
 
-    ''' <summary>Issue 24: ZoomWidth fits the width where the model's height would limit the fit.</summary>
+    ''' <summary>ZoomWidth fits the width where the model's height would limit the fit.</summary>
     <Fact>
     Public Sub ZoomWidthFitsTheWidthOfATallModel()
         Dim aPic As PictureBox = Nothing, aRect As cGrEntRectangle = Nothing

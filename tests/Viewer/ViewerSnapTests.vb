@@ -1,5 +1,5 @@
 ''' <summary>
-''' Snaps while drawing (issue 11): through the viewer on a PictureBox with clicks raised on it, a
+''' Snaps while drawing: through the viewer on a PictureBox with clicks raised on it, a
 ''' click near the place a snap names lands on it.
 ''' </summary>
 Public Class ViewerSnapTests
