@@ -7,9 +7,9 @@ Namespace DX
 
         ''' <summary>
         ''' Vertices per ring around the bar. The cap triangle count 24 in CreateTrianguleMesh
-        ''' equals 2 * ccc, so the two must change together.
+        ''' equals 2 * RingVertexCount, so the two must change together.
         ''' </summary>
-        Public Const ccc As Integer = 12
+        Public Const RingVertexCount As Integer = 12
 
         ''' <summary>
         ''' Returns the direction angle in radians in [0, 2π), measured from +X toward +Y. (0, 0)
@@ -156,20 +156,20 @@ Namespace DX
             ''' mesh comes back through the ByRef arguments.
             ''' </summary>
             Public Function CreateTrianguleMesh(ByRef NumberPoints As Integer, ByRef outX() As Double, ByRef outy() As Double, ByRef outZ() As Double, ByRef nx() As Double, ByRef ny() As Double, ByRef nz() As Double, ByRef NumberTriangles As Integer, ByRef Connectivity(,) As Integer) As Boolean
-                ' There is one ring of ccc vertices per bar point, then the start cap centre at
+                ' There is one ring of RingVertexCount vertices per bar point, then the start cap centre at
                 ' NumberPoints - 1 and the end cap centre at NumberPoints. All arrays are 1-based.
                 ' Example: 3 points give 3 * 12 + 2 = 38 vertices.
-                NumberPoints = numPnts * ccc + 2
+                NumberPoints = numPnts * RingVertexCount + 2
                 ReDim outX(NumberPoints)
                 ReDim outy(NumberPoints)
                 ReDim outZ(NumberPoints)
                 ReDim nx(NumberPoints)
                 ReDim ny(NumberPoints)
                 ReDim nz(NumberPoints)
-                ' There are two triangles per ring vertex per segment, plus one fan of ccc
-                ' triangles per cap; the 24 here and in the final count equals 2 * ccc. Example: 3
+                ' There are two triangles per ring vertex per segment, plus one fan of RingVertexCount
+                ' triangles per cap; the 24 here and in the final count equals 2 * RingVertexCount. Example: 3
                 ' points give 2 * 12 * 2 + 24 = 72.
-                NumberTriangles = (numPnts - 1) * ccc * 2 + 24
+                NumberTriangles = (numPnts - 1) * RingVertexCount * 2 + 24
                 ReDim Connectivity(NumberTriangles, 3)
                 Dim I As Integer
                 Dim adjust As Double
@@ -210,7 +210,7 @@ Namespace DX
                     End If
                     If foundit = True Then Exit For
                 Next
-                ' Counts only side triangles, which fill rows 1 to (numPnts - 1) * 2 * ccc. Cap
+                ' Counts only side triangles, which fill rows 1 to (numPnts - 1) * 2 * RingVertexCount. Cap
                 ' rows follow those and are indexed directly.
                 NumberTriangles = 0
 
@@ -234,11 +234,11 @@ Namespace DX
                             TJ = (z(I) - z(I - 1)) / adjust
                         End If
 
-                        ReDim outnx(ccc)
-                        ReDim outny(ccc)
-                        ReDim outnz(ccc)
-                        For i2 = 1 To ccc
-                            idx = ccc * (I - 2) + i2
+                        ReDim outnx(RingVertexCount)
+                        ReDim outny(RingVertexCount)
+                        ReDim outnz(RingVertexCount)
+                        For i2 = 1 To RingVertexCount
+                            idx = RingVertexCount * (I - 2) + i2
                             RayV1 = New Vector3(outX(idx), outy(idx), outZ(idx))
                             ' TR * adjust equals x(I) - x(I - 1), so the ray spans one full
                             ' segment. If the two points coincide, adjust is 0 and TR, TI and TJ
@@ -265,18 +265,18 @@ Namespace DX
                         ' End rings start at local angle 0 along column 1 of the frame. Because
                         ' quads join equal i2, the last ring must start near the projected
                         ' previous ring, or the last segment twists.
-                        CreatePointAroundCenter(x(I), y(I), z(I), TMAtrix, radius * multR, ccc, outnx, outny, outnz)
+                        CreatePointAroundCenter(x(I), y(I), z(I), TMAtrix, radius * multR, RingVertexCount, outnx, outny, outnz)
                     ElseIf I = numPnts Then
                         multR = 1
                         TMAtrix = FindTMatrix(x(I - 1), y(I - 1), z(I - 1), x(I), y(I), z(I), norm1)
-                        CreatePointAroundCenter(x(I), y(I), z(I), TMAtrix, radius * multR, ccc, outnx, outny, outnz)
+                        CreatePointAroundCenter(x(I), y(I), z(I), TMAtrix, radius * multR, RingVertexCount, outnx, outny, outnz)
 
                     End If
 
-                    For i2 = 1 To ccc
-                        outX(ccc * (I - 1) + i2) = outnx(i2)
-                        outy(ccc * (I - 1) + i2) = outny(i2)
-                        outZ(ccc * (I - 1) + i2) = outnz(i2)
+                    For i2 = 1 To RingVertexCount
+                        outX(RingVertexCount * (I - 1) + i2) = outnx(i2)
+                        outy(RingVertexCount * (I - 1) + i2) = outny(i2)
+                        outZ(RingVertexCount * (I - 1) + i2) = outnz(i2)
                         ' The vertex normal is the unit vector from the bar point to the vertex.
                         ' If the two coincide it stays 0, and so do the normals of the two cap
                         ' centres, which are never set.
@@ -285,27 +285,27 @@ Namespace DX
                             NR = (outnx(i2) - x(I)) / adjust2
                             NI = (outny(i2) - y(I)) / adjust2
                             NJ = (outnz(i2) - z(I)) / adjust2
-                            nx(ccc * (I - 1) + i2) = NR
-                            ny(ccc * (I - 1) + i2) = NI
-                            nz(ccc * (I - 1) + i2) = NJ
+                            nx(RingVertexCount * (I - 1) + i2) = NR
+                            ny(RingVertexCount * (I - 1) + i2) = NI
+                            nz(RingVertexCount * (I - 1) + i2) = NJ
                         End If
                     Next
                     If I <> numPnts Then
-                        For i2 = 1 To ccc
+                        For i2 = 1 To RingVertexCount
                             NumberTriangles = NumberTriangles + 1
                             ' Vertex i2 forms a quad with vertex i2 of the next ring, split into
-                            ' two triangles, and i2 + 1 wraps to 1 past ccc. Example: I = 1, i2 =
+                            ' two triangles, and i2 + 1 wraps to 1 past RingVertexCount. Example: I = 1, i2 =
                             ' 12 gives (12, 1, 24) and (1, 13, 24) in column order 1, 2, 3.
-                            Connectivity(NumberTriangles, 1) = i2 + (I - 1) * ccc
-                            Connectivity(NumberTriangles, 2) = i2 + 1 + (I - 1) * ccc
-                            If i2 + 1 > ccc Then Connectivity(NumberTriangles, 2) = 1 + (I - 1) * ccc
-                            Connectivity(NumberTriangles, 3) = i2 + I * ccc
+                            Connectivity(NumberTriangles, 1) = i2 + (I - 1) * RingVertexCount
+                            Connectivity(NumberTriangles, 2) = i2 + 1 + (I - 1) * RingVertexCount
+                            If i2 + 1 > RingVertexCount Then Connectivity(NumberTriangles, 2) = 1 + (I - 1) * RingVertexCount
+                            Connectivity(NumberTriangles, 3) = i2 + I * RingVertexCount
                             NumberTriangles = NumberTriangles + 1
-                            Connectivity(NumberTriangles, 3) = i2 + I * ccc
-                            Connectivity(NumberTriangles, 2) = i2 + 1 + I * ccc
-                            If i2 + 1 > ccc Then Connectivity(NumberTriangles, 2) = 1 + I * ccc
-                            Connectivity(NumberTriangles, 1) = i2 + 1 + (I - 1) * ccc
-                            If i2 + 1 > ccc Then Connectivity(NumberTriangles, 1) = 1 + (I - 1) * ccc
+                            Connectivity(NumberTriangles, 3) = i2 + I * RingVertexCount
+                            Connectivity(NumberTriangles, 2) = i2 + 1 + I * RingVertexCount
+                            If i2 + 1 > RingVertexCount Then Connectivity(NumberTriangles, 2) = 1 + I * RingVertexCount
+                            Connectivity(NumberTriangles, 1) = i2 + 1 + (I - 1) * RingVertexCount
+                            If i2 + 1 > RingVertexCount Then Connectivity(NumberTriangles, 1) = 1 + (I - 1) * RingVertexCount
                         Next
                     End If
                     If I = 1 Then
@@ -313,13 +313,13 @@ Namespace DX
                         outX(NumberPoints - 1) = x(I)
                         outy(NumberPoints - 1) = y(I)
                         outZ(NumberPoints - 1) = z(I)
-                        For i2 = 1 To ccc
-                            Connectivity((numPnts - 1) * ccc * 2 + i2, 3) = NumberPoints - 1
-                            Connectivity((numPnts - 1) * ccc * 2 + i2, 2) = i2 + (I - 1) * ccc
-                            If i2 <> ccc Then
-                                Connectivity((numPnts - 1) * ccc * 2 + i2, 1) = i2 + 1 + (I - 1) * ccc
+                        For i2 = 1 To RingVertexCount
+                            Connectivity((numPnts - 1) * RingVertexCount * 2 + i2, 3) = NumberPoints - 1
+                            Connectivity((numPnts - 1) * RingVertexCount * 2 + i2, 2) = i2 + (I - 1) * RingVertexCount
+                            If i2 <> RingVertexCount Then
+                                Connectivity((numPnts - 1) * RingVertexCount * 2 + i2, 1) = i2 + 1 + (I - 1) * RingVertexCount
                             Else
-                                Connectivity((numPnts - 1) * ccc * 2 + i2, 1) = 1 + (I - 1) * ccc
+                                Connectivity((numPnts - 1) * RingVertexCount * 2 + i2, 1) = 1 + (I - 1) * RingVertexCount
                             End If
                         Next
                     End If
@@ -327,15 +327,15 @@ Namespace DX
                         outX(NumberPoints) = x(I)
                         outy(NumberPoints) = y(I)
                         outZ(NumberPoints) = z(I)
-                        For i2 = 1 To ccc
+                        For i2 = 1 To RingVertexCount
                             ' The end cap puts its centre in column 1 where the start cap uses
                             ' column 3, so the two fans wind oppositely.
-                            Connectivity((numPnts - 1) * ccc * 2 + ccc + i2, 1) = NumberPoints
-                            Connectivity((numPnts - 1) * ccc * 2 + ccc + i2, 2) = i2 + (I - 1) * ccc
-                            If i2 <> ccc Then
-                                Connectivity((numPnts - 1) * ccc * 2 + ccc + i2, 3) = i2 + 1 + (I - 1) * ccc
+                            Connectivity((numPnts - 1) * RingVertexCount * 2 + RingVertexCount + i2, 1) = NumberPoints
+                            Connectivity((numPnts - 1) * RingVertexCount * 2 + RingVertexCount + i2, 2) = i2 + (I - 1) * RingVertexCount
+                            If i2 <> RingVertexCount Then
+                                Connectivity((numPnts - 1) * RingVertexCount * 2 + RingVertexCount + i2, 3) = i2 + 1 + (I - 1) * RingVertexCount
                             Else
-                                Connectivity((numPnts - 1) * ccc * 2 + ccc + i2, 3) = 1 + (I - 1) * ccc
+                                Connectivity((numPnts - 1) * RingVertexCount * 2 + RingVertexCount + i2, 3) = 1 + (I - 1) * RingVertexCount
                             End If
                         Next
                     End If
