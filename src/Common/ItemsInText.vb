@@ -131,18 +131,18 @@ Public Structure sSubParameterInTextSet
         If (Items Is Nothing) Then
             ReDim Items(myCount + myIncrement)
         End If
-        Dim Same As Integer
+        Dim oldCount As Integer
         Dim InSize As Integer
         InSize = inVal.Count
-        Same = myCount
+        oldCount = myCount
         myCount = myCount + InSize
         If myCount > Items.GetUpperBound(0) Then
             ReDim Preserve Items(myCount + myIncrement)
         End If
         ' Incoming items come from inVal slots 1 to InSize and are placed after the existing
-        ' entries at Same+1.
+        ' entries at oldCount+1.
         For Index As Integer = 1 To InSize
-            Items(Same + Index) = inVal.Item(Index)
+            Items(oldCount + Index) = inVal.Item(Index)
         Next
     End Sub
     Public Function Count() As Integer

@@ -434,9 +434,9 @@ Namespace Common
             For index As Integer = 0 To GrObjects.Count - 1
                 If GrViews(index).Alive Then
                     Dim aView As cGrView2D = CType(GrObjects(index), cGrView2D)
-                    Dim Testname As String = aView.ViewType.ToString
+                    Dim aViewType As String = aView.ViewType.ToString
                     For vdex As Integer = 0 To inList.GetUpperBound(0)
-                        If Testname = inList(vdex) Then
+                        If aViewType = inList(vdex) Then
                             aView.Selected = True
                         End If
                     Next

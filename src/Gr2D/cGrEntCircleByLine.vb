@@ -344,8 +344,7 @@ Public Class cGrEntCircleByLine
     'return the entity as a circle
     Public Function GetCircle() As cCircle2D
         ' The radius comes from myR as set by the last Draw2D, not from the current line length.
-        Dim inVal As New cCircle2D(myR, myLin.Pt1.X, myLin.Pt1.Y)
-        Return inVal
+        Return New cCircle2D(myR, myLin.Pt1.X, myLin.Pt1.Y)
     End Function
 
     Public Overrides Sub AssignPointScale(ByVal inScale As Double)

@@ -296,14 +296,14 @@ Namespace Gr2D
                 myW = inRect.Height
                 myH = inRect.Width
             Else
-                Dim strA As Double = Math.Cos(xApp.DegToRad(rRZ))
-                Dim strB As Double = Math.Sin(xApp.DegToRad(rRZ))
+                Dim cosA As Double = Math.Cos(xApp.DegToRad(rRZ))
+                Dim sinA As Double = Math.Sin(xApp.DegToRad(rRZ))
 
                 With inRect
-                    myH = (.Width * strB - .Height * strA) / (Math.Pow(strB, 2) - Math.Pow(strA, 2))
-                    myW = .Height - (.Width * strB * strA + .Height * Math.Pow(strA, 2)) / (Math.Pow(strB, 2) - Math.Pow(strA, 2))
+                    myH = (.Width * sinA - .Height * cosA) / (Math.Pow(sinA, 2) - Math.Pow(cosA, 2))
+                    myW = .Height - (.Width * sinA * cosA + .Height * Math.Pow(cosA, 2)) / (Math.Pow(sinA, 2) - Math.Pow(cosA, 2))
 
-                    myW = myW / strB
+                    myW = myW / sinA
 
                     myX0 = inRect.X1 + inRect.Width / 2
                     myY0 = inRect.Y1 + inRect.Height / 2

@@ -318,7 +318,7 @@ ErrLabel:
         Private Function MouseMove(ByVal e As MouseEventArgs) As FunctionResponse
             Dim delX As Double
             Dim delY As Double
-            Dim tempobjmousem As sMouseMovement
+            Dim aHoverMove As sMouseMovement
 
 
             If myModel Is Nothing Then Exit Function
@@ -490,12 +490,12 @@ ErrLabel:
                         RefreshDrawingTextBoxes()
                     Else
                         myMouseMovement.Viewer = Me
-                        tempobjmousem.Button = e.Button
-                        tempobjmousem.X = myCurrMouse.Move.X
-                        tempobjmousem.Y = myCurrMouse.Move.Y
-                        tempobjmousem.Viewer = Me
+                        aHoverMove.Button = e.Button
+                        aHoverMove.X = myCurrMouse.Move.X
+                        aHoverMove.Y = myCurrMouse.Move.Y
+                        aHoverMove.Viewer = Me
                         'move for text following the cusr with mouse 
-                        myModel.OnMouseHover(tempobjmousem, myDrawMode)
+                        myModel.OnMouseHover(aHoverMove, myDrawMode)
 
                         RefreshDrawingTextBoxes()
                     End If

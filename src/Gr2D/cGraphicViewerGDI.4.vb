@@ -43,7 +43,7 @@ Partial Public Class cGraphicViewerGDI
         myDX = myPaperGrid.DivX / 2
         Dim myDY As Double
         myDY = myPaperGrid.DivY / 2
-        Dim ObjDummy As New cGraphicObjects
+        Dim aUndoObjs As New cGraphicObjects
         Dim BasicDrawMode As BasicDrawModes
         Dim i As Integer
         '=================================================================================
@@ -59,14 +59,14 @@ Partial Public Class cGraphicViewerGDI
                     If (myModel.SelectedObjects.Count > 0) Then
                         For i = 0 To myModel.SelectedObjects.Count - 1
                             myModel.SelectedObjects(i).Alive = False
-                            ObjDummy.Add(myModel.SelectedObjects(i), "")
+                            aUndoObjs.Add(myModel.SelectedObjects(i), "")
                         Next
 
                         RefreshDisplay()
 
                         RaiseEvent ObjectsDeleted(myModel.SelectedObjects)
 
-                        App.UndoList.AddNew("Delete", ObjDummy, "None")
+                        App.UndoList.AddNew("Delete", aUndoObjs, "None")
                     End If
                 End If
 
@@ -75,9 +75,9 @@ Partial Public Class cGraphicViewerGDI
                     ' Each arrow press makes one undo entry that carries the exact offset applied.
                     myModel.MoveSelected(-myDX, 0, 0, False)
                     For J = 0 To myModel.SelectedObjects.Count - 1
-                        ObjDummy.Add(myModel.SelectedObjects(J), "")
+                        aUndoObjs.Add(myModel.SelectedObjects(J), "")
                     Next
-                    App.UndoList.AddNew("Move", ObjDummy, -myDX, 0)
+                    App.UndoList.AddNew("Move", aUndoObjs, -myDX, 0)
                     RefreshDisplay()
                 End If
 
@@ -85,9 +85,9 @@ Partial Public Class cGraphicViewerGDI
                 If myModel.SelectedObjects.Count > 0 Then
                     myModel.MoveSelected(myDX, 0, 0, False)
                     For J = 0 To myModel.SelectedObjects.Count - 1
-                        ObjDummy.Add(myModel.SelectedObjects(J), "")
+                        aUndoObjs.Add(myModel.SelectedObjects(J), "")
                     Next
-                    App.UndoList.AddNew("Move", ObjDummy, myDX, 0)
+                    App.UndoList.AddNew("Move", aUndoObjs, myDX, 0)
                     RefreshDisplay()
                 End If
 
@@ -96,9 +96,9 @@ Partial Public Class cGraphicViewerGDI
                     ' Up adds to Y because drawing Y grows upward, the opposite of device Y.
                     myModel.MoveSelected(0, myDY, 0, False)
                     For J = 0 To myModel.SelectedObjects.Count - 1
-                        ObjDummy.Add(myModel.SelectedObjects(J), "")
+                        aUndoObjs.Add(myModel.SelectedObjects(J), "")
                     Next
-                    App.UndoList.AddNew("Move", ObjDummy, 0, myDY)
+                    App.UndoList.AddNew("Move", aUndoObjs, 0, myDY)
                     RefreshDisplay()
                 End If
 
@@ -106,9 +106,9 @@ Partial Public Class cGraphicViewerGDI
                 If myModel.SelectedObjects.Count > 0 Then
                     myModel.MoveSelected(0, -myDY, 0, False)
                     For J = 0 To myModel.SelectedObjects.Count - 1
-                        ObjDummy.Add(myModel.SelectedObjects(J), "")
+                        aUndoObjs.Add(myModel.SelectedObjects(J), "")
                     Next
-                    App.UndoList.AddNew("Move", ObjDummy, 0, -myDY)
+                    App.UndoList.AddNew("Move", aUndoObjs, 0, -myDY)
                     RefreshDisplay()
                 End If
 
@@ -546,22 +546,18 @@ Partial Public Class cGraphicViewerGDI
 
     Public Sub RotateModelBasedOnMouseMove()
         Dim myAng As Double
-        Dim myScale As Double
-        Dim sng As Double
+        Dim myWidth As Double
         Dim Refresh As Boolean
-        sng = myPic.Width()
-        Dim shg As Double = myPic.Height
+        myWidth = myPic.Width()
         Dim myDX As Double
-        Dim myDY As Double
         myDX = myCurrMouse.Move.XDev - myCurrMouse.Down.XDev
-        myDY = myCurrMouse.Move.YDev - myCurrMouse.Down.YDev
         ' Horizontal mouse travel is scaled to an angle through myMaxAngZ over the picture width.
         ' With myMaxAngZ 360 and a width of 720, a move of 20 px gives -10 and rotates. A move of
         ' 8 px gives -4 and is ignored.
-        myScale = -myMaxAngZ * (myDX) / sng
-        If Math.Abs(myScale) > 5 Then
+        myAng = -myMaxAngZ * (myDX) / myWidth
+        If Math.Abs(myAng) > 5 Then
 
-            RotateZ(myScale)
+            RotateZ(myAng)
             ' The start X is reset only after a rotation. Small moves therefore keep accumulating
             ' until they pass the 5-unit threshold.
             myCurrMouse.Down.XDev = myCurrMouse.Move.XDev

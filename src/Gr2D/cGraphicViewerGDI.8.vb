@@ -30,15 +30,15 @@ Partial Public Class cGraphicViewerGDI
 #End Region
 
     Public Sub SelectionRotateLeft90()
-        Dim sstest As Integer = myModel.SelectedObjects.Count
+        Dim aSelCount As Integer = myModel.SelectedObjects.Count
         ' A left turn uses -90 and a right turn uses +90; undo and redo depend on this sign.
         Dim rot As Double = -90
         Dim i As Integer
 
-        If sstest > 0 Then
+        If aSelCount > 0 Then
             Dim moveobjs As New cGraphicObjects
 
-            For i = 0 To sstest - 1
+            For i = 0 To aSelCount - 1
                 myModel.SelectedObjects()(i).RotateZLocal(rot)
                 moveobjs.Add(myModel.SelectedObjects()(i), "")
             Next i
@@ -53,14 +53,14 @@ Partial Public Class cGraphicViewerGDI
     End Sub
 
     Public Sub SelectionRotateRight90()
-        Dim sstest As Integer = myModel.SelectedObjects.Count
+        Dim aSelCount As Integer = myModel.SelectedObjects.Count
         Dim rot As Double = 90
         Dim i As Integer
 
-        If sstest > 0 Then
+        If aSelCount > 0 Then
             Dim moveobjs As New cGraphicObjects
 
-            For i = 0 To sstest - 1
+            For i = 0 To aSelCount - 1
                 myModel.SelectedObjects()(i).RotateZLocal(rot)
                 moveobjs.Add(myModel.SelectedObjects()(i), "")
             Next i
@@ -74,12 +74,12 @@ Partial Public Class cGraphicViewerGDI
     Public Sub SelectionDelete()
         'Delete objects that can be deleted and are selected.
 
-        Dim sstest As Integer = myModel.SelectedObjects.Count
+        Dim aSelCount As Integer = myModel.SelectedObjects.Count
         Dim numdeleted As Integer = 0
         Dim i As Integer
 
-        If sstest > 0 Then
-            For i = 0 To sstest - 1
+        If aSelCount > 0 Then
+            For i = 0 To aSelCount - 1
                 ' Objects that are not deletable stay alive and stay in the selection.
                 If myModel.SelectedObjects()(i).Deletable Then
                     myModel.SelectedObjects()(i).Alive = False

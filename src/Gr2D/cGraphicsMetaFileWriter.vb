@@ -90,10 +90,10 @@ Public Class cGraphicsMetaFileWriter
 
             ' Calculate Pixels/Per Inch to change cord measures from 
             ' Pixels to Inches,Feet
-            Dim TestX As Double = PW / 100  'because this is 100 percent printout
+            Dim PWInches As Double = PW / 100  'because this is 100 percent printout
             ' Dividing by PW / 100 treats every 100 device units as one inch, e.g. 6 inches for PW
             ' 600.
-            xApp.App.CurrentPaperCordForOneInch = (DeviceToProjectedX(PW) - DeviceToProjectedX(0)) / TestX
+            xApp.App.CurrentPaperCordForOneInch = (DeviceToProjectedX(PW) - DeviceToProjectedX(0)) / PWInches
 
         End Function
 

@@ -668,9 +668,9 @@ Public Class cLines2D : Implements iGraphicEntities2D
         inStartList = inStartList & " " & iBase
         Dim iL As New cLine2D(inPts(ip), inPts(iBase))
         iA1 = iL.AngleDeg()
-        Dim iID As String, iTag As sPoint2D
-        iTag = inPts(iBase)
-        iID = Trim(iTag.Tag)
+        Dim iID As String, iBasePt As sPoint2D
+        iBasePt = inPts(iBase)
+        iID = Trim(iBasePt.Tag)
         If iID <> "" Then
             plistarr = xApp.ParseListToArray(iID)
             If plistarr.GetUpperBound(0) < 200 Then

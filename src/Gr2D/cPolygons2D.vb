@@ -773,7 +773,7 @@ Namespace Gr2D
         ''' unused; with no polygons only slot 0 exists.
         ''' </summary>
         Public Function GetStripMesh(Optional inStripHeight As Double = Double.MaxValue) As cPolygons2D()
-            Dim Fake As New cPolygon2D(0)
+            Dim aCopy As New cPolygon2D(0)
             Dim others As New cPolygons2D
             Dim lin As New cLines2D
             Dim lins As New cLines2D
@@ -791,7 +791,7 @@ Namespace Gr2D
                 ' the current one.
                 ReDim others.Polygons(N - 1)
                 For i As Integer = 1 To N
-                    Fake = Polygons(i).Duplicate
+                    aCopy = Polygons(i).Duplicate
                     k = 0
                     For j As Integer = 1 To N
                         If i <> j Then
@@ -801,9 +801,9 @@ Namespace Gr2D
                     Next
 
                     lins = others.GetLines()
-                    lin = Fake.GetLinesInside(lins)
+                    lin = aCopy.GetLinesInside(lins)
                     Dim levs() As Double = others.GetUniqueOrdinates("Y", True)
-                    out(i) = Fake.GetStripMesh(lin, levs)
+                    out(i) = aCopy.GetStripMesh(lin, levs)
                 Next
             End If
             ' Each strip inherits its source's tag, name, order, drawing properties, hole flag,

@@ -192,11 +192,11 @@ Namespace Gr2D
         Dim SqrLen0 As Double = D0x * D0x + D0y * D0y
         Dim SqrLen1 As Double = D1x * D1x + D1y * D1y
         If inSegments And (SqrLen0 = 0 Or SqrLen1 = 0) Then Return LineLineChecks.NoIntersect
-        Dim Kross As Double = D0x * D1y - D0y * D1x
-        If SqrLen0 > 0 And SqrLen1 > 0 And Kross * Kross > SqrEps * SqrLen0 * SqrLen1 Then
+        Dim aCross As Double = D0x * D1y - D0y * D1x
+        If SqrLen0 > 0 And SqrLen1 > 0 And aCross * aCross > SqrEps * SqrLen0 * SqrLen1 Then
             'the lines cross: for segments the point must lie on both
-            Dim s As Double = (Ex * D1y - Ey * D1x) / Kross
-            Dim t As Double = (Ex * D0y - Ey * D0x) / Kross
+            Dim s As Double = (Ex * D1y - Ey * D1x) / aCross
+            Dim t As Double = (Ex * D0y - Ey * D0x) / aCross
             If inSegments And (s < -ParTol Or s > 1 + ParTol Or t < -ParTol Or t > 1 + ParTol) Then Return LineLineChecks.NoIntersect
             ReDim outPts(1)
             outPts(1) = New sPoint2D(P0.X + s * D0x, P0.Y + s * D0y)
@@ -204,8 +204,8 @@ Namespace Gr2D
         End If
         'parallel: apart, or on one line
         Dim SqrLenE As Double = Ex * Ex + Ey * Ey
-        Kross = Ex * D0y - Ey * D0x
-        If Kross * Kross > SqrEps * SqrLen0 * SqrLenE Then Return LineLineChecks.Parallel
+        aCross = Ex * D0y - Ey * D0x
+        If aCross * aCross > SqrEps * SqrLen0 * SqrLenE Then Return LineLineChecks.Parallel
         If Not inSegments Then Return LineLineChecks.SameRay
         Dim s0 As Double = (D0x * Ex + D0y * Ey) / SqrLen0
         Dim s1 As Double = s0 + (D0x * D1x + D0y * D1y) / SqrLen0

@@ -242,32 +242,32 @@ Public Structure sBounds2D
     Public Function FindAlignment(ByVal inPt As sPoint2D) _
                                                     As BoxAlignTypes
         Dim rtype As BoxAlignTypes
-        Dim dum As sBounds2D = Me
+        Dim aInner As sBounds2D = Me
         ' Shrinks each side by 15% of the size, so X from 0 to 10 becomes 1.5 to 8.5. Points
         ' outside the box are classified too, and a point on an inner edge goes to the outer band.
-        dum.Inflate(-0.3, -0.3)
-        If inPt.X <= dum.MinX Then
-            If inPt.Y <= dum.MinY Then
+        aInner.Inflate(-0.3, -0.3)
+        If inPt.X <= aInner.MinX Then
+            If inPt.Y <= aInner.MinY Then
                 rtype = BoxAlignTypes.BotLeft
-            ElseIf inPt.Y > dum.MinY And inPt.Y < dum.MaxY Then
+            ElseIf inPt.Y > aInner.MinY And inPt.Y < aInner.MaxY Then
                 rtype = BoxAlignTypes.MidLeft
-            ElseIf inPt.Y >= dum.MaxY Then
+            ElseIf inPt.Y >= aInner.MaxY Then
                 rtype = BoxAlignTypes.TopLeft
             End If
-        ElseIf inPt.X > dum.MinX And inPt.X < dum.MaxX Then
-            If inPt.Y <= dum.MinY Then
+        ElseIf inPt.X > aInner.MinX And inPt.X < aInner.MaxX Then
+            If inPt.Y <= aInner.MinY Then
                 rtype = BoxAlignTypes.BotMid
-            ElseIf inPt.Y > dum.MinY And inPt.Y < dum.MaxY Then
+            ElseIf inPt.Y > aInner.MinY And inPt.Y < aInner.MaxY Then
                 rtype = BoxAlignTypes.MidMid
-            ElseIf inPt.Y >= dum.MaxY Then
+            ElseIf inPt.Y >= aInner.MaxY Then
                 rtype = BoxAlignTypes.TopMid
             End If
-        ElseIf inPt.X >= dum.MaxX Then
-            If inPt.Y <= dum.MinY Then
+        ElseIf inPt.X >= aInner.MaxX Then
+            If inPt.Y <= aInner.MinY Then
                 rtype = BoxAlignTypes.BotRight
-            ElseIf inPt.Y > dum.MinY And inPt.Y < dum.MaxY Then
+            ElseIf inPt.Y > aInner.MinY And inPt.Y < aInner.MaxY Then
                 rtype = BoxAlignTypes.MidRight
-            ElseIf inPt.Y >= dum.MaxY Then
+            ElseIf inPt.Y >= aInner.MaxY Then
                 rtype = BoxAlignTypes.TopRight
             End If
         End If

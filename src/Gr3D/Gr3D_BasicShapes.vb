@@ -201,12 +201,12 @@ Public Structure sWheel
     ''' <summary>
     ''' This overload leaves Offset1, Offset2, WheelAng and both colours at 0.
     ''' </summary>
-    Public Sub New(ByVal inWheelDia As Double, ByVal inPt1 As sPoint3D, ByVal inPt2 As sPoint3D, ByVal inNSpoks As Integer, ByVal inRingOpieDia As Double, ByVal inRodDia As Double, ByVal inSpokDia As Double)
+    Public Sub New(ByVal inWheelDia As Double, ByVal inPt1 As sPoint3D, ByVal inPt2 As sPoint3D, ByVal inNSpoks As Integer, ByVal inRingPipeDia As Double, ByVal inRodDia As Double, ByVal inSpokDia As Double)
         Radius = inWheelDia / 2
         Pt1 = inPt1
         Pt2 = inPt2
         NSpoks = inNSpoks
-        RingDia = inRingOpieDia
+        RingDia = inRingPipeDia
         SpokDia = inSpokDia
         RodDia = inRodDia
     End Sub
