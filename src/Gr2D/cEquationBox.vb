@@ -1722,38 +1722,38 @@ Namespace Gr2D
 
             ' Brackets are drawn with the font size multiplied by ParenthesisHeight so that they
             ' span several lines.
-            Dim bsfracprop As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
+            Dim bracketProps As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
             Dim myFractionPoint As Point2S = Location
 
             myFractionPoint.Y = myFractionPoint.Y - (ParenthesisHeight - 1) * mHeight / 2
-            DrawString(inPaper, inViewer, mText, bsfracprop, Location)
+            DrawString(inPaper, inViewer, mText, bracketProps, Location)
 
           ElseIf mText = "]" OrElse mText = ")" Then
-            Dim bsfracprop As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
+            Dim bracketProps As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
             ' Closing brackets move left by a fifth of their width and by half a height per extra
             ' line. Example: ParenthesisHeight 2 and height 8 gives Y - 4. Location is replaced
             ' here, but parent rows set it again before every draw, so the shift does not build
             ' up.
             Location = New Point2S(Location.X - (mWidth * 0.2), Location.Y - (((ParenthesisHeight - 1) * mHeight) / 2))
-            DrawString(inPaper, inViewer, mText, bsfracprop, Location)
+            DrawString(inPaper, inViewer, mText, bracketProps, Location)
 
           ElseIf mText = "+" OrElse mText = "-" Then
-            Dim bsfracprop As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
+            Dim bracketProps As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
             Location = New Point2S(Location.X - (mWidth * 0.2), Location.Y)
-            DrawString(inPaper, inViewer, mText, bsfracprop, Location)
+            DrawString(inPaper, inViewer, mText, bracketProps, Location)
 
           ElseIf mText = "{" Then
 
-            Dim bfracprop As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
+            Dim bracketProps As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
             ' Curly braces move only when they span more than one line.
             If ParenthesisHeight > 1 Then Location = New Point2S(Location.X - mWidth, Location.Y - (((ParenthesisHeight - 1) * mHeight) / 2))
-            DrawString(inPaper, inViewer, mText, bfracprop, Location)
+            DrawString(inPaper, inViewer, mText, bracketProps, Location)
 
           ElseIf mText = "}" Then
 
-            Dim balikprop As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
+            Dim bracketProps As New sTextProperties(TextProperty.Color, TextProperty.FontName, TextProperty.Size * ParenthesisHeight, 0, TextProperty.VAlign, TextProperty.HAlign, TextProperty.Bold, TextProperty.Italic, TextProperty.FirstTab)
             If ParenthesisHeight > 1 Then Location = New Point2S(Location.X - mWidth, Location.Y - (((ParenthesisHeight - 1) * mHeight) / 2))
-            DrawString(inPaper, inViewer, mText, balikprop, Location)
+            DrawString(inPaper, inViewer, mText, bracketProps, Location)
 
           Else
 
