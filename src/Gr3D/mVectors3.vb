@@ -1,4 +1,3 @@
-Imports xMath = System.Math
 Imports SharpDX
 Imports ZENLELIX.LorvoLix.Common
 
@@ -30,7 +29,7 @@ Public Module mVectors3
         ' CosAng holds an angle in radians, not a cosine. The points count as collinear when it is
         ' within PointMerge of 0 or π.
         CosAng = mVectors3.AngleBetweenLinesIn3D(L1, L2)
-        If xMath.Abs(CosAng) <= xApp.App.Tol.PointMerge Or xMath.Abs(xMath.Abs(CosAng) - Math.PI) <= xApp.App.Tol.PointMerge Then
+        If Math.Abs(CosAng) <= xApp.App.Tol.PointMerge Or Math.Abs(Math.Abs(CosAng) - Math.PI) <= xApp.App.Tol.PointMerge Then
             Return True
         Else
             Return False

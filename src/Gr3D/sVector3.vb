@@ -1,4 +1,3 @@
-Imports xMath = System.Math
 Imports SharpDX
 Imports ZENLELIX.LorvoLix.Common
 
