@@ -258,18 +258,16 @@ Public Class xApp
 
     Private Shared Sub InitializeDPIScales()
         'get screen DPI
-        Dim id As Integer = 88
-        Dim id2 As Integer = 90
         Dim v As Integer
         ' GetDC(0) takes the screen device context. ReleaseDC at the end returns it, so any early
         ' exit added between these lines must release it too.
         v = Gr2D.mGraphicsMain.GetDC(0)
-        myCurrentDpiX = Gr2D.mGraphicsMain.GetDeviceCaps(v, id)
-        myCurrentDpiY = Gr2D.mGraphicsMain.GetDeviceCaps(v, id2)
+        myCurrentDpiX = Gr2D.mGraphicsMain.GetDeviceCaps(v, Gr2D.mGraphicsMain.LOGPIXELSX)
+        myCurrentDpiY = Gr2D.mGraphicsMain.GetDeviceCaps(v, Gr2D.mGraphicsMain.LOGPIXELSY)
         ' The two indices return pixels per logical inch across and down. 96 dpi is the 1.0
         ' baseline, so a 144 dpi screen gives a scale of 1.5.
-        CurrDpiScaleX = Gr2D.mGraphicsMain.GetDeviceCaps(v, id) / 96.0
-        CurrDpiScaleY = Gr2D.mGraphicsMain.GetDeviceCaps(v, id2) / 96.0
+        CurrDpiScaleX = Gr2D.mGraphicsMain.GetDeviceCaps(v, Gr2D.mGraphicsMain.LOGPIXELSX) / 96.0
+        CurrDpiScaleY = Gr2D.mGraphicsMain.GetDeviceCaps(v, Gr2D.mGraphicsMain.LOGPIXELSY) / 96.0
         Gr2D.mGraphicsMain.ReleaseDC(0, v)
 
     End Sub
@@ -578,12 +576,11 @@ Public Class xApp
     End Function
 
     Public Shared Function DegToRad(ByVal inAng As Double) As Double
-        ' 57.29577951308232 is 180/π, the same value as PI180.
-        Return inAng / 57.29577951308232
+        Return inAng / PI180
     End Function
 
     Public Shared Function RadToDeg(ByVal inAng As Double) As Double
-        Return inAng * 57.29577951308232
+        Return inAng * PI180
     End Function
 
     ''' <summary>
