@@ -69,7 +69,7 @@ Public Class cGrPrinterDrawing
         myCurrWin.OffsetY = aY1 + aPageH * 0.5 - (0.5 * aModelH + aMinY) * myCurrWin.ScaleY
         '
 
-        Dim aInchNum = (CDbl(aPageWidth) / 100.0)
+        Dim aInchNum = (aPageWidth / 100.0)
         xApp.App.CurrentPaperCordForOneInch = (DeviceToProjectedX(CSng(aPageWidth)) - DeviceToProjectedX(0.0F)) / aInchNum
         Dim aTmp = xApp.App.CurrentPaperCordForOneInch
     End Function

@@ -97,14 +97,12 @@ Partial Public Class cGraphicViewerGDI
     ' The smaller of the two ratios keeps the aspect ratio. For example, a 300x300 rectangle with
     ' a 6x3 image gives min(50, 100) = 50, so the image is drawn 300x150 and centred 75 px down.
     Scale = Math.Min(drawRec.Width / OutScale.Width, drawRec.Height / OutScale.Height)
-    OutScale.Width = CSng(OutScale.Width * Scale)
-    OutScale.Height = CSng(OutScale.Height * Scale)
+    OutScale.Width = OutScale.Width * Scale
+    OutScale.Height = OutScale.Height * Scale
 
     ' image is centered and scaled to cover whole rec
-    Dim ix As Single = CSng(Xr1)
-    Dim iy As Single = CSng(Yr2)
-    inG.DrawImage(inImg, ix + (drawRec.Width - OutScale.Width) / 2.0!, _
-                  iy + (drawRec.Height - OutScale.Height) / 2.0!, _
+    inG.DrawImage(inImg, Xr1 + (drawRec.Width - OutScale.Width) / 2.0!, _
+                  Yr2 + (drawRec.Height - OutScale.Height) / 2.0!, _
                   OutScale.Width, OutScale.Height)
 
   End Function
@@ -126,12 +124,12 @@ Partial Public Class cGraphicViewerGDI
     drawRec = New Rectangle(CInt(Xr1), CInt(Yr2), CInt(drawWidth), CInt(drawHeight))
     OutScale = New SizeF(inImg.Width / inImg.HorizontalResolution, inImg.Height / inImg.VerticalResolution)
     Scale = Math.Min(drawRec.Width / OutScale.Width, drawRec.Height / OutScale.Height)
-    OutScale.Width = CSng(OutScale.Width * Scale)
-    OutScale.Height = CSng(OutScale.Height * Scale)
+    OutScale.Width = OutScale.Width * Scale
+    OutScale.Height = OutScale.Height * Scale
 
     ' image is centered and scaled to cover whole rec
-    Dim ix As Single = drawRec.X + CSng(inImagOpts.PanX)
-    Dim iy As Single = drawRec.Y + CSng(inImagOpts.PanY)
+    Dim ix As Single = drawRec.X + inImagOpts.PanX
+    Dim iy As Single = drawRec.Y + inImagOpts.PanY
     inG.DrawImage(inImg, ix + (drawRec.Width - OutScale.Width) / 2.0!, _
                   iy + (drawRec.Height - OutScale.Height) / 2.0!, _
                   OutScale.Width, OutScale.Height)

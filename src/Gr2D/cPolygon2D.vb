@@ -890,8 +890,7 @@ Namespace Gr2D
     '
     Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntity2D.ReadFromGraphicFile
 
-      Dim R As FunctionResponse
-      Return R
+      Return Nothing
 
     End Function
     '
@@ -1912,15 +1911,15 @@ Namespace Gr2D
         Dim Y2 As Double
 
         If I < Points.Count() Then
-          X1 = CDbl(Points(I).X)
-          Y1 = CDbl(Points(I).Y)
-          X2 = CDbl(Points(I + 1).X)
-          Y2 = CDbl(Points(I + 1).Y)
+          X1 = Points(I).X
+          Y1 = Points(I).Y
+          X2 = Points(I + 1).X
+          Y2 = Points(I + 1).Y
         Else
-          X1 = CDbl(Points(I).X)
-          Y1 = CDbl(Points(I).Y)
-          X2 = CDbl(Points(1).X)
-          Y2 = CDbl(Points(1).Y)
+          X1 = Points(I).X
+          Y1 = Points(I).Y
+          X2 = Points(1).X
+          Y2 = Points(1).Y
         End If
 
         'Line: x = xx + (x2 - xx)(y - y1) / (y2 - y1)

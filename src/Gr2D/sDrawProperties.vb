@@ -207,7 +207,7 @@ Public Structure sDrawProperties
         Else
             aPen.DashStyle = Me.LineStyle
         End If
-        AdjustPenDashPattern(aPen, CSng(inlength))
+        AdjustPenDashPattern(aPen, inlength)
         Return aPen
     End Function
 

@@ -126,19 +126,19 @@ Namespace Gr3D
     ''' Find the mid location of x
     ''' </summary>
     Public Function MidX() As Double
-      Return (CDbl(MaxX) + MinX) / 2
+      Return (MaxX + MinX) / 2
     End Function
     ''' <summary>
     ''' Find the mid location of y
     ''' </summary>
     Public Function MidY() As Double
-      Return (CDbl(MaxY) + MinY) / 2
+      Return (MaxY + MinY) / 2
     End Function
     ''' <summary>
     ''' Find the mid location of z
     ''' </summary>
     Public Function MidZ() As Double
-      Return (CDbl(MaxZ) + MinZ) / 2
+      Return (MaxZ + MinZ) / 2
     End Function
     ''' <summary>
     ''' Scales the bounds by the given factors
