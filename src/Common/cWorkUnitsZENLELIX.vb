@@ -343,9 +343,7 @@ Public Class cWorkUnitsZENLELIX
     End Function
 
     Public Overridable Function FormatDrawingScale(ByVal inScaleFact As Double) As String
-        Dim label As String
-        label = ""
-        Return label
+        Return ""
     End Function
 
     ''' <summary>

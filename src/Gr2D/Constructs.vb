@@ -203,8 +203,7 @@ Public Structure sTextProperties
         Italic = cXMLFile.FindBoolAttrFromPairList(inList, "Italic", False)
         Underline = cXMLFile.FindBoolAttrFromPairList(inList, "Underline", False)
         Visible = True
-        Dim lDummy As Object
-        Return lDummy
+        Return Nothing
     End Function
     Public Function GetTextHeight() As Double
         ' A Size of 10 gives exactly one CurrentTextSizeInInch. Each character is assumed as wide

@@ -822,8 +822,7 @@ Namespace Gr2D
 
 
     Public Function UpdateFromProjInfo() As FunctionResponse
-      Dim aRet As FunctionResponse
-      Return aRet
+      Return Nothing
     End Function
 
     ''' <summary>

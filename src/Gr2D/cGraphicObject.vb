@@ -480,8 +480,7 @@ Namespace Gr2D
     ''' </summary>
     <Browsable(False)> Public Property DrawnBounds() As sBounds2D
         Get
-            Dim outBounds As sBounds2D
-            Return outBounds
+            Return Nothing
         End Get
         Set(ByVal inBounds As sBounds2D)
 

@@ -588,16 +588,14 @@ Namespace Gr2D
         End Property
         Public Property ArrowEnd As sArrowHead Implements iGraphicEntity2D.ArrowEnd
             Get
-                Dim nnn As sArrowHead
-                Return nnn
+                Return Nothing
             End Get
             Set(Value As sArrowHead)
             End Set
         End Property
         Public Property ArrowStart As sArrowHead Implements iGraphicEntity2D.ArrowStart
             Get
-                Dim nnn As sArrowHead
-                Return nnn
+                Return Nothing
             End Get
             Set(Value As sArrowHead)
             End Set

@@ -152,8 +152,7 @@ Namespace Gr2D
             End If
         End Sub
         Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntities2D.ReadFromGraphicFile
-            Dim resp As FunctionResponse
-            Return resp
+            Return Nothing
         End Function
         Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile
             Dim resp As FunctionResponse

@@ -78,13 +78,10 @@ Namespace Gr3D
     ''' <param name="inObjType">Object type</param>
     ''' <returns>sGMEntities</returns>
     Public Function GetEntities(ByVal inObjType As String) As sGMEntities
-      Dim xFound As sGMEntities
-
-      Return xFound
+      Return Nothing
     End Function
     Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
-      Dim xNew As iGeomEntity3D
-      Return xNew
+      Return Nothing
     End Function
     ''' <summary>
     ''' Assigns the color to all entities and sub-models

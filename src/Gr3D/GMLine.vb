@@ -950,12 +950,10 @@ Public Structure sGMPoint : Implements iGeomEntity3D
 
     Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
 
-        ' Assigning Me copies every field of this value type, so the clone keeps the base entity
+        ' Returning Me copies every field of this value type, so the clone keeps the base entity
         ' data as well as the coordinates.
-        Dim np As New sGMPoint
-        np = Me
 
-        Return np
+        Return Me
 
     End Function
 

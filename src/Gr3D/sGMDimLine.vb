@@ -95,9 +95,8 @@ Public Structure sGMDimLine
     ''' GetBounds.
     ''' </summary>
     Public Function GetBounds() As sBounds3D Implements iGeomEntity3D.GetBounds
-        Dim bnds As sBounds3D
         'for DL2D no bounds considered
-        Return bnds
+        Return Nothing
     End Function
 
     Public Property IDName As String

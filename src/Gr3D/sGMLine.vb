@@ -166,8 +166,7 @@ Public Structure sGMLine
     End Sub
 
     Public Function GetBounds() As sBounds3D Implements iGeomEntity3D.GetBounds
-        Dim bnds As sBounds3D
-        Return bnds
+        Return Nothing
     End Function
 
     Public Property IDName As String

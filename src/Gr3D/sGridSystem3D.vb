@@ -30,8 +30,7 @@ Namespace Gr3D
         End Sub
 
         Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
-            Dim asReturn As iGeomEntity3D
-            Return asReturn
+            Return Nothing
         End Function
 
         Public Sub AssignColor(ByVal inClr As Integer) Implements iGeomEntity3D.AssignColor
@@ -98,8 +97,7 @@ Namespace Gr3D
         End Sub
 
         Public Function GetBounds() As sBounds3D Implements iGeomEntity3D.GetBounds
-            Dim sb As sBounds3D
-            Return sb
+            Return Nothing
         End Function
 
         Public Property IDName As String
