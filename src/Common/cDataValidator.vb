@@ -134,7 +134,6 @@ Public Class cDataValidator
         End With
         If Not inPrevVal Is Nothing Then
             With myLblPrevious
-                .Font = boldFont
                 .Text = "P - Use Previous value (" + inPrevVal.ToString + ")"
                 .Left = vbLeft
                 .Top = vbPos
@@ -150,7 +149,6 @@ Public Class cDataValidator
             ' Because comparison ignores case, "abc" and "ABC" count as equal.
             If Not inPrevVal Is Nothing AndAlso inDefVal.ToString <> inPrevVal.ToString Then
                 With myLblDefault
-                    .Font = boldFont
                     .Text = "F - Use First value (" + inDefVal.ToString + ")"
                     .Left = vbLeft
                     .Top = vbPos
@@ -166,7 +164,6 @@ Public Class cDataValidator
             ' GetUpperBound(0) > 0 needs at least two entries. A one-item list shows no combo.
             If inList.GetUpperBound(0) > 0 Then
                 With myLblList
-                    .Font = boldFont
                     .Text = "L - List"
                     .Left = vbLeft
                     .Top = vbPos + 1
@@ -189,7 +186,6 @@ Public Class cDataValidator
             End If
         End If
         With myLblCancel
-            .Font = boldFont
             .Text = "Esc - Close (Keep current value)"
             .Left = vbLeft
             .Top = vbPos

@@ -190,7 +190,6 @@ Namespace Gr2D
         ''' </summary>
         Public Function UpdateCaption(inCap As String) As FunctionResponse
 
-            Dim CP As String = myView.Caption.MainText
             myView.Caption.MainText = inCap
 
         End Function

@@ -63,7 +63,6 @@ Public Class cGrEntDimLine
    Private Sub Initialize()
       ClassCode = "DimLine"
       ClassName = "GrEntDimLine"
-      IDName = "DimLine"
       IDName = ZENLELIX.LorvoLix.Common.xApp.GenerateUniqueObjectID(Me)
       XMLTag = "DimensionLine"
    End Sub

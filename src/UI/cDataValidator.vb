@@ -116,7 +116,6 @@ Namespace UI
             Dim top As Integer = boarder
             Dim height As Integer = CInt(18 * xApp.CurrDpiScaleY)
             If myFont Is Nothing Then myFont = New Font("Arial", 8)
-            Dim fnt As Font = myFont
             Dim pt As Point
             Dim bounds As Rectangle
 
@@ -143,7 +142,7 @@ Namespace UI
 
             If (inPrevVal IsNot Nothing) Then
                 With myLblPrevious
-                    .Font = fnt
+                    .Font = myFont
                     .Text = "P - Use Previous value (" & inPrevVal.ToString & ")"
                     .Left = left
                     .Top = top
@@ -161,7 +160,7 @@ Namespace UI
                 Dim b As Boolean = ((inPrevVal IsNot Nothing) AndAlso (inDefVal.ToString <> inPrevVal.ToString))
                 If (b) Then
                     With myLblDefault
-                        .Font = fnt
+                        .Font = myFont
                         .Text = "F - Use First value (" & inDefVal.ToString & ")"
                         .Left = left
                         .Top = top
@@ -178,7 +177,7 @@ Namespace UI
                 ' shows no list row.
                 If (inList.GetUpperBound(0) > 0) Then
                     With myLblList
-                        .Font = fnt
+                        .Font = myFont
                         .Text = "L - List"
                         .Left = left
                         .Top = top + 1
@@ -204,7 +203,7 @@ Namespace UI
             End If
 
             With myLblCancel
-                .Font = fnt
+                .Font = myFont
                 .Text = "Esc - Close (Keep current value)"
                 .Left = left
                 .Top = top
