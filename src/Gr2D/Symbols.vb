@@ -254,13 +254,13 @@ Public Structure sPoint2D : Implements iGraphicEntity2D : Implements IComparable
   End Function
   ''' <summary>
   ''' A positive stored area wins; otherwise the area is derived from Dia, e.g. Dia 2 gives pi*4/4,
-  ''' about 3.1416. A Dia of exactly 10 gives 0.
+  ''' about 3.1416. A Dia of 0 gives 0.
   ''' </summary>
   Public Property Area As Double
     Get
       If mArea > 0 Then
         Return mArea
-      ElseIf Dia <> 10 Then
+      ElseIf Dia <> 0 Then
         Return Math.PI * (Dia ^ 2) / 4
       Else
       End If

@@ -1112,7 +1112,7 @@ Namespace Gr2D
                 Dim ang As Double
                 Dim myLine As cLine2D
                 myLine = New cLine2D(Me.Points.Item(1), Me.Points.Item(2))
-                ang = -myLine.AngleDeg()
+                ang = myLine.AngleDeg()
                 len = myLine.Length()
 
                 ' write the line
@@ -1327,7 +1327,7 @@ Namespace Gr2D
         ''' Needs at least four points, laid out as in DrawTwoDotCall.
         ''' </summary>
         Private Function WriteTwoDotCallToFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse
-            Dim dl As New cDimLine2D(Me.TextPt.Text, Me.Points.Item(3), Me.Points.Item(4), Me.Points.Item(1))
+            Dim dl As New cDimLine2D(Me.TextPt.Text, Me.Points.Item(3), Me.Points.Item(4), Me.Points.Item(3))
             With dl
                 .Arrow1 = Arrow1
                 .Arrow2 = Arrow2

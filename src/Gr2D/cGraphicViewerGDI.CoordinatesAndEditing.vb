@@ -33,8 +33,8 @@ Partial Public Class cGraphicViewerGDI
                                  ByRef inColor As Color)
 
         Dim cnt As Int32, idx As Int32
-        Dim mTemp As cLines2D
-        Dim mPoints As cPoints2D
+        Dim mTemp As New cLines2D
+        Dim mPoints As New cPoints2D
         Dim mColor As Color
         Dim M As Matrix
         Dim T As PointF
@@ -60,7 +60,7 @@ Partial Public Class cGraphicViewerGDI
             Case 0
                 '----Backslash
                 cnt = 1
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 With mTemp.Lines(cnt)
                     .Pt1.Y = -0.5 * inHt
                     .Pt2.Y = 0.5 * inHt
@@ -68,7 +68,7 @@ Partial Public Class cGraphicViewerGDI
             Case 1
                 '----Slash
                 cnt = 1
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 With mTemp.Lines(cnt)
                     .Pt1.Y = -0.5 * inHt
                     .Pt2.Y = 0.5 * inWid
@@ -76,7 +76,7 @@ Partial Public Class cGraphicViewerGDI
             Case 2
                 '----Dot
                 cnt = 1
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 With mTemp.Lines(cnt)
                     If isLeftSide Then
                         .Pt1.Y = -0.5 * inHt
@@ -93,7 +93,7 @@ Partial Public Class cGraphicViewerGDI
             Case 3
                 '----Dot Right
                 cnt = 1
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 With mTemp.Lines(cnt)
                     If isLeftSide Then
                         .Pt1.Y = 0.5 * inHt
@@ -106,7 +106,7 @@ Partial Public Class cGraphicViewerGDI
             Case 4
                 '----Simple Arrow
                 cnt = 2
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 ' Example with inWid = 10 and inHt = 4 on the left side: the strokes are
                 ' (10,-2)-(0,0) and (0,0)-(10,2). The right side mirrors this to X = -10.
                 If isLeftSide Then
@@ -133,13 +133,14 @@ Partial Public Class cGraphicViewerGDI
                 If inType = DimMarkerTypes.ArrowTriangle Then
                     cnt = 3
                     ReDim Preserve mTemp.Lines(cnt)
+                    mTemp.Lines(cnt) = New cLine2D
                     mTemp.Lines(3).Pt1 = mTemp.Lines(1).Pt1
                     mTemp.Lines(3).Pt2 = mTemp.Lines(2).Pt2
                 End If
             Case 6
                 '---- open simple arrow
                 cnt = 2
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 If isLeftSide Then
                     With mTemp.Lines(1)
                         .Pt1.Y = -0.5 * inHt
@@ -196,7 +197,7 @@ Partial Public Class cGraphicViewerGDI
             Case 10
                 '----Simple Arrow - Half
                 cnt = 2
-                ReDim mTemp.Lines(cnt)
+                mTemp = New cLines2D(cnt)
                 If isLeftSide Then
                     With mTemp.Lines(1)
                         .Pt1.Y = -0.5 * inHt
@@ -298,9 +299,9 @@ Partial Public Class cGraphicViewerGDI
         M.Translate(T.X, T.Y)
 
         M.Rotate(inAngle)
-        ' This transform stays set on inPaper after the call returns, and anything drawn later on
-        ' inPaper is also rotated and moved.
-        inPaper.Transform = M
+        ' The marker's frame goes on top of the paper's own and is taken off again at the end.
+        Dim iPaperState As GraphicsState = inPaper.Save()
+        inPaper.MultiplyTransform(M)
 
         'Draw Lines
         cnt = UBound(mTemp.Lines)
@@ -320,6 +321,7 @@ Partial Public Class cGraphicViewerGDI
 
         If mType = DimMarkerTypes.MarkCircle Then
         End If
+        inPaper.Restore(iPaperState)
 
         Exit Sub
 

@@ -666,7 +666,7 @@ Namespace Gr2D
       '           2 poly When line angle > 0 <poly angle
       '-------------------------------------------------------------------------------
       Pg2 = New cPolygon2D(0)
-      L = inLine
+      L = inLine.Duplicate
       Ints = New cPoints2D(0)
       Lins = New cLines2D(0)
       Pg2 = Me.Duplicate

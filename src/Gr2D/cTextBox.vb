@@ -437,7 +437,7 @@ Partial Public Class cTextBox
                         Next
                     Else
                         'No script in text lines then print the first text line and should be the same as all the rest of the lines.
-                        inPaper.DrawString(Me.mTextLine(0).Text, iFont, iBrush, iRefPt)
+                        inPaper.DrawString(If(Me.TextProps.AllCaps, Me.mTextLine(0).Text.ToUpper, Me.mTextLine(0).Text), iFont, iBrush, iRefPt)
                     End If
                 Else
                     'If text has not been parsed into parts then continue the way it was in the past.
@@ -684,7 +684,7 @@ Partial Public Class cTextBox
                     Dim drawPoint As New Drawing.PointF(iLeft + iRect.X, iTop + iRect.Y + (iSize.Height * i))
                     ' Set format of string.
                     ' Draw string to screen.
-                    inPaper.DrawString(iTxtLine.Text, iFont, iBrush, drawPoint, iStringF)
+                    inPaper.DrawString(If(inTProps.AllCaps, iTxtLine.Text.ToUpper, iTxtLine.Text), iFont, iBrush, drawPoint, iStringF)
                 End If
 
                 i += 1

@@ -515,9 +515,9 @@ Namespace Gr2D
                     If Cells(LR, LC).Text <> "" Then LastTextRow = LR
                 Next
             Next
-            ' LastTextRow is the last row holding any text, plus one extra row kept below it. A
-            ' table with no text at all keeps one row.
-            LastTextRow += 1
+            ' LastTextRow is the last row holding any text, plus one extra row kept below it when the
+            ' table has one. A table with no text at all keeps one row.
+            LastTextRow = Math.Min(LastTextRow + 1, LastRowID)
             ReDim Preserve Rows(LastTextRow)
             ' Only indices from 1 are copied, so row 0 and column 0 of the new cell array start
             ' empty.
@@ -559,11 +559,11 @@ Namespace Gr2D
                     If Cells(LR, LC).Text <> "" Then LastColumn = LC
                 Next
             Next
-            ' Both limits keep one empty row and one empty column beyond the last text. A table
-            ' with no text keeps one of each. Row 0 and column 0 of the new cell array start
-            ' empty.
-            LastColumn += 1
-            LastRow += 1
+            ' Both limits keep one empty row and one empty column beyond the last text, where the
+            ' table has them. A table with no text keeps one of each. Row 0 and column 0 of the new
+            ' cell array start empty.
+            LastColumn = Math.Min(LastColumn + 1, LastColID)
+            LastRow = Math.Min(LastRow + 1, LastRowID)
 
             ReDim Preserve Cols(LastColumn)
             ReDim Preserve Rows(LastRow)

@@ -342,7 +342,7 @@ Public Structure sBounds2D
             Select Case ltag
                 Case "Caption"
 
-                Case "/TextBox"
+                Case inEndTag
                     Exit Sub
                 Case Else
 

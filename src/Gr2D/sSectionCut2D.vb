@@ -524,6 +524,7 @@ Namespace Gr2D
                 ' older files fail to load.
                 .WriteValueLine("StartSymb", StartSymb.ToString, inTabs + 1)
                 .WriteValueLine("EndSymb", EndSymb.ToString, inTabs + 1)
+                DrawProps.WriteToXML(inFile, inTabs + 1, "DrawProperties")
 
                 .WriteAttributeLine("CLine", inTabs + 1, "X1", xApp.DblToStr(CLine.Pt1.X), "Y1", xApp.DblToStr(CDbl(xApp.DblToStr(CLine.Pt1.Y))), "X2", xApp.DblToStr(CLine.Pt2.X), "Y2", xApp.DblToStr(CDbl(xApp.DblToStr(CLine.Pt2.Y))))
 

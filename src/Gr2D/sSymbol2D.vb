@@ -494,8 +494,8 @@ Namespace Gr2D
                 inGRF.WriteLine2D(S(I))
             Next
             If inType = SectionMarkTypes.CircTriLine Then
-                Dim mX As Single = S(CT - 1).Pt1.X - CircH
-                Dim mY As Single = S(CT - 1).Pt1.Y - CircH
+                Dim mX As Single = S(CT - 1).Pt1.X
+                Dim mY As Single = S(CT - 1).Pt1.Y
                 Dim ppt As New sPoint2D(mX, mY)
                 inGRF.WriteCircle2D(ppt, CircH, DrawProps)
             End If
@@ -523,6 +523,7 @@ Namespace Gr2D
                 If ScaleX <> 1 Then .WriteValueLine("ScaleX", xApp.DblToStr(ScaleX), inTabs + 1)
                 If ScaleY <> 1 Then .WriteValueLine("ScaleY", xApp.DblToStr(ScaleY), inTabs + 1)
                 .WriteValueLine("SymbType", SymbType.ToString, inTabs + 1)
+                DrawProps.WriteToXML(inFile, inTabs + 1, "DrawProperties")
                 ' Attribute order X1, Y1, X2, Y2 is the order cLine2D is rebuilt from in
                 ' ReadFromXML.
                 .WriteAttributeLine("CLine", inTabs + 1, "X1", xApp.DblToStr(CLine.Pt1.X), "Y1", xApp.DblToStr(xApp.DblToStr(CLine.Pt1.Y)), "X2", xApp.DblToStr(CLine.Pt2.X), "Y2", xApp.DblToStr(xApp.DblToStr(CLine.Pt2.Y)))

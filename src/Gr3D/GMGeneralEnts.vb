@@ -191,14 +191,14 @@ Namespace Gr3D
           ' Each local plane is applied through the global plane named in its case below.
           Select Case inAxis
             Case eMirrorPlaneTypes.LocalXY
-              SubModels.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXZ, False)
-              Entities.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXZ, False)
+              SubModels.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXY, False)
+              Entities.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXY, False)
             Case eMirrorPlaneTypes.LocalYZ
               SubModels.MirrorAboutAxis(eMirrorPlaneTypes.GlobalYZ, False)
               Entities.MirrorAboutAxis(eMirrorPlaneTypes.GlobalYZ, False)
             Case eMirrorPlaneTypes.LocalXZ
-              SubModels.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXY, False)
-              Entities.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXY, False)
+              SubModels.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXZ, False)
+              Entities.MirrorAboutAxis(eMirrorPlaneTypes.GlobalXZ, False)
           End Select
           ' Uses the bounds taken before mirroring, so the reference point returns to where it
           ' was.

@@ -630,7 +630,7 @@ Public Structure sGMPLine : Implements iGeomEntity3D
         tlen = 0
         myptr = inN1Flat + 1
         i1 = myptr
-        i2 = Np - inN2Flat
+        i2 = Np - Math.Max(inN2Flat, 1)
         For i = i1 To i2
             srcx = Me.Points.Points(i + 1).X - Me.Points.Points(i).X
             srcy = Me.Points.Points(i + 1).Y - Me.Points.Points(i).Y
@@ -650,7 +650,7 @@ Public Structure sGMPLine : Implements iGeomEntity3D
             ' not the total.
             tlen = 0.0#
             i1 = inN1Flat + 1
-            ni = Me.Points.Count() - inN2Flat
+            ni = i2
 
             For i = i1 To ni
                 srcx = Me.Points.Points(i + 1).X - Me.Points.Points(i).X

@@ -620,8 +620,8 @@ Public Structure sGMText
         Me.Txt2D = New Gr2D.cTextBox(inTxt, False)
     End Sub
     Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
-        ' Only Txt2D is carried over; ObjType and Params start at their defaults in the copy.
-        Return New sGMText With {.Txt2D = Me.Txt2D}
+        ' Only a copy of Txt2D is carried over; ObjType and Params start at their defaults in the copy.
+        Return New sGMText With {.Txt2D = Me.Txt2D?.Duplicate}
     End Function
     Public Sub AssignColor(ByVal inClr As Integer) Implements iGeomEntity3D.AssignColor
     End Sub

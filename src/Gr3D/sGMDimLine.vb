@@ -30,7 +30,8 @@ Public Structure sGMDimLine
 #End Region
     Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
         Dim tmp As New sGMDimLine
-        tmp.DL2D = DL2D
+        tmp.DL2D = DL2D.Duplicate
+        tmp.myObjType = myObjType
         Return tmp
     End Function
 

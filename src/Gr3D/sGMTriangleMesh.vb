@@ -136,10 +136,10 @@ Namespace Gr3D
         Public Function Clone() As iGeomEntity3D Implements iGeomEntity3D.Clone
             Dim asReturn As iGeomEntity3D
             ' Each array is cloned, so reassigning or resizing elements in the copy leaves this
-            ' mesh's arrays alone. All three arrays must be set, because calling Clone on Nothing
-            ' throws NullReferenceException.
+            ' mesh's arrays alone. Points and Connect must be set; a mesh made without normals
+            ' gives a copy without them.
             Dim tPts() As sPoint3D = Points.Clone
-            Dim tnorms() As sPoint3D = Normals.Clone
+            Dim tnorms() As sPoint3D = Normals?.Clone
             Dim tcon As Integer(,) = Connect.Clone
             asReturn = New sGMTriangleMesh(tPts, tnorms, tcon) With {.Caption = Caption, .IDName = IDName, .DisplayTag = DisplayTag}
             Return asReturn

@@ -26,6 +26,7 @@ Public Class GeometryTests
         ' A degenerate (zero area) polygon: centroid at the origin.
         Dim flat As New cPolygon2D(P(1, 1), P(2, 1), P(3, 1))
         Assert.Equal(0.0, flat.Centroid().X)
+        Assert.Equal(Math.PI * 25, New sPoint2D(1, 1) With {.Dia = 10}.Area, 9)   ' a point's area from its diameter
 
         pg.DrawProps.Filled = True
         pg.DrawProps.FillColor1 = Color.Red
@@ -53,6 +54,10 @@ Public Class GeometryTests
         Assert.Equal(3.0, Math.Abs(top.ComputeArea()), 6)
         Assert.Equal(4.0, SumArea(a.GetStripMesh(0.5)), 6)
         Assert.Equal(2, a.GetStripMesh(0.5).Count)                ' one cut at the middle of a tall gap
+        Dim cut As New cLine2D(1, -1, 1, 3), cuts As New cLines2D(1)
+        cuts.Lines(1) = cut
+        a.ClipLines(cuts)
+        Assert.Equal("1,-1,1,3", String.Format("{0},{1},{2},{3}", cut.Pt1.X, cut.Pt1.Y, cut.Pt2.X, cut.Pt2.Y))   ' the caller's line is left where it was
     End Sub
 
     Private Function SumArea(ByVal inPgs As cPolygons2D) As Double
@@ -170,6 +175,16 @@ Public Class GeometryTests
         b.AdjustByMargins(New sMargins2D(0.1, 0.1, 0.1, 0.1, False))
         Assert.Equal(-1.0, b.MinX, 9) : Assert.Equal(-1.0, b.MinY, 9)
         Assert.Equal(11.0, b.MaxX, 9) : Assert.Equal(11.0, b.MaxY, 9)
+        ' Reading a bounds element stops at the end tag it is given, leaving the next element.
+        Dim f As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(f, {"<Bounds>", "</Bounds>", "<Next>1</Next>"})
+        Dim r As New cXMLFile(f, OpenMode.Input)
+        r.ReadNextLine()
+        b.ReadFromXML(r, "/Bounds")
+        r.ReadNextLine()
+        Assert.Equal("Next", r.TagText)
+        r.CloseFile()
+        IO.File.Delete(f)
     End Sub
 
     ''' <summary>A point pattern line set by count puts that many points on the line.</summary>

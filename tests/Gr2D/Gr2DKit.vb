@@ -56,4 +56,18 @@ Friend Module Gr2DKit
         Return New sPoint2D(inX, inY)
     End Function
 
+    ''' <summary>A graphic file writer that keeps the arrow angles and dimension lines it is given.</summary>
+    Friend Class RecordingWriter
+        Inherits cGraphicFileWriter
+        Public ArrowAngles As New List(Of Double)
+        Public DimLines As New List(Of cDimLine2D)
+        Public Overrides Function WriteArrowHead(ByVal inAr As sArrowHead, ByRef InPoint As sPoint2D, ByRef isLeftSide As Boolean, ByRef inAngle As Double, ByVal inFmt As sDrawProperties) As Boolean
+            ArrowAngles.Add(inAngle)
+            Return True
+        End Function
+        Public Overrides Sub WriteDimLine2D(ByVal inObj As cDimLine2D)
+            DimLines.Add(inObj)
+        End Sub
+    End Class
+
 End Module

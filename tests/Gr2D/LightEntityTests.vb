@@ -22,25 +22,30 @@ Public Class LightEntityTests
         Return String.Format("{0:0.###},{1:0.###},{2:0.###},{3:0.###}", b.MinX, b.MinY, b.MaxX, b.MaxY)
     End Function
 
+    ''' <summary>Writes inEnt to a cXMLFile and reads it into inBlank.</summary>
+    Private Sub WriteAndReadBack(ByVal inEnt As iGraphicEntity2D, ByVal inBlank As iGraphicEntity2D)
+        Dim f As String = IO.Path.GetTempFileName()
+        Dim w As New cXMLFile(f, OpenMode.Output)
+        inEnt.WriteToXML(w, 0)
+        w.CloseFile()
+        Dim r As New cXMLFile(f, OpenMode.Input)
+        inBlank.ReadFromXML(r, "")
+        r.CloseFile()
+        IO.File.Delete(f)
+    End Sub
+
     ''' <summary>Each entity written to a cXMLFile and read into a blank one gives back the same kind and bounds.</summary>
     <Fact>
     Public Sub WriteToXmlThenReadFromXmlGivesSameEntity()
         StartupTests.StartApp()
         Dim ents() As iGraphicEntity2D = {New cLine2D(1, 2, 3, 5), Square(), Path(), Dim1(), New cCallOut2D("A", New cPoints2D({P(0, 0), P(0, 0), P(3, 1)})), New cTextBox("AB", P(1, 1), 0.0)}
         Dim blanks() As iGraphicEntity2D = {New cLine2D(), New cPolygon2D(), New cPolyLine2D(0), New cDimLine2D(True), New cCallOut2D(), New cTextBox()}
-        Dim f As String = IO.Path.GetTempFileName()
         For i As Integer = 0 To ents.Length - 1
-            Dim w As New cXMLFile(f, OpenMode.Output)
-            ents(i).WriteToXML(w, 0)
-            w.CloseFile()
-            Dim r As New cXMLFile(f, OpenMode.Input)
-            blanks(i).ReadFromXML(r, "")
-            r.CloseFile()
+            WriteAndReadBack(ents(i), blanks(i))
             Assert.Equal(ents(i).EntityType(), blanks(i).EntityType())
             Assert.True(Bnd(blanks(i)) <> "0,0,0,0", ents(i).EntityType() & " read back nothing")
             Assert.Equal(Bnd(ents(i)), Bnd(blanks(i)))
         Next
-        IO.File.Delete(f)
     End Sub
 
     ''' <summary>Draw, select at a point and in a rectangle, and the transforms, through iGraphicEntity2D.</summary>
@@ -103,6 +108,36 @@ Public Class LightEntityTests
         gl.Move(2, 3)
         Assert.Equal(7.0, gl.Cord)
         Assert.Equal("7,3,7,7", String.Format("{0},{1},{2},{3}", gl.CLine.Pt1.X, gl.CLine.Pt1.Y, gl.CLine.Pt2.X, gl.CLine.Pt2.Y))
+    End Sub
+
+    ''' <summary>Callouts are written to a graphic file as they draw: extents arrows along the model line, the two-dot call's dimension line through point 3.</summary>
+    <Fact>
+    Public Sub CallOutsWriteToAGraphicFileAsTheyDraw()
+        StartupTests.StartApp()
+        Dim ext As New cCallOut2D("A", New cPoints2D({P(0, 0), P(0, 0), P(2, 2)})) With {.COType = CallOutTypes.Extents}
+        Dim w As New RecordingWriter()
+        ext.WriteToGraphicFile(w)
+        Assert.Equal({45.0, 45.0}, w.ArrowAngles.Select(Function(a) Math.Round(a, 6)))
+        Dim two As New cCallOut2D("B", New cPoints2D({P(0, 0), P(0, 2), P(4, 2), P(0, 0), P(4, 0)})) With {.COType = CallOutTypes.TwoDotCall}
+        two.WriteToGraphicFile(w)
+        Assert.Equal(0.0, w.DimLines(0).Pt3.Y)
+    End Sub
+
+    ''' <summary>A section cut and a level symbol read back from XML keep their pen and draw.</summary>
+    <Fact>
+    Public Sub SectionCutAndSymbolDrawAfterXML()
+        StartupTests.StartApp()
+        Dim dp As New sDrawProperties(Color.Black, 1) With {.Visible = True}
+        Dim cut As New sSectionCut2D("A", 0, "V", New cLine2D(0, 1, 3, 1)) With {.DrawProps = dp}
+        Dim symb As New sSymbol2D() With {.SymbType = Symbol2DTypes.LevelSymbol, .CLine = New cLine2D(0, 1, 3, 1), .DrawProps = dp, .Caption = "A"}
+        Dim ents() As iGraphicEntity2D = {cut, symb}
+        Dim blanks() As iGraphicEntity2D = {New sSectionCut2D(), New sSymbol2D()}
+        For i As Integer = 0 To ents.Length - 1
+            WriteAndReadBack(ents(i), blanks(i))
+            Dim e As iGraphicEntity2D = ents(i), back As iGraphicEntity2D = blanks(i)
+            Assert.True(CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 3), Sub(g, v) e.Draw2D(g, v))) > 0, e.EntityType() & " drew nothing")
+            Assert.True(CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 3), Sub(g, v) back.Draw2D(g, v))) > 0, e.EntityType() & " read back drew nothing")
+        Next
     End Sub
 
     ''' <summary>Grid lines crossed by a line are gathered from a set of grid systems.</summary>

@@ -49,6 +49,14 @@ Public Class TextTableEquationTests
         fit.TextProps = tb1.TextProps : fit.FitInRect = True : fit.Rectangle = New cRectangle2D(1, 0.5, 1.5, 1.5)
         Dim fitInk As Rectangle = InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) fit.Draw2D(g, v)))
         Assert.True(fitInk.Width > 0 And New Rectangle(50, 50, 76, 76).Contains(fitInk), fitInk.ToString)
+        ' AllCaps draws the text in capitals, in a rectangle and at a point.
+        Dim caps As sTextProperties = tb1.TextProps
+        caps.AllCaps = True
+        For Each inRect As Boolean In {True, False}
+            Dim lower As New cTextBox("fit me", P(1, 1), 0.0) With {.TextProps = caps, .FitInRect = inRect, .Rectangle = New cRectangle2D(1, 0.5, 1.5, 1.5)}
+            Dim upper As New cTextBox("FIT ME", P(1, 1), 0.0) With {.TextProps = tb1.TextProps, .FitInRect = inRect, .Rectangle = New cRectangle2D(1, 0.5, 1.5, 1.5)}
+            Assert.Equal(CountInk(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) upper.Draw2D(g, v))), CountInk(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) lower.Draw2D(g, v))))
+        Next
     End Sub
 
     ''' <summary>cTextTable: columns, cell text, merged cells, split by height, text and CSV output, a DataGridView with the cells' text and drawing.</summary>
@@ -97,6 +105,14 @@ Public Class TextTableEquationTests
 
         Dim bm As Bitmap = DrawOnBitmap(New sBounds2D(-1, -1, 7, 5), Sub(g, v) t.Draw2D(g, v))
         Assert.True(CountInk(bm) > 0)
+        ' Trimming a table whose last row has text keeps that row and its cells.
+        t.TrimRowsWrapContent()
+        Assert.Equal("R4", t.CellText(4, 1))
+        t.TrimAllToWrapContent()
+        Assert.Equal("40", t.CellText(4, 2))
+        t.CellText(1, 3) = "x"                                          ' now the last column has text too
+        t.TrimAllToWrapContent()
+        Assert.Equal("x", t.CellText(1, 3))
     End Sub
 
     ''' <summary>A copy of an equation box draws the same equation.</summary>

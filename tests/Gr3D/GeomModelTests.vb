@@ -134,6 +134,36 @@ Public Class GeomModelTests
         m.AssignColor(5)
         Dim path As Gr3D.sGMPath = m.Entities(4)
         Assert.Equal(5, path.Points(1).Color)
+
+        ' A local plane mirrors as its global plane would about the point (MaxX, MidY, MidZ).
+        For Each aPlane As Gr3D.eMirrorPlaneTypes() In {New Gr3D.eMirrorPlaneTypes() {Gr3D.eMirrorPlaneTypes.LocalXY, Gr3D.eMirrorPlaneTypes.GlobalXY}, New Gr3D.eMirrorPlaneTypes() {Gr3D.eMirrorPlaneTypes.LocalXZ, Gr3D.eMirrorPlaneTypes.GlobalXZ}}
+            Dim loc As New Gr3D.sGeomModel("L"), glob As New Gr3D.sGeomModel("G")
+            loc.Entities.Add(New Gr3D.sGMLine(Pt(0, 0, 0), Pt(2, 2, 2), ""))
+            glob.Entities.Add(New Gr3D.sGMLine(Pt(-2, -1, -1), Pt(0, 1, 1), ""))
+            loc.MirrorAboutAxis(aPlane(0))
+            glob.MirrorAboutAxis(aPlane(1))
+            glob.Move(2, 1, 1)
+            Dim a As Gr3D.sGMLine = loc.Entities(1), b As Gr3D.sGMLine = glob.Entities(1)
+            Assert.Equal({b.Pt1.X, b.Pt1.Y, b.Pt1.Z}, {a.Pt1.X, a.Pt1.Y, a.Pt1.Z})
+        Next
+    End Sub
+
+    ''' <summary>Clones of a text, a dimension line and a mesh made without normals are copies of their own.</summary>
+    <Fact>
+    Public Sub ClonesChangeWithoutTheirOriginals()
+        StartupTests.StartApp()
+        Dim t As New Gr3D.sGMText("T")
+        Dim tc As Gr3D.sGMText = t.Clone()
+        tc.Caption = "U"
+        Assert.Equal("T", t.Caption)
+        Dim d As New Gr3D.sGMDimLine("D", 0, 0, 3, 0) With {.ObjType = CType(2, Gr3D.eZENLELIXObjectTypes)}
+        Dim dc As Gr3D.sGMDimLine = d.Clone()
+        dc.Move(1, 1, 0)
+        Assert.Equal(0.0, d.DL2D.Pt1.X)
+        Assert.Equal(d.ObjType, dc.ObjType)
+        Dim mesh As New Gr3D.sGMTriangleMesh({Pt(0, 0, 0), Pt(1, 0, 0)}, New Integer(1, 3) {})
+        Dim mc As Gr3D.sGMTriangleMesh = mesh.Clone()
+        Assert.Equal(1.0, mc.Points(1).X)
     End Sub
 
     <Fact>

@@ -17,6 +17,12 @@ Public Class Geometry3DTests
         p.Scale(2, 2, 2)
         AssertPoint(2, 4, 8, p)
 
+        ' A joggle with no flat points at the end ramps to the full offset at the last point.
+        Dim pl As New Gr3D.sGMPLine(4, New Gr3D.sPoint3D(0, 0, 5), New Gr3D.sPoint3D(1, 0, 5), New Gr3D.sPoint3D(2, 0, 5), New Gr3D.sPoint3D(3, 0, 5))
+        pl.AddJoggleZOffset(3, 1, 0)
+        Assert.Equal(0.0, pl.Points.Points(1).Z)
+        Assert.Equal(3.0, pl.Points.Points(4).Z)
+
         Dim l As New Gr3D.sLine3D(New Gr3D.sPoint3D(0, 0, 0), New Gr3D.sPoint3D(4, 0, 0))
         Dim parts() As Gr3D.sLine3D = l.Divide(2)
         AssertPoint(2, 0, 0, parts(1).Pt2)

@@ -21,6 +21,18 @@ Public Class ViewerDrawTests
         Next
     End Sub
 
+    ''' <summary>Each line end marker draws and leaves the paper's transform as it found it.</summary>
+    <Fact>
+    Public Sub LineMarkersDrawAndLeaveThePaperTransform()
+        Dim v As cGraphicViewerGDI = MakeViewer(New sBounds2D(0, 0, 4, 4), 200, 200)
+        For Each aType As DimMarkerTypes In [Enum].GetValues(GetType(DimMarkerTypes))
+            Using bm As New Bitmap(200, 200), g As Graphics = Graphics.FromImage(bm)
+                v.DrawLineMarker(g, aType, P(1, 1), 10, 4, True, 30.0, Color.Black)
+                Assert.True(g.Transform.IsIdentity, aType.ToString)
+            End Using
+        Next
+    End Sub
+
     ''' <summary>
     ''' Each mouse draw mode collects its clicks, previews on the moves between them, and ends by
     ''' double-click, Enter or Esc (in turn) with DrawEnded carrying the clicked points. Errors
