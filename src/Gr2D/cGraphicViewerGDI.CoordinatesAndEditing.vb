@@ -33,8 +33,8 @@ Partial Public Class cGraphicViewerGDI
                                  ByRef inColor As Color)
 
         Dim cnt As Int32, idx As Int32
-        Dim mTemp As New cLines2D
-        Dim mPoints As New cPoints2D
+        Dim mTemp As cLines2D
+        Dim mPoints As cPoints2D
         Dim mColor As Color
         Dim M As Matrix
         Dim T As PointF
@@ -42,8 +42,8 @@ Partial Public Class cGraphicViewerGDI
 
         ' Both arrays use 1-based slots and slot 0 is never drawn. With cnt still 0, a type that
         ' sets no geometry (7, 8 or any other value) leaves one unused slot, and nothing is drawn.
-        ReDim mTemp.Lines(cnt)
-        ReDim mPoints.Points(cnt)
+        mTemp = New cLines2D(cnt)
+        mPoints = New cPoints2D(cnt)
 
         ' FullAuto has no shape of its own and is drawn as a filled simple arrow. Only mType picks
         ' the shape; the ArrowTriangle test further down still reads inType.
