@@ -498,9 +498,9 @@ Public Class cXMLFile
         For k = 1 To n
             If inList(k) = inTag Then
                 If Not (inList(n + k) = "") Then
-                    ' Val reads the leading number with "." as the decimal separator and gives 0
-                    ' for non-numeric text instead of throwing.
-                    i = Val(inList(n + k)) : Exit For
+                    ' Read in the current culture, as the writers write it and as the pair-list
+                    ' reader above reads it.
+                    i = CDbl(inList(n + k)) : Exit For
                 End If
             End If
         Next k

@@ -641,6 +641,7 @@ Public Structure sTransformSequence
             Steps(i).WriteToXML(inFile, inTabs + 1)
         Next
         inFile.WriteNodeEnd("TransformSequence", inTabs)
+        Return FunctionResponse.OK
     End Function
 
     Public Sub ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)

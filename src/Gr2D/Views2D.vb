@@ -227,13 +227,13 @@ Public Structure sViewOption
 		Arrow1.ScaleX = inSize
 		Arrow1.ScaleY = inSize
 		Arrow1.Filled = inFilled
-		Arrow1.ShowLeader = True
+		Arrow1.ShowLeader = inLeader
 		Arrow1.Alive = True
 		Arrow2.HeadType = inArHead
 		Arrow2.ScaleX = inSize
 		Arrow2.ScaleY = inSize
 		Arrow2.Filled = inFilled
-		Arrow2.ShowLeader = True
+		Arrow2.ShowLeader = inLeader
 		Arrow2.Alive = True
 	End Sub
 

@@ -704,15 +704,14 @@ Namespace Gr2D
         Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
             Dim np As Integer
             np = Me.Points.Count() - 1
-            ' A two-dot call is hit on segments 1–3, 2–4 and 3–4. np is Count minus 1, so four
-            ' points cover all three segments.
+            ' A two-dot call is hit on segments 1–3, 2–4 and 3–4, whatever its number of points.
             If (Me.COType = CallOutTypes.TwoDotCall) Then
                 Dim calls As cLine2D()
                 ReDim calls(3)
                 calls(1) = New cLine2D(Points.Item(1), Me.Points.Item(3))
                 calls(2) = New cLine2D(Points.Item(2), Me.Points.Item(4))
                 calls(3) = New cLine2D(Points.Item(3), Me.Points.Item(4))
-                For iV As Integer = 1 To np
+                For iV As Integer = 1 To 3
                     If (calls(iV).SelectAtPoint(inX, inY) = True) Then
                         Return True
                     End If

@@ -295,13 +295,21 @@ Namespace Gr2D
                 myY0 = inRect.Y1 + inRect.Height / 2
                 myW = inRect.Height
                 myH = inRect.Width
+            ElseIf Math.Abs(Math.Abs(rRZ) Mod 90 - 45) < 1.0 Then
+                ' Within 1 degree of 45 or 135 the target gives only W + H (the solve below would
+                ' divide by zero), so the rectangle keeps its aspect and is scaled to fit inside.
+                Dim f As Double = Math.Min(inRect.Width, inRect.Height) / ((myW + myH) * Math.Sqrt(0.5))
+                myW *= f : myH *= f
+                myX0 = inRect.X1 + inRect.Width / 2
+                myY0 = inRect.Y1 + inRect.Height / 2
             Else
-                Dim cosA As Double = Math.Cos(xApp.DegToRad(rRZ))
-                Dim sinA As Double = Math.Sin(xApp.DegToRad(rRZ))
+                ' The box depends only on the sizes of the sine and cosine, whatever the quadrant.
+                Dim cosA As Double = Math.Abs(Math.Cos(xApp.DegToRad(rRZ)))
+                Dim sinA As Double = Math.Abs(Math.Sin(xApp.DegToRad(rRZ)))
 
                 With inRect
                     myH = (.Width * sinA - .Height * cosA) / (Math.Pow(sinA, 2) - Math.Pow(cosA, 2))
-                    myW = .Height - (.Width * sinA * cosA + .Height * Math.Pow(cosA, 2)) / (Math.Pow(sinA, 2) - Math.Pow(cosA, 2))
+                    myW = .Height - (.Width * sinA * cosA - .Height * Math.Pow(cosA, 2)) / (Math.Pow(sinA, 2) - Math.Pow(cosA, 2))
 
                     myW = myW / sinA
 

@@ -312,7 +312,7 @@ Partial Public Class cGraphicViewerGDI
         Next idx
 
         'Draw Points
-        myBrush = New SolidBrush(Color.RosyBrown)
+        myBrush = New SolidBrush(mColor)
         ' The polygon is drawn only when a triangle case has resized Points beyond slot 0.
         If UBound(mPoints.Points) > 0 Then
             inPaper.FillPolygon(myBrush, mPoints.PointsF)

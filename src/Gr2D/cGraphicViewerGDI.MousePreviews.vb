@@ -119,8 +119,8 @@ Partial Public Class cGraphicViewerGDI
             inY2 = myDrawConstData.Y2 / myDimScale
             GetConstraintCords = FunctionResponse.OK
          Case GrDrawContraintTypes.VH
-            ' Compares signed deltas: Dx = 10, Dy = 2 holds Y, while Dx = -10, Dy = -2 holds X.
-            If Dy < Dx Then
+            ' The larger motion wins: Dx = -10, Dy = 2 holds Y, while Dx = 2, Dy = -10 holds X.
+            If Math.Abs(Dy) < Math.Abs(Dx) Then
                inY2 = inY1
             Else
                inX2 = inX1

@@ -835,7 +835,7 @@ Partial Public Class cGraphicViewerGDI
         Dim aMinProjY As Double = Me.DeviceToProjectedY(myPic.Height + 200)
 
         ' The grid is redefined on each transform so its extents follow the current view.
-        If Me.myShowGrid Then
+        If Me.myShowGrid And Me.myPaperGrid IsNot Nothing Then
             Me.myPaperGrid.Define(aMinProjX, aMinProjY, aMaxProjX, aMaxProjY)
         End If
 

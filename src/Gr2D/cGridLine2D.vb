@@ -375,8 +375,8 @@ Namespace Gr2D
       xfile.WriteAttributeLine("EndPt", inTabs + 1, atts)
 
       CLine.XMLTag = "CLine" : CLine.WriteToXML(inFile, inTabs)
-      CLine.XMLTag = "CLLocal" : CLLocal.WriteToXML(inFile, inTabs)
-      CLine.XMLTag = "CLGlobal" : CLGlobal.WriteToXML(inFile, inTabs)
+      CLLocal.XMLTag = "CLLocal" : CLLocal.WriteToXML(inFile, inTabs)
+      CLGlobal.XMLTag = "CLGlobal" : CLGlobal.WriteToXML(inFile, inTabs)
 
       ' Flags are written only when True. A False flag is shown by the tag being absent.
       If Snap = True Then xfile.WriteValueLine("Snap", Snap.ToString, inTabs + 1)
@@ -459,7 +459,7 @@ Namespace Gr2D
       Dim w As Double = myTextProps.GetTextWidth(CapText)
       Dim CircleRad As Double = 1.5 * Math.Max(h, w), ExtnSpacing As Double = CircleRad / 2
 
-      Dim ExtnLine As cLine2D = CLine
+      Dim ExtnLine As cLine2D = CLine.Duplicate
       Dim ExtnPt As sPoint2D
 
       Select Case BubbleLoc

@@ -444,7 +444,7 @@ Namespace Gr2D
           inArrow1.Draw2D(inPaper, inViewer, Lins.Lines(I).Pt1, True, 90.0 + Angle, inDrawProps.LineColor, Pen, Brush)
         End If
         If (inArrow2.HeadType <> eArrowHeadTypes.None) Then
-          inArrow1.Draw2D(inPaper, inViewer, Lins.Lines(I).Pt1, True, 90.0 + Angle, inDrawProps.LineColor, Pen, Brush)
+          inArrow2.Draw2D(inPaper, inViewer, Lins.Lines(I).Pt2, True, 270.0 + Angle, inDrawProps.LineColor, Pen, Brush)
         End If
       Next
 

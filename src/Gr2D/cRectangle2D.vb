@@ -217,12 +217,12 @@ Partial Public Class cRectangle2D
             Me.Width = Me.Width * (1 + inDx)
             Me.Height = Me.Height * (1 + inDy)
         Else
-            ' Absolute: X1 moves by inDx/2 but the width grows by 2*inDx. Example: width 10 with
-            ' inDx 2 gives X1 - 1 and width 14, so the right edge moves by 3.
+            ' Absolute: inDx is the total growth, split evenly, as sBounds2D.Inflate does. Example:
+            ' width 10 with inDx 2 gives X1 - 1 and width 12.
             X1 = X1 - inDx / 2
             Y1 = Y1 - inDy / 2
-            Me.Width = Me.Width + 2 * inDx
-            Me.Height = Me.Height + 2 * inDy
+            Me.Width = Me.Width + inDx
+            Me.Height = Me.Height + inDy
         End If
     End Sub 'Inflate
 

@@ -436,8 +436,10 @@ Partial Public Class cTextBox
                             iRefPt2.X += iLen
                         Next
                     Else
-                        'No script in text lines then print the first text line and should be the same as all the rest of the lines.
-                        inPaper.DrawString(If(Me.TextProps.AllCaps, Me.mTextLine(0).Text.ToUpper, Me.mTextLine(0).Text), iFont, iBrush, iRefPt)
+                        'No script in text lines then print each text line one line height below the one before.
+                        For iLn As Integer = 0 To Me.mTextLine.Count - 1
+                            inPaper.DrawString(If(Me.TextProps.AllCaps, Me.mTextLine(iLn).Text.ToUpper, Me.mTextLine(iLn).Text), iFont, iBrush, iRefPt.X, iRefPt.Y + iLn * iFont.GetHeight(inPaper))
+                        Next
                     End If
                 Else
                     'If text has not been parsed into parts then continue the way it was in the past.

@@ -849,6 +849,8 @@ Namespace Gr2D
                     'Insert in the array
                     LRet.Tables(LNew) = LNewTable
                 Next
+                ' The repeated row was only for the split; this table keeps its own rows.
+                NRows = ltotrows
             Else
                 ReDim LRet.Tables(1)
                 LRet.Tables(1) = Me.Clone()

@@ -500,7 +500,9 @@ Namespace Gr2D
                 inGRF.WriteCircle2D(ppt, CircH, DrawProps)
             End If
             Dim pX As Single = S(CT).Pt1.X
-            Dim pY As Single = -S(CT).Pt1.Y - TextH
+            ' The anchor's offset from the line start is negated, as the screen draw does in its
+            ' frame at the line start.
+            Dim pY As Single = inLine.Pt1.Y - (S(CT).Pt1.Y - inLine.Pt1.Y) - TextH
             Dim MyPt As New sPoint2D(pX, pY)
             Dim MyTxt As New cTextBox(Caption, MyPt, Az, False)
             inGRF.WriteTextBox2D(MyTxt)

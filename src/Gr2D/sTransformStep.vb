@@ -36,7 +36,7 @@ Public Structure sTransformStep
         inFile.WriteAttributeLine("Value", inTabs + 1, "X", Value.X.ToString, "Y", Value.Y.ToString, "Z", Value.Z.ToString)
 
         inFile.WriteNodeEnd("TransformStep", inTabs)
-
+        Return FunctionResponse.OK
     End Function
 
     ''' <summary>

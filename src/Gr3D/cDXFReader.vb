@@ -337,8 +337,8 @@ Namespace Gr3D
     End Function
 
     ''' <summary>
-    ''' Called with myExp holding the table name, and stops at ENDTAB. Each LAYER record collects
-    ''' groups 5, 2 and 62 until the next group code 0.
+    ''' Called with myExp on the line after the table name, and stops at ENDTAB. Each LAYER record
+    ''' collects groups 5, 2 and 62 until the next group code 0.
     ''' </summary>
     Private Sub ReadLayers()
         Do Until EOF(myFileNo)

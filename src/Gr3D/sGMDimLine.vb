@@ -23,7 +23,7 @@ Public Structure sGMDimLine
         DL2D = New Gr2D.cDimLine2D(inCap, X1, Y1, X2, Y2)
     End Sub
     Public Sub New(ByVal inCap As String, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal inOffset As Double)
-        DL2D = New Gr2D.cDimLine2D(inCap, X1, Y1, X2, Y2)
+        DL2D = New Gr2D.cDimLine2D(inCap, X1, Y1, X2, Y2, inOffset)
     End Sub
 
 

@@ -141,7 +141,8 @@ Namespace Gr3D
             Dim tPts() As sPoint3D = Points.Clone
             Dim tnorms() As sPoint3D = Normals?.Clone
             Dim tcon As Integer(,) = Connect.Clone
-            asReturn = New sGMTriangleMesh(tPts, tnorms, tcon) With {.Caption = Caption, .IDName = IDName, .DisplayTag = DisplayTag}
+            asReturn = New sGMTriangleMesh(tPts, tnorms, tcon, ParentType, ParentID) With {.Caption = Caption, .IDName = IDName, .DisplayTag = DisplayTag,
+                .Color = Color, .ObjType = ObjType, .Params = Params}
             Return asReturn
         End Function
 

@@ -49,6 +49,24 @@ Public Class XmlFileTests
             Assert.Equal(New String() {Nothing, "a", "b", "c"}, list)
             Assert.True(ended)
             Assert.True(progress > 0)
+
+            ' Under a decimal comma a written fraction reads back whole, and a transform sequence reports its write.
+            Dim aCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                outFile = New cXMLFile(path, OpenMode.Output)
+                outFile.WriteAttributeLine("Pt", 1, New String() {"", "x"}, New Double() {0, 1.5})
+                Dim aSeq As New Gr2D.sTransformSequence(0)
+                aSeq.AddStep("Move", "Global", 1, 2, 0)
+                Assert.Equal(FunctionResponse.OK, aSeq.WriteToXML(outFile, 1))
+                outFile.CloseFile()
+                inFile = New cXMLFile(path, OpenMode.Input)
+                inFile.ReadNextLine()
+                Assert.Equal(1.5, cXMLFile.FindDblAttrFromPairList(inFile.AttributesPairString(), "x", 0.0))
+                inFile.CloseFile()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = aCulture
+            End Try
         Finally
             IO.File.Delete(path)
         End Try

@@ -36,6 +36,12 @@ Public Class GeometryTests
         Dim outL As PointF = v2.ProjectedToDevice(P(2.5, 2.5))
         Assert.Equal(Color.Red.ToArgb, bm.GetPixel(CInt(inLeg.X), CInt(inLeg.Y)).ToArgb)
         Assert.Equal(Color.White.ToArgb, bm.GetPixel(CInt(outL.X), CInt(outL.Y)).ToArgb)
+
+        ' Hatch lines take a head at their far end from the second arrow.
+        Dim sq As New cPolygon2D(New cRectangle2D(0, 0, 2, 2))
+        Dim aNone As New sArrowHead(eArrowHeadTypes.None), aHead As New sArrowHead(eArrowHeadTypes.Triangle)
+        Dim hatch As Func(Of sArrowHead, Integer) = Function(a2) CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 3, 3), Sub(g, v) sq.DrawHatchLines(g, v, New sDrawProperties(Color.Black, 1), New cLine2D(0, 0, 1, 0), 0.5, aHead, a2)))
+        Assert.True(hatch(aHead) > hatch(aNone))
     End Sub
 
     ''' <summary>Clip, subtract and add of two overlapping squares; add of two far apart; split by a ray; strip mesh.</summary>
@@ -167,7 +173,7 @@ Public Class GeometryTests
         Assert.Equal(0.0, fl.Pt2.X, 9) : Assert.Equal(1.0, fl.Pt2.Y, 9)
     End Sub
 
-    ''' <summary>Relative margins are fractions of the box before it grows, on every side.</summary>
+    ''' <summary>Relative margins are fractions of the box before it grows, on every side; an absolute inflate grows a rectangle evenly.</summary>
     <Fact>
     Public Sub RelativeMarginsGrowTheBoxEvenly()
         StartupTests.StartApp()
@@ -175,6 +181,10 @@ Public Class GeometryTests
         b.AdjustByMargins(New sMargins2D(0.1, 0.1, 0.1, 0.1, False))
         Assert.Equal(-1.0, b.MinX, 9) : Assert.Equal(-1.0, b.MinY, 9)
         Assert.Equal(11.0, b.MaxX, 9) : Assert.Equal(11.0, b.MaxY, 9)
+        ' A rectangle grown by an absolute amount grows by that amount, evenly.
+        Dim rc As New cRectangle2D(0, 0, 10, 10)
+        rc.Inflate(2, 2, False)
+        Assert.Equal(-1.0, rc.X1, 9) : Assert.Equal(12.0, rc.Width, 9)
         ' Reading a bounds element stops at the end tag it is given, leaving the next element.
         Dim f As String = IO.Path.GetTempFileName()
         IO.File.WriteAllLines(f, {"<Bounds>", "</Bounds>", "<Next>1</Next>"})

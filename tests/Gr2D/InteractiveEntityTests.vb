@@ -72,6 +72,16 @@ Public Class InteractiveEntityTests
         Assert.False(c.SelectAtPoint(0.2, 0.2))                       ' a corner of the box is outside the circle
         Assert.True(c.SelectAtPoint(2, 3))
         Assert.Equal(0, c.GetSnapPoints().Count)
+
+        ' A turned rectangle fitted into a box twice its own box is twice its size, at 45 degrees too.
+        For Each aAng As Double In {30.0, 45.0, 120.0}
+            Dim r As New cGrEntRectangle(0, 0, 4, 2)
+            r.SetTransformsLocal(0, 0, aAng, 1, 1)
+            r.GenerateMesh()
+            Dim b As sBounds2D = r.ProjectedBounds
+            r.FitInRectangle(New cRectangle2D(b.MinX, b.MinY, 2 * b.Width, 2 * b.Height))
+            Assert.Equal(8.0, r.Width, 4) : Assert.Equal(4.0, r.Height, 4)
+        Next
     End Sub
 
     ''' <summary>A cGrEntTextInRect, as the host's Draw > Text makes it, draws its text inside its rectangle.</summary>

@@ -85,7 +85,7 @@ Public Class LightEntityTests
         Next
     End Sub
 
-    ''' <summary>A callout made from points draws; a grid line draws, writes and moves before a grid system sets its line, and a model holding such a grid moves.</summary>
+    ''' <summary>A callout made from points draws; a grid line draws, writes, reads and moves before a grid system sets its line, and a model holding such a grid moves.</summary>
     <Fact>
     Public Sub PointsCallOutDrawsAndBareGridLineWorks()
         StartupTests.StartApp()
@@ -94,23 +94,24 @@ Public Class LightEntityTests
 
         Dim gl As New cGridLine2D("A", GridLineDirections.X, 5)
         DrawOnBitmap(New sBounds2D(-1, -1, 6, 6), Sub(g, v) gl.Draw2D(g, v))
-        Dim f As String = IO.Path.GetTempFileName()
-        Dim w As New cXMLFile(f, OpenMode.Output)
-        gl.WriteToXML(w, 0)
-        w.CloseFile()
-        IO.File.Delete(f)
+        gl.CLLocal = New cLine2D(1, 2, 3, 4)
+        Dim glRead As New cGridLine2D()
+        WriteAndReadBack(gl, glRead)
+        Assert.Equal(3.0, glRead.CLLocal.Pt2.X)
         Dim gs As New cGridSystem2D()
         gs.GridLines.Add(gl)
         Dim m As New Gr3D.sGeomModel("M")
         m.GridSystems.Add(New Gr3D.sGridSystem3D(gs))
         m.Move(1, 0, 0)
         gl.CLine = New cLine2D(5, 0, 5, 4)
+        gl.TextProperties = New sTextProperties(Color.Black, "Arial", 10)
+        gl.WriteToGraphicFile(New RecordingWriter())                ' the bubble's extension is for the file only
         gl.Move(2, 3)
         Assert.Equal(7.0, gl.Cord)
         Assert.Equal("7,3,7,7", String.Format("{0},{1},{2},{3}", gl.CLine.Pt1.X, gl.CLine.Pt1.Y, gl.CLine.Pt2.X, gl.CLine.Pt2.Y))
     End Sub
 
-    ''' <summary>Callouts are written to a graphic file as they draw: extents arrows along the model line, the two-dot call's dimension line through point 3.</summary>
+    ''' <summary>Callouts are written to a graphic file as they draw: extents arrows along the model line, the two-dot call's dimension line through point 3; a two-dot call is picked on its segments.</summary>
     <Fact>
     Public Sub CallOutsWriteToAGraphicFileAsTheyDraw()
         StartupTests.StartApp()
@@ -121,6 +122,10 @@ Public Class LightEntityTests
         Dim two As New cCallOut2D("B", New cPoints2D({P(0, 0), P(0, 2), P(4, 2), P(0, 0), P(4, 0)})) With {.COType = CallOutTypes.TwoDotCall}
         two.WriteToGraphicFile(w)
         Assert.Equal(0.0, w.DimLines(0).Pt3.Y)
+        ' A two-dot call with a fifth point is picked on its three segments only.
+        Dim five As New cCallOut2D("C", New cPoints2D({P(0, 0), P(0, 2), P(4, 2), P(0, 0), P(4, 0), P(9, 9)})) With {.COType = CallOutTypes.TwoDotCall}
+        Assert.False(five.SelectAtPoint(-5, 7))
+        Assert.True(five.SelectAtPoint(2, 0))
     End Sub
 
     ''' <summary>A section cut and a level symbol read back from XML keep their pen and draw.</summary>

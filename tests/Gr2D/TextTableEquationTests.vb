@@ -12,7 +12,7 @@ Public Class TextTableEquationTests
         Return New Rectangle(x0, y0, x1 - x0 + 1, y1 - y0 + 1)
     End Function
 
-    ''' <summary>cTextBox wraps to its width, replaces Greek entities, draws sub/superscripts and fits text in its rectangle; cEquationBox lays out its pieces side by side and draws a square root.</summary>
+    ''' <summary>cTextBox wraps to its width, draws each wrapped line of a label, replaces Greek entities, draws sub/superscripts and fits text in its rectangle; cEquationBox lays out its pieces side by side and draws a square root.</summary>
     <Fact>
     Public Sub TextBoxWrapsAndEquationDraws()
         StartupTests.StartApp()
@@ -27,6 +27,9 @@ Public Class TextTableEquationTests
 
         Dim tb1 As New cTextBox("H2O", P(1, 1), 0.0), tb2 As New cTextBox("H_2O", P(1, 1), 0.0)
         tb1.TextProps = New sTextProperties(Color.Black, "Arial", 10) : tb2.TextProps = tb1.TextProps
+        ' A label given a width draws every line it wraps to.
+        Dim lbl As New cTextBox("one two three", P(0.2, 2), 0.0, 0.3) With {.TextProps = tb1.TextProps}, one As New cTextBox("one", P(0.2, 2), 0.0, 0.3) With {.TextProps = tb1.TextProps}
+        Assert.True(InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) lbl.Draw2D(g, v))).Height > 2 * InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) one.Draw2D(g, v))).Height)
         Dim plain As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb1.Draw2D(g, v))
         Dim script As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb2.Draw2D(g, v))
         Assert.True(CountInk(plain) > 0)
@@ -81,6 +84,8 @@ Public Class TextTableEquationTests
         Assert.Equal(1, parts.Tables(2).NRows)                         ' the boundary row is in the first part only
         Assert.Equal("R4", parts.Tables(2).CellText(1, 1))
         Assert.Equal(1, t.SplitByHeight(10).Count)
+        Assert.Equal(2, t.SplitEquallyInHeight(2).Count)
+        Assert.Equal(4, t.NRows)                                        ' the row repeated for the split is not kept
 
         Dim f As String = IO.Path.GetTempFileName()
         t.Caption = "T1"

@@ -148,7 +148,7 @@ Public Class GeomModelTests
         Next
     End Sub
 
-    ''' <summary>Clones of a text, a dimension line and a mesh made without normals are copies of their own.</summary>
+    ''' <summary>Clones of a text, a dimension line and a mesh made without normals are copies of their own; the mesh's keeps its colour and parent.</summary>
     <Fact>
     Public Sub ClonesChangeWithoutTheirOriginals()
         StartupTests.StartApp()
@@ -161,9 +161,10 @@ Public Class GeomModelTests
         dc.Move(1, 1, 0)
         Assert.Equal(0.0, d.DL2D.Pt1.X)
         Assert.Equal(d.ObjType, dc.ObjType)
-        Dim mesh As New Gr3D.sGMTriangleMesh({Pt(0, 0, 0), Pt(1, 0, 0)}, New Integer(1, 3) {})
+        Dim mesh As New Gr3D.sGMTriangleMesh({Pt(0, 0, 0), Pt(1, 0, 0)}, New Integer(1, 3) {}, "Wall", "W1") With {.Color = 5}
         Dim mc As Gr3D.sGMTriangleMesh = mesh.Clone()
         Assert.Equal(1.0, mc.Points(1).X)
+        Assert.Equal("5 Wall W1", mc.Color & " " & mc.ParentType & " " & mc.ParentID)
     End Sub
 
     <Fact>
@@ -173,6 +174,7 @@ Public Class GeomModelTests
         m.Entities.Add(New Gr3D.sGMDimLine("D", 0, 0, 3, 0))
         m.Entities.Add(New Gr3D.sGMText("T"))
         Assert.Equal(1, m.GetEntities(Gr3D.eGeomEntityTypes.DimLine).Count())
+        Assert.Equal(-1.0, New Gr3D.sGMDimLine("D", 0, 0, 3, 0, 1).DL2D.Pt3.Y, 9)   ' offset to the right of Pt1 to Pt2
         Assert.Equal(1, m.ToView2D(ViewPlanes.XZ).DimLines.Count())
     End Sub
 

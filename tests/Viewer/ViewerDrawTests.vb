@@ -27,8 +27,13 @@ Public Class ViewerDrawTests
         Dim v As cGraphicViewerGDI = MakeViewer(New sBounds2D(0, 0, 4, 4), 200, 200)
         For Each aType As DimMarkerTypes In [Enum].GetValues(GetType(DimMarkerTypes))
             Using bm As New Bitmap(200, 200), g As Graphics = Graphics.FromImage(bm)
-                v.DrawLineMarker(g, aType, P(1, 1), 10, 4, True, 30.0, Color.Black)
+                g.Clear(Color.White)
+                v.DrawLineMarker(g, aType, P(1, 1), 40, 20, True, 30.0, Color.Blue)
                 Assert.True(g.Transform.IsIdentity, aType.ToString)
+                ' A filled triangle takes the marker's colour and a hollow one stays white inside.
+                Dim aFill As Rectangle = Extent(bm, Function(c) c.B > 200 And c.R < 50)
+                Assert.Equal(aType.ToString.Contains("Filled") Or aType = DimMarkerTypes.FullAuto, aFill.Width > 4)
+                Assert.True(Extent(bm, Function(c) c.ToArgb = Color.RosyBrown.ToArgb).IsEmpty, aType.ToString)
             End Using
         Next
     End Sub
@@ -313,6 +318,14 @@ Public Class ViewerDrawTests
         Key(Keys.Enter)
         AssertPoint(40, 10, myPaths(0)(2), 2)
         AssertPoint(40, 30, myPaths(0)(3), 2)
+        ' VH holds the axis of the larger motion, leftward and downward too.
+        myViewer.DrawConstraint = GrDrawContraintTypes.VH
+        ClickAt(80, 80)
+        ClickAt(50, 83)
+        ClickAt(53, 60)
+        Key(Keys.Enter)
+        AssertPoint(50, 80, myPaths(1)(2), 2)
+        AssertPoint(50, 60, myPaths(1)(3), 2)
 
         Dim aForm As New UI.frmGRDrawControls()
         aForm.DrawData = New sDrawConstraintData(GrDrawContraintTypes.None, 0, 0, 0, 0)

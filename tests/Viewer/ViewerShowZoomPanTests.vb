@@ -76,6 +76,13 @@ Public Class ViewerShowZoomPanTests
         aViewer.RefreshDisplay()
         Assert.False(Extent(aViewer.DrawnImage, AddressOf IsGrid).IsEmpty)
         Assert.False(Extent(Screen(aPic), AddressOf IsGrid).IsEmpty)
+        ' with no paper grid the model still draws and clears
+        Dim aGrid As cPaperGrid = aViewer.PaperGrid
+        aViewer.PaperGrid = Nothing
+        aViewer.ClearDisplay()
+        aViewer.RefreshDisplay()
+        Assert.False(Extent(aViewer.DrawnImage, EntColor).IsEmpty)
+        aViewer.PaperGrid = aGrid
         aViewer.ShowGrid = False
 
         ' the back image is drawn behind the model, over the model's reset bounds
