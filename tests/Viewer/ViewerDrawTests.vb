@@ -21,7 +21,7 @@ Public Class ViewerDrawTests
         Next
     End Sub
 
-    ''' <summary>Each line end marker draws and leaves the paper's transform as it found it.</summary>
+    ''' <summary>Each line end marker draws, fills a triangle with its own colour (white when hollow) and leaves the paper's transform as it found it.</summary>
     <Fact>
     Public Sub LineMarkersDrawAndLeaveThePaperTransform()
         Dim v As cGraphicViewerGDI = MakeViewer(New sBounds2D(0, 0, 4, 4), 200, 200)
