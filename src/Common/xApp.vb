@@ -3927,7 +3927,7 @@ Public Class xApp
                     For ending = found + 1 To Len(expression)
                         If Val(Mid$(expression, ending, 1)) <> 0.0 Or Mid$(expression, ending, 1) = "0" Then
                             start = start + 1
-                            num = CInt(Val(Mid$(expression, ending, start)))
+                            num = CInt(Val(Mid$(expression, found + 1, start)))
                         Else
                             Exit For
                         End If

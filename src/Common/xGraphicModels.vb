@@ -515,14 +515,15 @@ Namespace Common
             If myHeader.Visible Then
                 'Add the logo if applicable
                 Try
-                    Dim aLogo As Image = New Bitmap(App.ReportLogoFile)
-                    Dim lView As sView2D = myHeader.View2D
-                    Dim lTbl As cTextTable = lView.Tables.FindTable("Logo")
-                    Dim lB As New sBounds2D(0)
-                    lTbl.UpdateBounds(lB)
-                    lB.Inflate(-0.1, -0.1, True)
+                    Using aLogo As Image = New Bitmap(App.ReportLogoFile)
+                        Dim lView As sView2D = myHeader.View2D
+                        Dim lTbl As cTextTable = lView.Tables.FindTable("Logo")
+                        Dim lB As New sBounds2D(0)
+                        lTbl.UpdateBounds(lB)
+                        lB.Inflate(-0.1, -0.1, True)
 
-                    inViewer.DrawImageFitBounds(inPaper, aLogo, lB)
+                        inViewer.DrawImageFitBounds(inPaper, aLogo, lB)
+                    End Using
 
                 Catch ex As Exception
                 End Try

@@ -242,7 +242,7 @@ Public Structure sViewOption
 	''' </summary>
 	Public Sub AssignObjTexture(ByRef inOpt As sViewOption, inTxtFile As String)
 		inOpt.DrawProps.TextureFile = inTxtFile
-		inOpt.DrawProps.Textured = False
+		inOpt.DrawProps.Textured = True
 	End Sub
 
 	''' <summary>

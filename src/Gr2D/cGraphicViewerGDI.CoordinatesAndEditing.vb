@@ -915,10 +915,10 @@ Partial Public Class cGraphicViewerGDI
                 mX.Add(D, "")
             Next
             ' Passing False lets a caller paste several times and refresh once. The return value
-            ' is the clipboard collection, not the new objects held in mX.
+            ' is the new objects held in mX.
             xApp.App.UndoList.AddNew("Paste", mX, "None")
             If inRefresh Then RefreshDisplay()
-            Return myClipObjects
+            Return mX
         End If
 
     End Function

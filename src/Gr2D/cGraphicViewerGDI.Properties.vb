@@ -61,6 +61,7 @@ Partial Public Class cGraphicViewerGDI
             ' Assigning Nothing keeps the previous myPaper.
             myPic = value
             If myPic IsNot Nothing Then
+                If myPaper IsNot Nothing Then myPaper.Dispose()
                 myPaper = myPic.CreateGraphics
                 myGrBM.Clear(myPic.BackColor)
             End If
@@ -747,7 +748,9 @@ Partial Public Class cGraphicViewerGDI
                         ' in one call, so only complete frames are shown.
                         aGr.DrawImageUnscaled(myBM, 0, 0)
 
-                        ' myPaper is replaced by a new Graphics on every refresh.
+                        ' myPaper is replaced by a new Graphics on every refresh, and the one before
+                        ' it is disposed.
+                        If myPaper IsNot Nothing Then myPaper.Dispose()
                         myPaper = aGr
                         myImage = myBM
 
@@ -880,6 +883,7 @@ Partial Public Class cGraphicViewerGDI
 
                 aGr.DrawImageUnscaled(myBM, 0, 0)
 
+                If myPaper IsNot Nothing Then myPaper.Dispose()
                 myPaper = aGr
                 myImage = myBM
 

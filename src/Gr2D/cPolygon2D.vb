@@ -847,6 +847,8 @@ Namespace Gr2D
           CurveSegments.ReadFromXML(inFile, inFile.TagTextEnd)
         ElseIf Tag = "DrawProperties" Then
           DrawProperties = New sDrawProperties(inFile.AttributesString(","))
+        ElseIf Tag = "Tag" Then
+          Me.Tag = inFile.ValString
         ElseIf Tag = "/Polygon2D" Or Tag = inEndTag Then
           Alive = True
           Return
@@ -1612,13 +1614,15 @@ Namespace Gr2D
       If N_p > 0 And N_pj > 0 Then
         K = 1
         ' A While loop is used because N_p grows with each inserted point and the bound is read
-        ' again each pass; a For loop would fix it at entry.
-        While (K < (N_p - 1))
+        ' again each pass; a For loop would fix it at entry. K steps past each inserted point,
+        ' as the edge it ends was tested whole.
+        While (K < N_p)
           L = New cLine2D(Points(K), Points(K + 1))
           For J = 1 To N_pj
             If mVectors.SegmentIntersection2D(L, inLines(J), Pts) = LineLineChecks.Intersect Then
               Points.InsertPoint(Pts(1), K)
               N_p += 1
+              K += 1
             End If
           Next J
           K += 1
@@ -2850,7 +2854,13 @@ Namespace Gr2D
 
     End Function
     Public Function GetStripMesh(ByVal inLins As cLines2D, ByVal inStripY() As Double) As cPolygons2D
-      Return GetStripMesh(inLins, Double.MaxValue)
+      ' The strip levels join inLins as lines along X, as in the overload below.
+      Dim Lins As New cLines2D(0)
+      Lins.Add(inLins)
+      For I As Integer = 1 To inStripY.GetUpperBound(0)
+        Lins.Add(New cLine2D(0, inStripY(I), 10, inStripY(I)))
+      Next I
+      Return GetStripMesh(Lins, Double.MaxValue)
     End Function
     Public Function GetStripMesh(ByVal inStripY() As Double) As cPolygons2D
       '

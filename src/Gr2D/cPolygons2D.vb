@@ -162,8 +162,8 @@ Namespace Gr2D
             Me.Clip(aRect, inRetain)
         End Sub
         ''' <summary>
-        ''' None and Both leave the collection unchanged. Outside and InsideInvert replace each
-        ''' polygon by the pieces its clip returns and carry over its DispTag.
+        ''' None and Both leave the collection unchanged. Inside keeps the pieces inside inPg, and
+        ''' Outside and InsideInvert the pieces outside it; each piece carries over its DispTag.
         ''' </summary>
         Public Sub Clip(ByVal inPg As cPolygon2D, ByVal inRetain As LorvoLix.Common.ClipReturnTypes) Implements iGraphicEntities2D.Clip
             Dim t As New cPolygons2D
@@ -172,15 +172,13 @@ Namespace Gr2D
             Select Case inRetain
                 Case LorvoLix.Common.ClipReturnTypes.None
                 Case LorvoLix.Common.ClipReturnTypes.Inside
-                    ReDim Polygons(0)
-                Case LorvoLix.Common.ClipReturnTypes.Outside
                     For i As Integer = 1 To N
                         bnd = inPg.ClipPolygon(Polygons(i))
                         bnd.AssignDispTag(Polygons(i).DispTag)
                         t.Add(bnd)
                     Next
                     Polygons = t.Polygons
-                Case LorvoLix.Common.ClipReturnTypes.InsideInvert
+                Case LorvoLix.Common.ClipReturnTypes.Outside, LorvoLix.Common.ClipReturnTypes.InsideInvert
                     For i As Integer = 1 To N
                         bnd = Polygons(i).Subtract(inPg)
                         bnd.AssignDispTag(Polygons(i).DispTag)

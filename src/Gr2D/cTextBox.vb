@@ -325,8 +325,8 @@ Partial Public Class cTextBox
                 End If
             End If
 
-            ' Only the first draw re-breaks the lines against the viewer's device rectangle. This
-            ' routine does not clear the flag, so later draws reuse mTextLine as it stands.
+            ' The first draw after the lines were broken without a viewer (new text or width)
+            ' re-breaks them against the viewer's device rectangle; later draws reuse mTextLine.
             If Not mIsParsed Then
                 'If this entity is used on drawing classes other than cGraphicsViewerGDI then the rectangle width and height are in(~ needs scaled).
                 'Otherwise, if we are using the cGraphicsViewerGDI then the rectangle width and height are already in screen coordinates(needs scaled).
@@ -970,6 +970,7 @@ Partial Public Class cTextBox
         If inViewer Is Nothing Then
             iRF.Width = CSng(Rectangle.Width * mScale)
             iRF.Height = CSng(Rectangle.Height * mScale)
+            mIsParsed = False
         Else
             iRF = inViewer.DeviceRectFromRect2D(Me.Rectangle)
             ' The Me.Rectangle is defined by my bottom left and top right points.

@@ -784,9 +784,10 @@ Namespace Gr2D
                 ReDim LRet.Tables(inNos)
                 Dim StartRow As Integer = 1
                 Dim LastRow As Integer = 1
-                ' With NRows = 9 and inNos = 3, NRowsEach is 3 and the source ranges computed are
-                ' rows 1-3, 4-6 and 6-8.
-                Dim NRowsEach As Integer = CInt(Math.Ceiling(NRows / inNos))
+                ' Each part after the first repeats row 1 as its header, so it holds one source
+                ' row fewer. With NRows = 9 and inNos = 3, NRowsEach is 4 and the parts take
+                ' rows 1-4, 5-7 and 8-9.
+                Dim NRowsEach As Integer = CInt(Math.Ceiling((NRows - 1) / inNos)) + 1
                 ' Every part gets an equal share of the border height, whatever the heights of its
                 ' own rows.
                 Dim HEach As Double = lHeight / inNos
@@ -906,12 +907,17 @@ Namespace Gr2D
             Dim LNewRow As Integer
             Dim LRowOrig, LColOrig As Integer
             Dim totalhtorig As Double = 0
+            ' Header rows repeated at the top are counted with the range.
+            Dim LHeadRows As Integer = If(inAddHeader = True And inRow1 > 1, NumbHeaderRows, 0)
+            For LR As Integer = 1 To LHeadRows
+                totalhtorig += Rows(LR).Height
+            Next
             For LR As Integer = inRow1 To inRow2
                 totalhtorig += Rows(LR).Height
             Next
-            ' The new table is sized for inRow1 to inRow2 alone, and its height is the unscaled
-            ' sum of those rows.
-            Dim LMini As New cTextTable(0, 0, Me.Border.Width, totalhtorig, inRow2 - inRow1 + 1, Me.NCols, Me.BorderFmt.Outlined, True, True, "1111")
+            ' The new table is sized for the header rows and inRow1 to inRow2, and its height is
+            ' the unscaled sum of those rows.
+            Dim LMini As New cTextTable(0, 0, Me.Border.Width, totalhtorig, LHeadRows + inRow2 - inRow1 + 1, Me.NCols, Me.BorderFmt.Outlined, True, True, "1111")
             LNewRow = 0
             'if there are header lines
             If inAddHeader = True And inRow1 > 1 And NumbHeaderRows > 0 Then

@@ -32,14 +32,12 @@ Namespace Gr2D
         End Sub
 
         Public Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) Implements iGraphicEntity2D.Draw2D
-            ' VB Select Case has no fall-through, so NorthSymbol and CaptionText draw nothing
-            ' here.
+            ' VB Select Case has no fall-through, so CaptionText draws nothing here.
             Select Case SymbType
                 Case Symbol2DTypes.CutSecLine
                     DrawSectionLine(inPaper, inViewer)
-                Case Symbol2DTypes.NorthSymbol
                 Case Symbol2DTypes.CaptionText
-                Case Symbol2DTypes.CircleTriangleTextMark
+                Case Symbol2DTypes.NorthSymbol, Symbol2DTypes.CircleTriangleTextMark
                     DrawNorthSymbol(inPaper, inViewer)
                 Case Symbol2DTypes.LevelSymbol
                     DrawLevelSymbol(inPaper, inViewer)
@@ -487,7 +485,15 @@ Namespace Gr2D
             S(6) = New cLine2D(-TextRad, L5, 0, 0)
             ' The angle is read before the move, and the caption box uses it.
             Dim Az As Double = inLine.AngleDeg
+            ' The caption anchor's offset from the stem start is negated, as the screen draw does
+            ' in its frame at the line start.
+            Dim MyPt As New sPoint2D(S(CT).Pt1.X, -S(CT).Pt1.Y - TextH)
+            ' The pieces are built with the stem along -Y (270 degrees) and turned with the stem.
+            ' Rotate turns clockwise, so a stem at Az takes 270 - Az.
+            S.Rotate(270 - Az)
+            MyPt.Rotate(270 - Az)
             S.Move(inLine.Pt1.X, inLine.Pt1.Y)
+            MyPt.Move(inLine.Pt1.X, inLine.Pt1.Y)
             ' As on screen, S(5) and S(6) are not written as lines; only their first points are
             ' used.
             For I As Integer = 1 To CT - 2
@@ -499,11 +505,6 @@ Namespace Gr2D
                 Dim ppt As New sPoint2D(mX, mY)
                 inGRF.WriteCircle2D(ppt, CircH, DrawProps)
             End If
-            Dim pX As Single = S(CT).Pt1.X
-            ' The anchor's offset from the line start is negated, as the screen draw does in its
-            ' frame at the line start.
-            Dim pY As Single = inLine.Pt1.Y - (S(CT).Pt1.Y - inLine.Pt1.Y) - TextH
-            Dim MyPt As New sPoint2D(pX, pY)
             Dim MyTxt As New cTextBox(Caption, MyPt, Az, False)
             inGRF.WriteTextBox2D(MyTxt)
         End Function
@@ -526,6 +527,7 @@ Namespace Gr2D
                 If ScaleY <> 1 Then .WriteValueLine("ScaleY", xApp.DblToStr(ScaleY), inTabs + 1)
                 .WriteValueLine("SymbType", SymbType.ToString, inTabs + 1)
                 DrawProps.WriteToXML(inFile, inTabs + 1, "DrawProperties")
+                TextProps.WriteToXML(inFile, inTabs + 1)
                 ' Attribute order X1, Y1, X2, Y2 is the order cLine2D is rebuilt from in
                 ' ReadFromXML.
                 .WriteAttributeLine("CLine", inTabs + 1, "X1", xApp.DblToStr(CLine.Pt1.X), "Y1", xApp.DblToStr(xApp.DblToStr(CLine.Pt1.Y)), "X2", xApp.DblToStr(CLine.Pt2.X), "Y2", xApp.DblToStr(xApp.DblToStr(CLine.Pt2.Y)))
@@ -559,6 +561,8 @@ Namespace Gr2D
                         Me.CLine = New cLine2D(inFile.AttributesDouble(","))
                     Case "DrawProperties"
                         Me.DrawProperties = New sDrawProperties(inFile.AttributesString(","))
+                    Case "TextProperties"
+                        Me.TextProps.FromAttrPairList(inFile.AttributesPairString)
                     ' The closing node is matched against XMLTag, so XMLTag must already hold the
                     ' name used when writing. inEndTag also ends the read. If EOF comes first,
                     ' Alive and the scales are left unchanged.

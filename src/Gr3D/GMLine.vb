@@ -1110,10 +1110,10 @@ Public Structure sGMPoint : Implements iGeomEntity3D
     ''' <remarks></remarks>
     Public Sub Rotate(ByVal inAxis As eAxisDirections, ByVal inAngle As Double) Implements iGeomEntity3D.Rotate
 
-        ' Only the Z axis is handled here, and any other axis leaves the point unchanged.
+        ' The axes that the cosine and sine overload turns about are passed on to it.
         Select Case inAxis
 
-            Case eAxisDirections.Z
+            Case eAxisDirections.X, eAxisDirections.X_Neg, eAxisDirections.Y, eAxisDirections.Z
 
                 Dim CX As Double = ZENLELIX.LorvoLix.Common.xApp.DegToRad(inAngle)
                 Me.Rotate(inAxis, Math.Cos(CX), Math.Sin(CX))

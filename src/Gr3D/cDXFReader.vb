@@ -135,10 +135,12 @@ Namespace Gr3D
 
     ''' <summary>
     ''' Each array starts with a single unused slot 0, so GetUpperBound works before anything is
-    ''' read.
+    ''' read. The counters start again at 0, so one reader can read file after file.
     ''' </summary>
     Private Function Initialize() As FunctionResponse
         Dim low As Integer = 0
+        myCounter = 0 : myLayerCount = 0 : myPointCount = 0 : myLineCount = 0
+        myPLineCount = 0 : myCircleCount = 0 : my3DFaceCount = 0 : myMTextCount = 0
         ReDim dxfLayers(low)
         ReDim dxfPoints(low)
         ReDim dxfLines(low)

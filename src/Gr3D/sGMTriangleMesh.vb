@@ -92,9 +92,9 @@ Namespace Gr3D
         End Sub
 
         Public Sub GetNormals(ByRef outX() As Single, ByRef outY() As Single, ByRef outZ() As Single)
-            If Points IsNot Nothing Then
+            If Normals IsNot Nothing Then
                 ' No count is returned, so callers read the bound of the output arrays. That bound
-                ' follows Normals, not Points.
+                ' follows Normals, not Points. A mesh without normals leaves the outputs as they were.
                 Dim tct As Integer = Normals.GetUpperBound(0)
                 ReDim outX(tct)
                 ReDim outY(tct)
@@ -315,9 +315,9 @@ Namespace Gr3D
             If Points IsNot Nothing Then
                 For i As Integer = 1 To Points.GetUpperBound(0)
                     Me.Points(i).Transform(inMat)
-                    ' Normals is indexed with the point index. It must hold at least as many
-                    ' elements as Points, or this throws IndexOutOfRangeException.
-                    Me.Normals(i).Transform(tRot)
+                    ' Normals is indexed with the point index. Points without a normal, or a
+                    ' mesh without normals, move their points alone.
+                    If Normals IsNot Nothing AndAlso i <= Normals.GetUpperBound(0) Then Me.Normals(i).Transform(tRot)
                 Next
             End If
         End Sub

@@ -55,9 +55,9 @@ Namespace UI
         End Sub
         Public Sub AddColumns(ByVal ParamArray inList() As String)
             For vIndex As Integer = 0 To inList.Count - 1
-                ' Names are the grid's Name plus a position that restarts at 0 on each call. A
-                ' second call repeats the names from the first.
-                Me.Columns.Add(Me.Name & vIndex.ToString, inList(vIndex))
+                ' Names are the grid's Name plus the new column's position, so a second call
+                ' names its columns apart from the first.
+                Me.Columns.Add(Me.Name & Me.ColumnCount.ToString, inList(vIndex))
             Next
         End Sub
         Public Sub SetColumnWidths(ByVal inWidth As Integer)
@@ -259,7 +259,7 @@ Namespace UI
         ''' column of 100 gives 300 - (2 + 20 + 100) = 178. The width never goes below 10.
         ''' </summary>
         Private Sub HandleExtendLastColumn()
-            If Me.myExtendLastCol = True And Me.myInternal = False Then
+            If Me.myExtendLastCol = True And Me.myInternal = False And Me.ColumnCount > 0 Then
                 Me.myInternal = True
                 Dim vSize As Integer
                 Dim vCliSize As Size

@@ -70,6 +70,10 @@ Public Class MathsTests
         Assert.Equal(8.0, xApp.ConvertExpressionToValue(B, H, X, Y, "10+X2"))
         Assert.Equal(5.5, xApp.ConvertExpressionToValue(B, H, X, Y, "X1-X2"))
         Assert.Equal(16.0, xApp.ConvertExpressionToValue(B, H, X, Y, "10-(X2*3)"))
+        ' A two-digit index reads both digits.
+        Dim X12(12) As Double
+        X12(12) = 7 : X12(2) = 1
+        Assert.Equal(7.0, xApp.ConvertExpressionToValue(B, H, X12, Y, "X12"))
     End Sub
 
 End Class

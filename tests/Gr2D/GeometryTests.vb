@@ -42,6 +42,20 @@ Public Class GeometryTests
         Dim aNone As New sArrowHead(eArrowHeadTypes.None), aHead As New sArrowHead(eArrowHeadTypes.Triangle)
         Dim hatch As Func(Of sArrowHead, Integer) = Function(a2) CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 3, 3), Sub(g, v) sq.DrawHatchLines(g, v, New sDrawProperties(Color.Black, 1), New cLine2D(0, 0, 1, 0), 0.5, aHead, a2)))
         Assert.True(hatch(aHead) > hatch(aNone))
+
+        ' A view option's texture fills the polygon drawn with its properties.
+        Dim tex As String = IO.Path.GetTempFileName()
+        Using aTex As New Bitmap(4, 4)
+            Using g As Graphics = Graphics.FromImage(aTex)
+                g.Clear(Color.Blue)
+            End Using
+            aTex.Save(tex, Imaging.ImageFormat.Png)
+        End Using
+        Dim opt As New sViewOption() With {.DrawProps = New sDrawProperties(Color.Black, 1)}
+        opt.AssignObjTexture(opt, tex)
+        Dim txd As New cPolygon2D(New cRectangle2D(0, 0, 2, 2)) With {.DrawProps = opt.DrawProps}
+        Assert.False(Extent(DrawOnBitmap(New sBounds2D(-1, -1, 3, 3), Sub(g, v) txd.Draw2D(g, v)), Color.Blue).IsEmpty)
+        IO.File.Delete(tex)
     End Sub
 
     ''' <summary>Clip, subtract and add of two overlapping squares; add of two far apart; split by a ray; strip mesh.</summary>
@@ -60,6 +74,20 @@ Public Class GeometryTests
         Assert.Equal(3.0, Math.Abs(top.ComputeArea()), 6)
         Assert.Equal(4.0, SumArea(a.GetStripMesh(0.5)), 6)
         Assert.Equal(2, a.GetStripMesh(0.5).Count)                ' one cut at the middle of a tall gap
+        Assert.Equal(3, a.GetStripMesh(New cLines2D(0), {0, 0.5, 1.5}).Count)   ' cut at the given levels
+        ' A set clipped by b keeps the part inside b, or the part outside it.
+        For Each r As ClipReturnTypes In {ClipReturnTypes.Inside, ClipReturnTypes.Outside}
+            Dim aSet As New cPolygons2D()
+            aSet.Add(a.Duplicate)
+            aSet.Clip(b.Duplicate, r)
+            Assert.Equal(If(r = ClipReturnTypes.Inside, 1.0, 3.0), SumArea(aSet), 6)
+        Next
+        ' A line across the closing edge alone puts its crossing into the outline.
+        Dim edged As New cPolygon2D(New cRectangle2D(0, 0, 2, 2)), across As New cLines2D(1)
+        across.Lines(1) = New cLine2D(1, -1, 1, 0.5)
+        edged.MofifyForLinesIntersection(across)
+        Assert.Equal(6, edged.Points.Count)
+        Assert.Equal(1.0, edged.Points(5).X, 6)
         Dim cut As New cLine2D(1, -1, 1, 3), cuts As New cLines2D(1)
         cuts.Lines(1) = cut
         a.ClipLines(cuts)

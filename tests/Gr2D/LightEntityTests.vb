@@ -46,6 +46,10 @@ Public Class LightEntityTests
             Assert.True(Bnd(blanks(i)) <> "0,0,0,0", ents(i).EntityType() & " read back nothing")
             Assert.Equal(Bnd(ents(i)), Bnd(blanks(i)))
         Next
+        Dim tagged As cPolygon2D = Square(), taggedBack As New cPolygon2D()
+        tagged.Tag = "T"
+        WriteAndReadBack(tagged, taggedBack)
+        Assert.Equal("T", taggedBack.Tag)
     End Sub
 
     ''' <summary>Draw, select at a point and in a rectangle, and the transforms, through iGraphicEntity2D.</summary>
@@ -143,6 +147,13 @@ Public Class LightEntityTests
             Assert.True(CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 3), Sub(g, v) e.Draw2D(g, v))) > 0, e.EntityType() & " drew nothing")
             Assert.True(CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 3), Sub(g, v) back.Draw2D(g, v))) > 0, e.EntityType() & " read back drew nothing")
         Next
+        ' A north symbol draws, and read back from XML keeps its text and draws as written.
+        Dim north As New sSymbol2D() With {.SymbType = Symbol2DTypes.NorthSymbol, .CLine = New cLine2D(1, 1, 1, 2), .DrawProps = dp, .TextProps = New sTextProperties(Color.Black, "Arial", 10)}
+        Dim northInk As Integer = CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 3), Sub(g, v) north.Draw2D(g, v)))
+        Assert.True(northInk > 0, "north symbol drew nothing")
+        Dim northBack As New sSymbol2D()
+        WriteAndReadBack(north, northBack)
+        Assert.Equal(northInk, CountInk(DrawOnBitmap(New sBounds2D(-1, -1, 4, 3), Sub(g, v) northBack.Draw2D(g, v))))
     End Sub
 
     ''' <summary>Grid lines crossed by a line are gathered from a set of grid systems.</summary>

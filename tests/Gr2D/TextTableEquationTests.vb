@@ -30,6 +30,14 @@ Public Class TextTableEquationTests
         ' A label given a width draws every line it wraps to.
         Dim lbl As New cTextBox("one two three", P(0.2, 2), 0.0, 0.3) With {.TextProps = tb1.TextProps}, one As New cTextBox("one", P(0.2, 2), 0.0, 0.3) With {.TextProps = tb1.TextProps}
         Assert.True(InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) lbl.Draw2D(g, v))).Height > 2 * InkBox(DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) one.Draw2D(g, v))).Height)
+        ' Text given after a draw is wrapped again to the viewer on the next draw.
+        Dim later As New cTextBox("x", P(0, 0), 0.0) With {.TextProps = tb1.TextProps, .FitInRect = True, .Rectangle = New cRectangle2D(1, 0.5, 1.5, 1.5)}
+        Dim first As New cTextBox(words, P(0, 0), 0.0) With {.TextProps = tb1.TextProps, .FitInRect = True, .Rectangle = New cRectangle2D(1, 0.5, 1.5, 1.5)}
+        DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) later.Draw2D(g, v))
+        later.Text = first.Text
+        DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) later.Draw2D(g, v))
+        DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) first.Draw2D(g, v))
+        Assert.Equal(first.NumberofLines, later.NumberofLines)
         Dim plain As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb1.Draw2D(g, v))
         Dim script As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb2.Draw2D(g, v))
         Assert.True(CountInk(plain) > 0)
@@ -86,6 +94,23 @@ Public Class TextTableEquationTests
         Assert.Equal(1, t.SplitByHeight(10).Count)
         Assert.Equal(2, t.SplitEquallyInHeight(2).Count)
         Assert.Equal(4, t.NRows)                                        ' the row repeated for the split is not kept
+        ' Nine rows in three parts: each row lands in one part, the later parts under a copy of row 1.
+        Dim t9 As New cTextTable(0, 0, 6, 9, 9, 1, True, True, True, "1111")
+        For r As Integer = 1 To 9
+            t9.CellText(r, 1) = "R" & r
+        Next
+        Dim seen As New List(Of String)
+        Dim thirds As cTextTables = t9.SplitEquallyInHeight(3)
+        For i As Integer = 1 To 3
+            For r As Integer = If(i = 1, 1, 2) To thirds.Tables(i).NRows
+                If thirds.Tables(i).CellText(r, 1) <> "" Then seen.Add(thirds.Tables(i).CellText(r, 1))
+            Next
+        Next
+        Assert.Equal(Enumerable.Range(1, 9).Select(Function(r) "R" & r), seen)
+        ' A bottom portion with its header repeated keeps every row of its range.
+        t9.NumbHeaderRows = 1
+        Dim tail As cTextTable = t9.ExtractPortionByRows(8, 9, True)
+        Assert.Equal("R1 R8 R9", String.Join(" ", Enumerable.Range(1, tail.NRows).Select(Function(r) tail.CellText(r, 1))))
 
         Dim f As String = IO.Path.GetTempFileName()
         t.Caption = "T1"

@@ -50,8 +50,9 @@ Public Class DXFReaderTests
     Public Sub ReadsLayersAndLinesOfAnAsciiDxf()
         StartupTests.StartApp()
         Dim progress As Integer
-        Dim rd As Gr3D.cDXFReader = Read(Drawing(Line("WALLS", 0, 0, 120.5, 0), Line("0", 120.5, 0, 120.5, 80),
-                                                 {"0", "CIRCLE", "8", "WALLS", "10", "5.0", "20", "5.0", "30", "0.0", "40", "2.5"}), progress)
+        Dim text As String = Drawing(Line("WALLS", 0, 0, 120.5, 0), Line("0", 120.5, 0, 120.5, 80),
+                                     {"0", "CIRCLE", "8", "WALLS", "10", "5.0", "20", "5.0", "30", "0.0", "40", "2.5"})
+        Dim rd As Gr3D.cDXFReader = Read(text, progress)
         Assert.True(progress > 0)
         Assert.Equal({Nothing, "0", "WALLS"}, rd.GetLayerNames())
         Assert.Equal({Nothing, "Lines", "Polygon Faces"}, rd.GetEntityNames())
@@ -63,6 +64,13 @@ Public Class DXFReaderTests
         Assert.Equal(120.5, l1.Pt2.X)
         Assert.Equal("0", l2.Tag)
         Assert.Equal(80.0, l2.Pt2.Y)
+        ' The same reader reads a second file afresh.
+        Dim again As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(again, text)
+        rd.ReadNativeModel(again)
+        IO.File.Delete(again)
+        Assert.Equal({Nothing, "0", "WALLS"}, rd.GetLayerNames())
+        Assert.Equal(2, rd.GetGeometricMode().Entities.Count())
     End Sub
 
     <Fact>

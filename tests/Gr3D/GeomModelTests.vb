@@ -131,6 +131,13 @@ Public Class GeomModelTests
             Assert.Equal(1.0, q.Y, 4)
             Assert.Equal(0.0, q.Z, 4)
         Next
+        ' A mesh made without normals transforms its points and gives no normals.
+        Dim bare As New Gr3D.sGMTriangleMesh({p, p}, New Integer(1, 3) {})
+        bare.Transform(Gr3D.sMatrix.Translation(1, 0, 0))
+        Assert.Equal(2.0, bare.Points(1).X, 4)
+        Dim nx() As Single = Nothing, ny() As Single = Nothing, nz() As Single = Nothing
+        bare.GetNormals(nx, ny, nz)
+        Assert.Null(nx)
         m.AssignColor(5)
         Dim path As Gr3D.sGMPath = m.Entities(4)
         Assert.Equal(5, path.Points(1).Color)

@@ -16,6 +16,12 @@ Public Class Geometry3DTests
         p.Move(1, 2, 3)
         p.Scale(2, 2, 2)
         AssertPoint(2, 4, 8, p)
+        ' A model point turns about X and Y by an angle in degrees, as about Z.
+        Dim gp As New Gr3D.sGMPoint(0, 1, 0)
+        gp.Rotate(Gr3D.eAxisDirections.X, 90)
+        AssertPoint(0, 0, 1, New Gr3D.sPoint3D(gp.X, gp.Y, gp.Z))
+        gp.Rotate(Gr3D.eAxisDirections.Y, 90)
+        AssertPoint(1, 0, 0, New Gr3D.sPoint3D(gp.X, gp.Y, gp.Z))
 
         ' A joggle with no flat points at the end ramps to the full offset at the last point.
         Dim pl As New Gr3D.sGMPLine(4, New Gr3D.sPoint3D(0, 0, 5), New Gr3D.sPoint3D(1, 0, 5), New Gr3D.sPoint3D(2, 0, 5), New Gr3D.sPoint3D(3, 0, 5))

@@ -162,6 +162,17 @@ Public Class ControlsTests
             grid.EditingControl.Text = "50"
             Assert.True(grid.EndEdit())
             Assert.Equal("50", grid.ItemVal(0, 1))
+            ' A second AddColumns gives its columns their own cells.
+            grid.AddColumns("Note")
+            grid.ItemVal(0, 3) = "n"
+            Assert.Equal("mm", grid.ItemVal(0, 2))
+            ' A grid resized before it has columns still stretches the last one it gets.
+            Dim bare As New UI.ZENLELIXGridEditor With {.Width = 200, .Height = 100}
+            host.Controls.Add(bare)
+            bare.ExtendLastColumn = True
+            bare.Width = 250
+            bare.AddColumns("A")
+            Assert.Equal(bare.ClientSize.Width - (2 + bare.RowHeadersWidth), bare.Columns(0).Width)
         End Using
     End Sub
 

@@ -213,9 +213,10 @@ Public Class ViewerEditTests
         Click(5, 1)
         Assert.Equal(1, Sel.Count)
         Assert.Equal(1, myViewer.SelectionCopy().Count)
-        myViewer.SelectionPaste()
+        Dim pasted As cGraphicObjects = myViewer.SelectionPaste()
         Assert.Equal(2, myModel.GrObjects.Count)
         Dim p As cGrEntRectangle = myModel.GrObjects(1)
+        Assert.Same(p, pasted(0))                               ' the paste returns what it added
         Assert.True(p.Alive)
         Assert.NotSame(a, p)
         Assert.Equal(-4.8, p.ProjectedBounds.MinX, 6)

@@ -102,6 +102,11 @@ Public Class ViewerShowZoomPanTests
         Dim aEdge As Color = aShown.GetPixel(Extent(aShown, EntColor).Left, 150)
         Assert.True(aEdge.B > 150 And aEdge.R < 100, aEdge.ToString)
         Assert.False(Extent(Screen(aPic), Color.Red).IsEmpty)
+        ' A refresh lets go of the screen Graphics that the one before it made.
+        aViewer.RefreshDisplay()
+        Dim aOld As Graphics = aViewer.Paper
+        aViewer.RefreshDisplay()
+        Assert.ThrowsAny(Of Exception)(Sub() aOld.Clear(Color.White))
     End Sub
 
     <Fact>
