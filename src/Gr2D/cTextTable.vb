@@ -920,8 +920,8 @@ Namespace Gr2D
             Dim LMini As New cTextTable(0, 0, Me.Border.Width, totalhtorig, LHeadRows + inRow2 - inRow1 + 1, Me.NCols, Me.BorderFmt.Outlined, True, True, "1111")
             LNewRow = 0
             'if there are header lines
-            If inAddHeader = True And inRow1 > 1 And NumbHeaderRows > 0 Then
-                For LRowOrig = 1 To NumbHeaderRows
+            If LHeadRows > 0 Then
+                For LRowOrig = 1 To LHeadRows
                     LNewRow += 1
                     For LColOrig = 1 To NCols
                         LMini.Cells(LNewRow, LColOrig) = Cells(LRowOrig, LColOrig)
