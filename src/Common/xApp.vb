@@ -717,8 +717,8 @@ Public Class xApp
         'by the main application wich has to be corrected eventually.
         ReDim iArray(start)
 
-        ' The appended space ends the last number. The range scan below stops only at a space, so
-        ' this space also ends a trailing range.
+        ' The appended space ends the last number. The range scan below stops at a space or a
+        ' comma, so this space also ends a trailing range.
         given = RTrim(given1) & " "
         iUB = 0
 
@@ -779,7 +779,7 @@ Public Class xApp
                         Do
                             iEnd = iEnd + 1
                             StrNum = Mid$(given, iEnd, 1)
-                        Loop While (StrNum <> " ")
+                        Loop While (StrNum <> " " And StrNum <> ",")
 
                         lenNum = iEnd - (found + 1)
                         NumText = Mid$(given, found + 1, lenNum)

@@ -286,7 +286,7 @@ Namespace Common
             Dim lB As cRectangle2D = ClientArea
             Dim X As Double = lB.X1 + (lB.Width - inView.Outline.Width) / 2
             Dim Y As Double = lB.Y1 + (lB.Height - inView.Outline.Height) / 2
-            inView.Move(X, Y, 0)
+            inView.Move(X - inView.Outline.X1, Y - inView.Outline.Y1, 0)
         End Function
 
         Public Function CenterViews(ByVal inViews As cGrViews2D) As Boolean
@@ -300,7 +300,7 @@ Namespace Common
 
                 Dim ydif As Double = (lB.Height - inViews(dex).Outline.Height) / 2
                 Dim yo As Double = lB.Y1 + ydif
-                inViews(dex).Move(xo, yo, 0)
+                inViews(dex).Move(xo - inViews(dex).Outline.X1, yo - inViews(dex).Outline.Y1, 0)
             Next
 
             ' Stacking moves views only in Y, so the horizontal placement from the loop above

@@ -85,11 +85,12 @@ Public Structure sTextProperties
             Clone.Visible = Visible
             Clone.AllCaps = AllCaps
             Dim i As Integer
-            '   sParameterInTextSet is a structure (and will not clone it as class does
+            '   sParameterInTextSet is a structure, but its items are an array, so it is cloned
+            Clone.Params = Params.Clone
             If Not (TabWidths Is Nothing) Then
                 ' TabWidths is an array, so it is copied element by element to keep the clone from
                 ' sharing it.
-                ReDim Clone.TabWidths(TabWidths.Count)
+                ReDim Clone.TabWidths(TabWidths.Count - 1)
                 For i = 0 To TabWidths.Count - 1
                     Clone.TabWidths(i) = TabWidths(i)
                 Next

@@ -1230,7 +1230,8 @@ Partial Public Class cTextBox
         With iTextBox
             ' Text is set before Rectangle, so the copy's first line break uses the default
             ' rectangle. The copy is not yet parsed, so its first draw re-breaks against the
-            ' copied rectangle.
+            ' copied rectangle. The script flag is copied first, because the Text setter uses it.
+            .mIgnoreScript = Me.mIgnoreScript
             .Text = Me.Text
             .Angle = Me.Angle
             .RefPoint = Me.RefPoint.Duplicate
@@ -1249,6 +1250,8 @@ Partial Public Class cTextBox
             .TextPrev = Me.TextPrev
             .DrawnRect = Me.DrawnRect.Duplicate
             .myEdited = Me.myEdited
+            .PageWidth = Me.PageWidth
+            .LeftBound = Me.LeftBound
         End With
 
         Return iTextBox

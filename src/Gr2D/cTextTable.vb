@@ -999,7 +999,7 @@ Namespace Gr2D
             Dim LRetv As New cTextTables(0)
             Dim LPart As cTextTable = Me.GetPortionByRows(1, LLast, False)
             LRetv.Add(LPart)
-            If LLast + 1 < NRows Then
+            If LLast + 1 <= NRows Then
                 Dim LSection As cTextTable = Me.GetPortionByRows(LLast + 1, NRows, inRepeatHeader)
                 LRetv.Add(LSection)
             End If
@@ -1183,7 +1183,7 @@ Namespace Gr2D
             Dim LRet As New cTextTables(0)
             Dim LPart As cTextTable = Me.ExtractPortionByColumns(1, LLastCol, False)
             LRet.Add(LPart)
-            If LLastCol + 1 < NCols Then
+            If LLastCol + 1 <= NCols Then
                 LSection = Me.ExtractPortionByColumns(LLastCol + 1, NCols, inRepeatHeader)
                 LRet.Add(LSection)
             End If

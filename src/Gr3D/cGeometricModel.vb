@@ -487,17 +487,24 @@ Public Property GMEntities() As sGMEntities
 
 
             inVec.Normalize()
+            ' Rodrigues' rotation of Z onto inVec about K = Z x inVec, written transposed:
+            ' C I - [K]x + K K' / (1 + C), with C = Z . inVec. A direction along Z, where straight
+            ' down has no single axis, takes the turn that GetMatrixForGlobalZToVector gives.
+            If IsEqual(inVec.X, 0, 0.0001) And IsEqual(inVec.Y, 0, 0.0001) Then Return GetMatrixForGlobalZToVector(inVec)
+            Dim tK As sVector3 = sVector3.Cross(tZ, inVec)
+            Dim tC As Double = sVector3.Dot(tZ, inVec)
+            Dim tF As Double = 1 / (1 + tC)
 
             With tMat
-                .M11 = tZ.X * inVec.X
-                .M12 = tZ.Y * inVec.X
-                .M13 = tZ.Z * inVec.X
-                .M21 = tZ.X * inVec.Y
-                .M22 = tZ.Y * inVec.Y
-                .M23 = tZ.Z * inVec.Y
-                .M31 = tZ.X * inVec.Z
-                .M32 = tZ.Y * inVec.Z
-                .M33 = tZ.Z * inVec.Z
+                .M11 = tC + tK.X * tK.X * tF
+                .M12 = tK.Z + tK.X * tK.Y * tF
+                .M13 = -tK.Y + tK.X * tK.Z * tF
+                .M21 = -tK.Z + tK.Y * tK.X * tF
+                .M22 = tC + tK.Y * tK.Y * tF
+                .M23 = tK.X + tK.Y * tK.Z * tF
+                .M31 = tK.Y + tK.Z * tK.X * tF
+                .M32 = -tK.X + tK.Z * tK.Y * tF
+                .M33 = tC + tK.Z * tK.Z * tF
             End With
             Transpose(tMat)
             Return tMat

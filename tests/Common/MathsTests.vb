@@ -28,6 +28,7 @@ Public Class MathsTests
     Public Sub OneBasedListsRoundTrip()
         StartupTests.StartApp()
         Assert.Equal(New Integer() {0, 1, 3, 4, 5, 6}, xApp.ParseListToArray("1 3/6"))
+        Assert.Equal(New Integer() {0, 1, 2, 3, 5}, xApp.ParseListToArray("1/3,5"))      ' a comma ends the range
         Assert.Equal(New Integer() {0}, xApp.ParseListToArray("1 -3"))       ' rejected character
         Assert.Equal(New Double() {0, 0, 2.5, 5, 7.5, 10}, xApp.GenerateRegularInterval(0, 10, 4))
         Assert.Equal(New Double() {0, 1, 2, 3}, xApp.AddArrays(New Double() {0, 1, 2}, New Double() {0, 3}))

@@ -74,6 +74,12 @@ Public Class GridColourStyleTests
             Assert.True(fnt.Bold And fnt.Italic And fnt.Underline)
         End Using
         Assert.Equal(Color.Green.ToArgb, CType(tp.GetBrush(), SolidBrush).Color.ToArgb)
+        ' A clone keeps the tab widths as they are and its own copy of the parameters.
+        Dim tabbed As New sTextProperties(Color.Green, "Arial", 10, 0, , , , , 30)
+        tabbed.Params.Add(New sParameterInText("W", "10", "width"))
+        Dim tabbedCopy As sTextProperties = tabbed.Clone
+        Assert.Equal(tabbed.TabWidths, tabbedCopy.TabWidths)
+        Assert.Equal("W=10", tabbedCopy.Params.ToString)
 
         Dim f As String = IO.Path.GetTempFileName()
         Dim w As New cXMLFile(f, OpenMode.Output)

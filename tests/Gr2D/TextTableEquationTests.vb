@@ -42,6 +42,14 @@ Public Class TextTableEquationTests
         Dim script As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) tb2.Draw2D(g, v))
         Assert.True(CountInk(plain) > 0)
         Assert.NotEqual(CountInk(plain), CountInk(script))         ' the 2 is drawn smaller as a subscript
+        ' A copy draws as its original: scripts ignored, the left bound and the page-wide line below kept.
+        Dim below As sTextProperties = tb1.TextProps
+        below.HasLineBelow = True : below.LineColor = Color.Black
+        Dim raw As New cTextBox("H_2O", P(1, 1), 0.0, True) With {.TextProps = below, .LeftBound = 2, .PageWidth = 1.5}
+        Dim rawCopy As cTextBox = raw.Duplicate
+        Dim rawInk As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) raw.Draw2D(g, v))
+        Dim copyInk As Bitmap = DrawOnBitmap(New sBounds2D(0, -1, 4, 3), Sub(g, v) rawCopy.Draw2D(g, v))
+        Assert.Equal(CountInk(rawInk), CountInk(copyInk)) : Assert.Equal(InkBox(rawInk), InkBox(copyInk))
 
         Dim eq1 As New cEquationBox("a = b/c", P(1, 1), 0.0), eq2 As New cEquationBox("", P(1, 1), 0.0)
         eq1.TextProps = tb1.TextProps : eq2.TextProps = tb1.TextProps
@@ -111,6 +119,11 @@ Public Class TextTableEquationTests
         t9.NumbHeaderRows = 1
         Dim tail As cTextTable = t9.ExtractPortionByRows(8, 9, True)
         Assert.Equal("R1 R8 R9", String.Join(" ", Enumerable.Range(1, tail.NRows).Select(Function(r) tail.CellText(r, 1))))
+        ' A split that leaves one row or one column after the first part still gives it a part.
+        Dim byTop As cTextTables = t9.GetPortionsByTopHeight(8.5, False)
+        Assert.Equal(2, byTop.Count) : Assert.Equal("R9", byTop.Tables(2).CellText(1, 1))
+        Dim byLeft As cTextTables = t.ExtractPortionByLeftWidth(t.Cols(1).Width + t.Cols(2).Width + 0.5, False)
+        Assert.Equal(2, byLeft.Count) : Assert.Equal(1, byLeft.Tables(2).NCols)
 
         Dim f As String = IO.Path.GetTempFileName()
         t.Caption = "T1"

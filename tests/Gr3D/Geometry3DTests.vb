@@ -61,6 +61,12 @@ Public Class Geometry3DTests
             z.W = 0
             z.Transform(Gr3D.sMatrix.GetMatrixForVectorToGlobalZ(v))
             AssertPoint(0, 0, 1, z)
+            ' The alternate builder turns Z onto the direction too, and keeps X a unit vector.
+            Dim za As New Gr3D.sPoint3D(0, 0, 1), xa As New Gr3D.sPoint3D(1, 0, 0)
+            za.Transform(Gr3D.sMatrix.GetMatrixForGlobalZToVectorJaldavo(v))
+            xa.Transform(Gr3D.sMatrix.GetMatrixForGlobalZToVectorJaldavo(v))
+            AssertPoint(v.X, v.Y, v.Z, za)
+            Assert.Equal(1.0, Math.Sqrt(xa.X ^ 2 + xa.Y ^ 2 + xa.Z ^ 2), 4)
         Next
     End Sub
 

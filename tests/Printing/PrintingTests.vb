@@ -232,6 +232,14 @@ Public Class PrintingTests
         Assert.Equal(aArea.X1 + aArea.Width / 2, aHigh.MidX, 6)
         Assert.Equal(0.5, aHigh.MinY - aLow.MaxY, 6)
         Assert.Equal(aArea.Y1 + aArea.Height / 2, (aLow.MinY + aHigh.MaxY) / 2, 6)
+        ' A view away from the origin is centred on the client area too, alone or in a set.
+        aViews(0).Move(3, 2, 0)
+        aReport.Pages(0).CenterView(aViews(0))
+        Assert.Equal(aArea.X1 + aArea.Width / 2, aViews(0).ProjectedBounds.MidX, 6)
+        Assert.Equal(aArea.Y1 + aArea.Height / 2, aViews(0).ProjectedBounds.MidY, 6)
+        aViews(0).Move(3, 2, 0) : aViews(1).Move(3, 2, 0)
+        aReport.Pages(0).CenterViews(aViews)
+        Assert.Equal(aArea.X1 + aArea.Width / 2, aViews(1).ProjectedBounds.MidX, 6)
     End Sub
 
     <Fact>
