@@ -63,8 +63,9 @@ Public Class Geometry3DTests
             AssertPoint(0, 0, 1, z)
             ' The alternate builder turns Z onto the direction too, and keeps X a unit vector.
             Dim za As New Gr3D.sPoint3D(0, 0, 1), xa As New Gr3D.sPoint3D(1, 0, 0)
-            za.Transform(Gr3D.sMatrix.GetMatrixForGlobalZToVectorJaldavo(v))
-            xa.Transform(Gr3D.sMatrix.GetMatrixForGlobalZToVectorJaldavo(v))
+            Dim alternate As Gr3D.sMatrix = Gr3D.sMatrix.GetMatrixForGlobalZToVectorJaldavo(v)
+            za.Transform(alternate)
+            xa.Transform(alternate)
             AssertPoint(v.X, v.Y, v.Z, za)
             Assert.Equal(1.0, Math.Sqrt(xa.X ^ 2 + xa.Y ^ 2 + xa.Z ^ 2), 4)
         Next
